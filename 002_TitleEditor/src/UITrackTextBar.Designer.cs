@@ -1,0 +1,7 @@
+using Microsoft.VisualBasic.CompilerServices;
+using System.Runtime.CompilerServices;
+using System.Windows.Forms;
+
+namespace TitleEditor
+{
+}

@@ -1,0 +1,94 @@
+using System;
+using System.Linq;
+using System.Windows.Forms;
+using Microsoft.VisualBasic.CompilerServices;
+using GraphicsEngine;
+using GraphicsUI;
+
+namespace TitleEditor
+{
+    public partial class frmAnimationView
+    {
+
+        public frmAnimationView()
+        {
+            // The theme is applied on Load, after InitializeComponent has built the controls.
+            Load += frmAnimationView_Load;
+            InitializeComponent();
+        }
+
+        private void frmAnimationView_Load(object sender, EventArgs e)
+        {
+            ThemeManager.SetupForm(this);
+        }
+
+        /// <summary>
+        /// Rebuilds the list from scratch, one row per object, storyboard and animation, so calling
+        /// it again replaces earlier rows.
+        /// </summary>
+        public void Fill(GraphicsComposition c)
+        {
+            GraphicsStoryboard[] stories = c.GetAllStoryboards();
+            GraphicsObject[] objs = c.GetAllObjects();
+            lstAnimations.BeginUpdate();
+            lstAnimations.Items.Clear();
+
+            for (int i3 = 0; i3 < objs.Length; i3++)
+            {
+                GraphicsObject o = objs[i3];
+                for (int i = 0; i < stories.Length; i++)
+                {
+                    GraphicsStoryboard story = stories[i];
+                    GraphicsEventItem evt = new GraphicsEventItem(story.Type, story.DataName);
+                    // Null means this object has no animations in this storyboard.
+                    GraphicsAnimationBuilder[] anims = story.GetAnimationBuildersForObject(o.Name);
+                    if (anims != null)
+                    {
+                        for (int i2 = 0; i2 < anims.Length; i2++)
+                        {
+                            var a = anims[i2];
+                            if (!(a is NoneTransition))
+                            {
+                                var item = lstAnimations.Items.Add(o.Name);
+                                string a2 = Lang.GetText(evt.ToString(), "");
+                                // Falls back to the untranslated event text when no translation
+                                // exists.
+                                if (a2 == "")
+                                    a2 = evt.ToString();
+                                item.SubItems.Add(a2);
+                                // The number is the position in the builder array, counting
+                                // skipped NoneTransition entries, so a row can show (2) with no
+                                // (1).
+                                item.SubItems.Add("(" + Conversions.ToString(i2 + 1) + ") " + Lang.GetText(a.ToString(), ""));
+                                item.SubItems.Add(a.Delay.ToString());
+                                item.SubItems.Add(a.Duration.ToString());
+                                item.SubItems.Add(Lang.GetText(a.Interpolation.ToString(), ""));
+                                if (a is DirectionBuilder)
+                                {
+                                    var d = (DirectionBuilder)a;
+                                    item.SubItems.Add(Lang.GetText(d.Direction.ToString(), ""));
+                                }
+                                else
+                                {
+                                    // Empty sub-items keep every row at eight cells so later
+                                    // values stay under their column captions.
+                                    item.SubItems.Add("");
+                                }
+                                if (a.Reverse)
+                                {
+                                    item.SubItems.Add("Reverse");
+                                }
+                                else
+                                {
+                                    item.SubItems.Add("");
+                                }
+                            }
+                        }
+                    }
+                }
+            }
+
+            lstAnimations.EndUpdate();
+        }
+    }
+}

@@ -1,0 +1,73 @@
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using System.IO;
+using Tools;
+
+namespace mypkg
+{
+    /// <summary>
+    /// 图片素材来源策略
+    /// </summary>
+    class ImageSource : IMaterialSource
+    {
+        MYPKGFile myTitleFile = null;
+
+        public ImageSource(MYPKGFile myTitleFile)
+        {
+            this.myTitleFile = myTitleFile;
+        }
+
+        public string FilterMainFile(List<string> urlList)
+        {
+            return null;
+        }
+
+        public Stream Package(string path)
+        {
+            if (string.IsNullOrEmpty(path)) throw new ArgumentNullException("path为nul或空");
+            return StreamUtil.ReadFromUri(path);
+        }
+
+        public Stream Package(List<string> uriList)
+        {
+            if (uriList.Count > 1 || uriList.Count < 1)
+                throw new Exception("图片只能提交一个文件");
+            return Package(uriList[0]);
+        }
+
+        public byte[] ReadThumbnal()
+        {
+            if (myTitleFile.HeadInfo.ext.ToLower() == ".gtzip")
+            {
+                try
+                {
+                    using (Stream m = ZipUtil.ReadFromZip((SaveOriginFile().First().Value), "/thumbnail.png"))
+                    {
+                        byte[] bits = (m as MemoryStream).ToArray();
+                        m.Close();
+                        return bits;
+                    }
+                }
+                catch (Exception e)
+                {
+                    throw e;
+                }
+            }
+            else
+            {
+                return ((SaveOriginFile().First().Value as MemoryStream)?.ToArray()) ?? new byte[0];
+            }
+        }
+
+        public Dictionary<string, Stream> SaveOriginFile()
+        {
+            MemoryStream fileStream = new MemoryStream();
+
+            myTitleFile.Content.CopyTo(fileStream);
+            fileStream.Position = 0;
+
+            return new Dictionary<string, Stream> { { myTitleFile.HeadInfo.no + myTitleFile.HeadInfo.ext, fileStream } };
+        }
+    }
+}

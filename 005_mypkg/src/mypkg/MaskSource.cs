@@ -1,0 +1,51 @@
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using System.IO;
+
+
+namespace mypkg
+{
+    class MaskSource : IMaterialSource
+    {
+        MYPKGFile myTitleFile = null;
+
+        public MaskSource(MYPKGFile myTitleFile)
+        {
+            this.myTitleFile = myTitleFile;
+        }
+
+        public string FilterMainFile(List<string> urlList)
+        {
+            return null;
+        }
+
+        public Stream Package(string path)
+        {
+            if (string.IsNullOrEmpty(path)) throw new ArgumentNullException("path为nul或空");
+            return Tools.StreamUtil.ReadFromUri(path);
+        }
+
+        public Stream Package(List<string> uriList)
+        {
+            if (uriList.Count > 1 || uriList.Count < 1)
+                throw new Exception("Mask只能提交一个文件");
+            return Package(uriList[0]);
+        }
+
+        public byte[] ReadThumbnal()
+        {
+            return (SaveOriginFile().First().Value as MemoryStream)?.ToArray() ?? new byte[0];
+        }
+
+        public Dictionary<string, Stream> SaveOriginFile()
+        {
+            MemoryStream fileStream = new MemoryStream();
+
+            myTitleFile.Content.CopyTo(fileStream);
+            fileStream.Position = 0;
+
+            return new Dictionary<string, Stream> { { myTitleFile.HeadInfo.no + myTitleFile.HeadInfo.ext, fileStream } };
+        }
+    }
+}
