@@ -290,7 +290,7 @@ Public Class GraphicsAnimation
         RaiseEvent ActiveChanged(Me, EventArgs.Empty)
     End Sub
 
-    Public Function IsActive() As Boolean
+    Public Function IsActive() As Boolean Implements IChangeSource.IsActive
         Return m_Active
     End Function
 

@@ -216,7 +216,7 @@ Public Class GraphicsComposition
     End If
    End If
    For i = 0 To t.Animations.Count - 1
-    Dim a = t.Animations(i)
+    Dim a As GraphicsAnimationBuilder = t.Animations(i)
     If a.Object = oldName Then a.Object = newName
    Next
   Next
@@ -384,7 +384,7 @@ Public Class GraphicsComposition
 
     ' Flags = (Flags Or X) holds when every bit of X is set. Items flagged Transit or Hidden get
     ' no event items.
-    If Not (item.Flags = (item.Flags Or GraphicsDataItemFlags.Transit)) And Not (item.Flags = (item.Flags Or GraphicsDataItemFlags.Hidden)) Then
+    If Not (item.Flags = (item.Flags Or GraphicsDataFlags.Transit)) And Not (item.Flags = (item.Flags Or GraphicsDataFlags.Hidden)) Then
      ret.Add(New GraphicsEventItem(GraphicsEventType.DataChangeIn, name))
      ret.Add(New GraphicsEventItem(GraphicsEventType.DataChangeOut, name))
     End If

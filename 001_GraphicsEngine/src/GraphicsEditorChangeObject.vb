@@ -244,7 +244,7 @@ Public Class GraphicsEditorChangeObject
 
             ' Property values, including PropertyValue records.
             Case Else
-                If (o <> Nothing And gpv <> Nothing) Then
+                If (o <> Nothing And gpv IsNot Nothing) Then
                     If redo IsNot Nothing Then redo.Add(o, m_Property.Property)
                     gpv.SetValue(m_Value, Nothing, False)
                 End If

@@ -257,7 +257,7 @@ Public Class GraphicsEditorItem
         ' The first notch in index order that contains the point wins. This matters on small
         ' objects where notches overlap.
         For Each n As EditNotch In m_Notches
-            Dim r As GraphicsCubeF = n.Rectangle.Bounds
+            Dim r As GraphicsRectangleF = n.Rectangle.Bounds
             If (r.Contains(p)) Then
                 Return (n)
             End If

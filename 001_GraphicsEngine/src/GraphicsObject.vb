@@ -781,7 +781,7 @@ Public MustInherit Class GraphicsObject
     Friend Overridable Function GetData() As IGraphicsData
         Return m_Data
     End Function
-    Public Sub Process()
+    Public Sub Process() Implements IGraphicsTask.Process
         If m_Data IsNot Nothing Then
             ' This drains every pending batch before returning. Batches that come back as Nothing
             ' are skipped.

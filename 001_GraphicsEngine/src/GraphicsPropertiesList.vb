@@ -65,7 +65,7 @@ Public Class GraphicsPropertiesList
         End Get
     End Property
 
-    Public ReadOnly Property Item(ByVal index As Integer) As GraphicsProperties
+    Default Public ReadOnly Property Item(ByVal index As Integer) As GraphicsProperties
         Get
             Return m_Properties(index)
         End Get

@@ -18,7 +18,7 @@ Public Class QRObject
 	Public Sub New(ByVal c As GraphicsCompositionBase)
 		MyBase.New(c)
 		AddProperty(QRObject.TEXT_PROPERTY, QRObject.DEFAULT_TEXT)
-		CreateData()
+		CreateData(GraphicsDataFlags.None)
 		m_Data.Add(QRObject.TEXT_PROPERTY, GraphicsDataType.Text, Nothing, Nothing, DEFAULT_TEXT)
 	End Sub
 

@@ -1,0 +1,6 @@
+''' <summary>
+''' The generator that draws a generated bitmap.
+''' </summary>
+Public Enum GraphicsBitmapGeneratorType
+    QRCode
+End Enum

@@ -1,0 +1,7 @@
+''' <summary>
+''' How an image sequence advances.
+''' </summary>
+Public Enum GraphicsBitmapPositionMode
+    Stretched
+    Looped
+End Enum

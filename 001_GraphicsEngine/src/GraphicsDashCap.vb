@@ -1,0 +1,6 @@
+''' <summary>
+''' Cap of each dash.
+''' </summary>
+Public Enum GraphicsDashCap
+    Square
+End Enum

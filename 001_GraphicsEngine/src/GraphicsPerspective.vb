@@ -1,0 +1,6 @@
+''' <summary>
+''' Perspective of a model.
+''' </summary>
+Public Enum GraphicsPerspective
+    Offset
+End Enum

@@ -1,0 +1,6 @@
+''' <summary>
+''' Pixel format of a surface.
+''' </summary>
+Public Enum GraphicsPixelFormat
+    BGRA
+End Enum

@@ -1,0 +1,7 @@
+''' <summary>
+''' Render quality of a surface.
+''' </summary>
+Public Enum GraphicsQuality
+    High
+    Low
+End Enum

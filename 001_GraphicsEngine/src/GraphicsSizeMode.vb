@@ -1,0 +1,6 @@
+''' <summary>
+''' How a bitmap brush is sized.
+''' </summary>
+Public Enum GraphicsSizeMode
+    Stretch
+End Enum

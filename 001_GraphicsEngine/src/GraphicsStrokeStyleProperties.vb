@@ -1,0 +1,7 @@
+''' <summary>
+''' What GraphicsDevice.CreateStrokeStyle creates.
+''' </summary>
+Public Structure GraphicsStrokeStyleProperties
+    Public DashStyle As GraphicsDashStyle
+    Public DashCap As GraphicsDashCap
+End Structure

@@ -1,0 +1,7 @@
+''' <summary>
+''' Where a text decoration line is drawn.
+''' </summary>
+Public Enum GraphicsTextDecorationLocation
+    Underline
+    StrikeThrough
+End Enum

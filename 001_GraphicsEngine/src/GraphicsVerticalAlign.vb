@@ -1,0 +1,8 @@
+''' <summary>
+''' Vertical alignment of text.
+''' </summary>
+Public Enum GraphicsVerticalAlign
+    Top
+    Center
+    Bottom
+End Enum

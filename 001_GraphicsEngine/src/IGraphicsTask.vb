@@ -1,0 +1,6 @@
+''' <summary>
+''' Work queued to run on the render thread.
+''' </summary>
+Public Interface IGraphicsTask
+    Sub Process()
+End Interface
