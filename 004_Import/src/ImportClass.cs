@@ -29,13 +29,13 @@ namespace Import
 
                 //存在確認
 
-                if (!Path.Exists(filename))
+                if (!File.Exists(filename))
                 {
                     // A bare exception carries only the default message, so the box shown for a
                     // missing input says nothing specific.
                     throw new Exception();
                 }
-                if (!Path.Exists(outPath))
+                if (!Directory.Exists(outPath))
                 {
                     throw new Exception();
                 }
@@ -52,7 +52,7 @@ namespace Import
 
                 //パックシリーズなら特殊
 
-                if (file.HeadInfo.type == PKGSourceType.TITLE_PKGCONPS4)
+                if (file.HeadInfo.type == PKGSourceType.VirtualSet)
                 {
                     // Pack titles go into a subfolder named after the input file, e.g. "C:\out"
                     // and "a.pkg" become "C:\out\a\".
@@ -63,8 +63,8 @@ namespace Import
 
                 switch (file.HeadInfo.type)
                 {
-                    case PKGSourceType.TITLE_PKG:
-                    case PKGSourceType.TITLE_PKGPS4:
+                    case PKGSourceType.XAML:
+                    case PKGSourceType.GT:
                     // Every type, known or not, is extracted the same way; only the output folder
                     // differs.
                     default:

@@ -558,6 +558,7 @@ namespace mypkg
         }
     }
 
+#if MYPKG_SECOND_COPIES // never defined: these classes are built from PPTSource.cs, VideoSource.cs and VirtualSetSource.cs
     internal class PPTSource : IMaterialSource
     {
         private MYPKGFile myTitleFile;
@@ -741,6 +742,7 @@ namespace mypkg
             }
         }
     }
+#endif
 
     public class XAMLFiles : IDisposable
     {

@@ -56,15 +56,17 @@ namespace mypkg
             MemoryStream msMain = new MemoryStream();
             files.MainFile.Stream.CopyTo(msMain);
             msMain.Position = 0;
-            // The dictionary is filled from files after Dispose, so it holds whatever streams
-            // AllXAMLFile still exposes at that point.
-            files.Dispose();
+            // Each file is copied out before Dispose closes its stream.
             Dictionary<string, Stream> dict = new Dictionary<string, Stream>();
 
             foreach (var file in files.AllXAMLFile)
             {
-                dict.Add(file.Uri, file.Stream);
+                MemoryStream ms = new MemoryStream();
+                file.Stream.CopyTo(ms);
+                ms.Position = 0;
+                dict.Add(file.Uri, ms);
             }
+            files.Dispose();
             return dict;
         }
 
