@@ -7,11 +7,11 @@ Public Structure GraphicsVector
     Public Y As Single
     Public Z As Single
 
-    Public Shared Zero As New GraphicsVector(0, 0, 0)
+    Public Shared ReadOnly Zero As New GraphicsVector(0, 0, 0)
     ''' <summary>
     ''' One on X and Y, zero on Z: the smallest size of a flat object.
     ''' </summary>
-    Public Shared One2D As New GraphicsVector(1, 1, 0)
+    Public Shared ReadOnly One2D As New GraphicsVector(1, 1, 0)
 
     Public Sub New(ByVal xx As Single, ByVal yy As Single, ByVal zz As Single)
         X = xx

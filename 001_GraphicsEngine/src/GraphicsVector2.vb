@@ -6,7 +6,7 @@ Public Structure GraphicsVector2
     Public X As Single
     Public Y As Single
 
-    Public Shared Zero As New GraphicsVector2(0, 0)
+    Public Shared ReadOnly Zero As New GraphicsVector2(0, 0)
 
     Public Sub New(ByVal xx As Single, ByVal yy As Single)
         X = xx

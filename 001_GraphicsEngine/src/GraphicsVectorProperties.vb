@@ -17,12 +17,13 @@ Public Class GraphicsVectorProperties
     End Sub
 
     ''' <summary>
-    ''' Reads the vector's current value each time and replaces only the changed component, so
-    ''' animations of X, Y and Z through separate wrappers do not undo each other. The change
-    ''' source is passed on.
+    ''' Reads the vector again on each change and replaces only the changed component, so
+    ''' animations of X, Y and Z through separate wrappers do not undo each other. An animated
+    ''' change goes into the live value with its source; a change without a source (an edit, or an
+    ''' animation letting go) goes into the static value.
     ''' </summary>
     Public Overrides Sub OnPropertyChanged(ByVal e As GraphicsPropertyEventArgs)
-        Dim v As GraphicsVector = m_Property.Value
+        Dim v As GraphicsVector = If(e.Source Is Nothing, m_Property.StaticValue, m_Property.Value)
         Dim c As Single = e.Property.Value
         Select Case e.Property.Name
             Case "X" : v.X = c
