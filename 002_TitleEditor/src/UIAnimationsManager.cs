@@ -17,7 +17,7 @@ namespace TitleEditor
         /// The panel starts on the StartIntro event at slot 0; FillAnimations in the constructor
         /// builds the gallery from this event's type, before any composition is set.
         /// </summary>
-        GraphicsEventItem m_CurrentEvent = new GraphicsEventItem(GraphicsEventType.StartIntro, "");
+        GraphicsEventItem m_CurrentEvent = new GraphicsEventItem(GraphicsEventType.TransitionIn, "");
 
         int m_CurrentIndex = 0;
         GraphicsType m_CurrentTransition = null;
@@ -665,7 +665,7 @@ namespace TitleEditor
                 index = 0;
                 foreach (GraphicsAnimationBuilder b in builders)
                 {
-                    u.Add((GraphicsComposition)o.OwnerComposition.GetRootComposition(), o.Name, evt, index, GraphicsEditorChangeStoryboardType.AddRemove);
+                    u.Add((GraphicsComposition)o.OwnerComposition.GetRootComposition(), o.Name, evt, index, GraphicsEditorChangeStoryboardType.Add);
                     // Each builder is cloned so the two events never share a builder; editing one
                     // event then leaves the other unchanged.
                     GraphicsAnimationBuilder bclone = (GraphicsAnimationBuilder)b.Clone();
@@ -829,7 +829,7 @@ namespace TitleEditor
         private void UpdateContinuous()
         {
            
-            m_Composition.BeginStoryboard(GraphicsEventType.ContinuousAnimation, "");
+            m_Composition.BeginStoryboard(GraphicsEventType.Continuous, "");
         }
 
         private void m_PlayInOut_Click(object sender, EventArgs e)
@@ -846,21 +846,21 @@ namespace TitleEditor
             m_Composition.GetClock().Play();
             switch (m_CurrentEvent.EventType)
             {
-                case GraphicsEventType.StartIntro:
-                case GraphicsEventType.StartOutro:
+                case GraphicsEventType.TransitionIn:
+                case GraphicsEventType.TransitionOut:
                     {
                         m_Composition.EndStoryboard(true);
-                        m_Composition.BeginStoryboard(GraphicsEventType.StartIntro, "");
-                        m_Composition.BeginStoryboard(GraphicsEventType.StartOutro, "");
+                        m_Composition.BeginStoryboard(GraphicsEventType.TransitionIn, "");
+                        m_Composition.BeginStoryboard(GraphicsEventType.TransitionOut, "");
                         break;
                     }
 
-                case GraphicsEventType.ShowLowerThird:
-                case GraphicsEventType.HideLowerThird:
+                case GraphicsEventType.DataChangeIn:
+                case GraphicsEventType.DataChangeOut:
                     {
                         m_Composition.EndStoryboard(true);
-                        m_Composition.BeginStoryboard(GraphicsEventType.ShowLowerThird, m_CurrentEvent.DataName);
-                        m_Composition.BeginStoryboard(GraphicsEventType.HideLowerThird, m_CurrentEvent.DataName);
+                        m_Composition.BeginStoryboard(GraphicsEventType.DataChangeIn, m_CurrentEvent.DataName);
+                        m_Composition.BeginStoryboard(GraphicsEventType.DataChangeOut, m_CurrentEvent.DataName);
                         break;
                     }
             }
@@ -880,34 +880,34 @@ namespace TitleEditor
             GraphicsEventType evt = m_CurrentEvent.EventType;
             if (m_Previous ==sender)
             {
-                if (evt > GraphicsEventType.StartIntro && evt <= GraphicsEventType.Step10)
+                if (evt > GraphicsEventType.TransitionIn && evt <= GraphicsEventType.Page10)
                 {
                     evt = evt - 1;
                 }
-                else if (evt == GraphicsEventType.StartOutro)
+                else if (evt == GraphicsEventType.TransitionOut)
                 {
                     // Going back from StartOutro jumps to the last step.
-                    evt = GraphicsEventType.Step10;
+                    evt = GraphicsEventType.Page10;
                 }
 
-                while (evt != GraphicsEventType.StartIntro && !m_Composition.GetStoryboard(evt, "").HasAnimations())
+                while (evt != GraphicsEventType.TransitionIn && !m_Composition.GetStoryboard(evt, "").HasAnimations())
                 {
                     evt = evt - 1;
                 }
             }
             else
             {
-                if (evt >= GraphicsEventType.StartIntro && evt < GraphicsEventType.Step10)
+                if (evt >= GraphicsEventType.TransitionIn && evt < GraphicsEventType.Page10)
                 {
                     evt = evt + 1;
                 }
-                else if (evt == GraphicsEventType.Step10)
+                else if (evt == GraphicsEventType.Page10)
                 {
                     // Going forward from the last step jumps to StartOutro.
-                    evt = GraphicsEventType.StartOutro;
+                    evt = GraphicsEventType.TransitionOut;
                 }
 
-                while (evt != GraphicsEventType.StartOutro && !m_Composition.GetStoryboard(evt, "").HasAnimations())
+                while (evt != GraphicsEventType.TransitionOut && !m_Composition.GetStoryboard(evt, "").HasAnimations())
                 {
                     evt = evt + 1;
                 }
@@ -928,7 +928,7 @@ namespace TitleEditor
 
                 // If the timeline has already started, the newly selected event's storyboard
                 // starts playing.
-                if (m_Composition.TimelineState != GraphicsTimelineState.NotStarted)
+                if (m_Composition.TimelineState != GraphicsTimelineState.None)
                 {
                     m_Composition.BeginStoryboard(m_CurrentEvent.EventType, "");
                 }
@@ -991,7 +991,7 @@ namespace TitleEditor
                 UpdateOptionsVisibility();
                 // Stepping with Previous and Next applies only to the StartIntro to StartOutro
                 // range.
-                if (m_CurrentEvent.EventType >= GraphicsEventType.StartIntro && m_CurrentEvent.EventType <= GraphicsEventType.StartOutro)
+                if (m_CurrentEvent.EventType >= GraphicsEventType.TransitionIn && m_CurrentEvent.EventType <= GraphicsEventType.TransitionOut)
                 {
                     m_Previous.Visible = true;
                     m_Next.Visible = true;
@@ -1005,10 +1005,10 @@ namespace TitleEditor
                 // The in-and-out preview applies only to intro/outro and lower-third events.
                 switch (m_CurrentEvent.EventType)
                 {
-                    case GraphicsEventType.StartIntro:
-                    case GraphicsEventType.StartOutro:
-                    case GraphicsEventType.ShowLowerThird:
-                    case GraphicsEventType.HideLowerThird:
+                    case GraphicsEventType.TransitionIn:
+                    case GraphicsEventType.TransitionOut:
+                    case GraphicsEventType.DataChangeIn:
+                    case GraphicsEventType.DataChangeOut:
                         {
                             m_PlayInOut.Visible = true;
                             m_PlayInOutTB.Visible = true;
@@ -1077,7 +1077,7 @@ namespace TitleEditor
                 RevealTransition rev = GetRevealTransition();
                 if (rev != null)
                 {
-                    if (rev.Direction == GraphicsDirection.ToCenter)
+                    if (rev.Direction == GraphicsDirection.Center)
                     {
                         m_ExtraGroup.Visible = true;
                         UIHelper.FillComboFromEnum(m_Axis, rev.CenterAxis, (int)rev.CenterAxis);
@@ -1257,7 +1257,7 @@ namespace TitleEditor
             GraphicsObject[] objs = GetAllObjects();
             if (objs != null)
             {
-                BeginAnimationUndo("AnimationOptions", objs, GraphicsEditorChangeStoryboardType.Changed);
+                BeginAnimationUndo("AnimationOptions", objs, GraphicsEditorChangeStoryboardType.Update);
                 bool bChanged = false;
                 foreach (GraphicsObject o in objs)
                 {
@@ -1296,7 +1296,7 @@ namespace TitleEditor
 
         private void OnSettingsChanged()
         {
-            if (m_CurrentEvent.EventType == GraphicsEventType.ContinuousAnimation)
+            if (m_CurrentEvent.EventType == GraphicsEventType.Continuous)
             {
                 UpdateContinuous();
             }
@@ -1310,7 +1310,7 @@ namespace TitleEditor
             GraphicsObject[] objs = GetAllObjects();
             if (objs != null)
             {
-                AddAnimationUndo("AnimationDirection", objs, GraphicsEditorChangeStoryboardType.Changed);
+                AddAnimationUndo("AnimationDirection", objs, GraphicsEditorChangeStoryboardType.Update);
                 foreach (GraphicsObject o in objs)
                 {
                     GraphicsAnimationBuilder b = GetAnimationBuilder(o, m_CurrentEvent, m_CurrentIndex);
@@ -1372,7 +1372,7 @@ namespace TitleEditor
             m_EventType.Items.Clear();
             foreach (GraphicsEventItem i in m_Composition.GetEventItems())
             {
-                if (i.EventType != GraphicsEventType.NoEvent)
+                if (i.EventType != GraphicsEventType.None)
                 {
                     m_EventType.Items.Add(Lang.GetText(i.ToString(), "")).Tag = i;
                     if (i.ToString() == selected.ToString())
@@ -1401,7 +1401,7 @@ namespace TitleEditor
         {
             if (m_Composition != null)
             {
-                if (m_Composition.TimelineState != GraphicsTimelineState.Completed)
+                if (m_Composition.TimelineState != GraphicsTimelineState.Stopped)
                 {
                     m_PlayStop.Text =Lang.GetText("Stop", "");
                     m_PlayStop.LargeImage = My.Resources.Resources.Stop32;
@@ -1502,7 +1502,7 @@ namespace TitleEditor
                         GraphicsType t = (GraphicsType)i.Tag;
                         if (i != null)
                         {
-                            AddAnimationUndo("SelectAnimation", objs, GraphicsEditorChangeStoryboardType.AddRemove);
+                            AddAnimationUndo("SelectAnimation", objs, GraphicsEditorChangeStoryboardType.Add);
 
                             foreach (GraphicsObject o in objs)
                             {
@@ -1630,7 +1630,7 @@ namespace TitleEditor
             m_CopyTo.Items.Clear();
             foreach (GraphicsEventItem i in m_Composition.GetEventItems())
             {
-                if (i.EventType != GraphicsEventType.NoEvent)
+                if (i.EventType != GraphicsEventType.None)
                 {
                     string text = Lang.GetText(i.ToString(), "");
                     // When no translation exists, the raw event name is used.

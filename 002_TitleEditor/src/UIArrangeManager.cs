@@ -806,12 +806,12 @@ namespace TitleEditor
 			this.m_Bottom = bottom;
 			// These tags are what m_Left_Click and m_AlignCMenu_DropDownItemClicked convert back
 			// to GraphicsAlign. An untagged button would fail that conversion.
-			this.m_Left.Tag = GraphicsAlign.AlignLefts;
-			this.m_Center.Tag = GraphicsAlign.AlignCenters;
-			this.m_Right.Tag = GraphicsAlign.AlignRights;
-			this.m_Top.Tag = GraphicsAlign.AlignTops;
-			this.m_Middle.Tag = GraphicsAlign.AlignMiddles;
-			this.m_Bottom.Tag = GraphicsAlign.AlignBottoms;
+			this.m_Left.Tag = GraphicsAlign.Left;
+			this.m_Center.Tag = GraphicsAlign.Center;
+			this.m_Right.Tag = GraphicsAlign.Right;
+			this.m_Top.Tag = GraphicsAlign.Top;
+			this.m_Middle.Tag = GraphicsAlign.Middle;
+			this.m_Bottom.Tag = GraphicsAlign.Bottom;
 			this.m_DockTop = dockTop;
 			this.m_DockFill = dockFill;
 			this.m_DockLeft = dockLeft;
@@ -882,7 +882,7 @@ namespace TitleEditor
 			graphicsEditorUndo.Begin("BringForward");
 			foreach (GraphicsObject graphicsObject1 in this.m_Objects)
 			{
-				graphicsEditorUndo.Add(graphicsObject1, GraphicsEditorChangeType.ChangeZIndex);
+				graphicsEditorUndo.Add(graphicsObject1, GraphicsEditorChangeType.MoveObject);
 				graphicsObject1.MoveForward();
 			}
 			graphicsEditorUndo.Commit(false);
@@ -895,7 +895,7 @@ namespace TitleEditor
 			graphicsEditorUndo.Begin("SendBackward");
 			foreach (GraphicsObject graphicsObject1 in this.m_Objects)
 			{
-				graphicsEditorUndo.Add(graphicsObject1, GraphicsEditorChangeType.ChangeZIndex);
+				graphicsEditorUndo.Add(graphicsObject1, GraphicsEditorChangeType.MoveObject);
 				graphicsObject1.MoveBack();
 			}
 			graphicsEditorUndo.Commit(false);
@@ -907,7 +907,7 @@ namespace TitleEditor
 			graphicsEditorUndo.Begin("SendToBack");
 			foreach (GraphicsObject graphicsObject1 in this.m_Objects)
 			{
-				graphicsEditorUndo.Add(graphicsObject1, GraphicsEditorChangeType.ChangeZIndex);
+				graphicsEditorUndo.Add(graphicsObject1, GraphicsEditorChangeType.MoveObject);
 				graphicsObject1.MoveToBack();
 			}
 			graphicsEditorUndo.Commit(false);
@@ -919,7 +919,7 @@ namespace TitleEditor
 			graphicsEditorUndo.Begin("BringToFront");
 			foreach (GraphicsObject graphicsObject1 in this.m_Objects)
 			{
-				graphicsEditorUndo.Add(graphicsObject1, GraphicsEditorChangeType.ChangeZIndex);
+				graphicsEditorUndo.Add(graphicsObject1, GraphicsEditorChangeType.MoveObject);
 				graphicsObject1.MoveToFront();
 			}
 			graphicsEditorUndo.Commit(false);
@@ -1015,7 +1015,7 @@ namespace TitleEditor
 							GraphicsEditorUndo editorUndo = this.GetEditorUndo();
 							editorUndo.Begin("CreateGroup");
 							LayerObject layerObject = rootComposition.AddLayer();
-							editorUndo.Add(layerObject, GraphicsEditorChangeType.Add);
+							editorUndo.Add(layerObject, GraphicsEditorChangeType.AddObject);
 							int num = 0;
 							int num2 = checked(allObjects.Length - 1);
 							// Removals are recorded from last to first, so undo can reinsert the
@@ -1024,7 +1024,7 @@ namespace TitleEditor
 							{
 								GraphicsObject graphicsObject = allObjects[i];
 								GraphicsCompositionRenderBase graphicsCompositionRenderBase = (GraphicsCompositionRenderBase)graphicsObject.OwnerComposition;
-								editorUndo.Add(graphicsObject, GraphicsEditorChangeType.Remove);
+								editorUndo.Add(graphicsObject, GraphicsEditorChangeType.RemoveObject);
 							}
 							GraphicsObject[] array = allObjects;
 							for (int i = 0; i < array.Length; i = checked(i + 1))
@@ -1036,7 +1036,7 @@ namespace TitleEditor
 								// object returned by MoveTo, not the original, is the one recorded
 								// as added.
 								GraphicsObject graphicsObject2 = graphicsCompositionRenderBase2.MoveTo(graphicsObject, (GraphicsCompositionRenderBase)layerObject.Composition, num);
-								editorUndo.Add(graphicsObject2, GraphicsEditorChangeType.Add);
+								editorUndo.Add(graphicsObject2, GraphicsEditorChangeType.AddObject);
 								num = checked(num + 1);
 							}
 							// CropLayer fits the layer to its contents. Adding the owner's

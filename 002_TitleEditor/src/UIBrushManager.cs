@@ -325,7 +325,7 @@ namespace TitleEditor
             {
                 // The Home tab is activated first so the brush menu is on screen before its
                 // default action opens it.
-                m_HomeAccess = GraphicsUI.UIHelper.FindAccessibleObject(m_Menu.Ribbon.AccessibilityObject, "rHome");
+                m_HomeAccess = UIHelper.FindAccessibleObject(m_Menu.Ribbon.AccessibilityObject, "rHome");
             }
 
             if (m_HomeAccess is not null)
@@ -335,7 +335,7 @@ namespace TitleEditor
 
             if (m_BrushAccess is null)
             {
-                m_BrushAccess = GraphicsUI.UIHelper.FindAccessibleObject(m_Menu.Ribbon.AccessibilityObject, m_Menu.Name);
+                m_BrushAccess = UIHelper.FindAccessibleObject(m_Menu.Ribbon.AccessibilityObject, m_Menu.Name);
             }
 
             if (m_BrushAccess is not null)
@@ -567,7 +567,7 @@ namespace TitleEditor
                             break;
                         }
 
-                    case GraphicsEngine.GraphicsBrushType.BitmapBrush:
+                    case GraphicsEngine.GraphicsBrushType.Bitmap:
                         {
                             {
                                 m_Menu.Text = Lang.GetText("Picture");
@@ -828,7 +828,7 @@ namespace TitleEditor
             }
             // The type change comes last. It opens its own undo scope and refreshes the UI if the
             // brush was not already a picture.
-            SetType(GraphicsEngine.GraphicsBrushType.BitmapBrush);
+            SetType(GraphicsEngine.GraphicsBrushType.Bitmap);
         }
 
         private void m_StrokeThickness_TextChanged(object sender, EventArgs e)

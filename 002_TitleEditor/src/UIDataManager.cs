@@ -98,7 +98,7 @@ namespace TitleEditor
                 else
                     m_Hidden.Checked = false;
 
-                if ((g.DataFlags & GraphicsDataFlags.NoEvents) != 0)
+                if ((g.DataFlags & GraphicsDataFlags.Transit) != 0)
                     m_NoEvents.Checked = true;
                 else
                     m_NoEvents.Checked = false;
@@ -130,7 +130,7 @@ namespace TitleEditor
                     if (m_Hidden.Checked)
                         f |= GraphicsDataFlags.Hidden;
                     if (m_NoEvents.Checked)
-                        f |= GraphicsDataFlags.NoEvents;
+                        f |= GraphicsDataFlags.Transit;
                     if (m_Visible.Checked)
                         f |= GraphicsDataFlags.Visible;
 

@@ -554,7 +554,7 @@ namespace TitleEditor
             GraphicsEffectProperties eP = GraphicsEffectProperties.Defaults();
             eP.Depth = depth;
             eP.Type = GraphicsEffectType.Reflection;
-            eP.Mode = GraphicsEffectMode.Glow;
+            eP.Mode = GraphicsEffectMode.Finish;
             AddEffectOption(m_ReflectionGallery, szName, eP);
         }
 
@@ -605,7 +605,7 @@ namespace TitleEditor
                 using (RectangleObject rectangleObject3 = new RectangleObject(m_Preview.Composition))
                 {
                     // The reflection preview uses a red-to-yellow gradient.
-                    rectangleObject3.Fill.Type = GraphicsBrushType.Gradient;
+                    rectangleObject3.Fill.Type = GraphicsBrushType.LinearGradient;
                     rectangleObject3.Fill.GradientAngle = 45f;
                     rectangleObject3.Fill.Stops.Clear();
                     GraphicsGradientStop graphicsGradientStop = new GraphicsGradientStop();
@@ -722,7 +722,7 @@ namespace TitleEditor
             if (firstObject != null && !(firstObject is LayerObject))
             {
                 m_Tab.Enabled = true;
-                GraphicsEffect effect = GetEffect(firstObject, GraphicsEffectType.Rotate, GraphicsEffectMode.Default);
+                GraphicsEffect effect = GetEffect(firstObject, GraphicsEffectType.Rotate, GraphicsEffectMode.Replace);
                 if (effect != null)
                 {
                     // Angles are rounded to whole degrees because the sliders hold integers.
@@ -739,7 +739,7 @@ namespace TitleEditor
                 m_Opacity.Maximum = 100;
                 // Opacity is stored as 0..1 and shown as 0..100. Example: 0.734 shows as 73.
                 m_Opacity.Value = (int)Math.Round(firstObject.Opacity * 100f);
-                effect = GetEffect(firstObject, GraphicsEffectType.Reflection, GraphicsEffectMode.Glow);
+                effect = GetEffect(firstObject, GraphicsEffectType.Reflection, GraphicsEffectMode.Finish);
                 GraphicsEffectProperties graphicsEffectProperties = GraphicsEffectProperties.Defaults();
                 if (effect != null)
                 {
@@ -808,7 +808,7 @@ namespace TitleEditor
                     m_ShadowGallery.Text = Lang.GetText("None");
                 }
 
-                effect = GetEffect(firstObject, GraphicsEffectType.FlipVertical, GraphicsEffectMode.Default);
+                effect = GetEffect(firstObject, GraphicsEffectType.FlipVertical, GraphicsEffectMode.Replace);
                 if (effect != null)
                 {
                     m_FlipVertical.Checked = true;
@@ -818,7 +818,7 @@ namespace TitleEditor
                     m_FlipVertical.Checked = false;
                 }
 
-                effect = GetEffect(firstObject, GraphicsEffectType.FlipHorizontal, GraphicsEffectMode.Default);
+                effect = GetEffect(firstObject, GraphicsEffectType.FlipHorizontal, GraphicsEffectMode.Replace);
                 if (effect != null)
                 {
                     m_FlipHorizontal.Checked = true;
@@ -898,7 +898,7 @@ namespace TitleEditor
             {
                 GraphicsEffectProperties eP = GraphicsEffectProperties.Defaults();
                 eP.Type = GraphicsEffectType.Rotate;
-                eP.Mode = GraphicsEffectMode.Default;
+                eP.Mode = GraphicsEffectMode.Replace;
                 GraphicsEffect effect = GetEffect(firstObject, eP);
                 if (effect != null && effect.Angle != new GraphicsVector2(0f, 0f))
                 {
@@ -927,7 +927,7 @@ namespace TitleEditor
                     {
                         GraphicsEffectProperties graphicsEffectProperties = GraphicsEffectProperties.Defaults();
                         graphicsEffectProperties.Type = GraphicsEffectType.Rotate;
-                        graphicsEffectProperties.Mode = GraphicsEffectMode.Default;
+                        graphicsEffectProperties.Mode = GraphicsEffectMode.Replace;
                         graphicsEffectProperties.Angle = new GraphicsVector2(m_SkewX.Value, m_SkewY.Value);
                         GraphicsEffect effect = GetEffect(firstObject, graphicsEffectProperties);
                         // The test uses the slider integers, so exactly zero is reachable and the
@@ -1112,12 +1112,12 @@ namespace TitleEditor
                     {
                         lock (firstObject.Effects.SyncRoot)
                         {
-                            RemoveEffects(firstObject, graphicsEffectType, GraphicsEffectMode.Default);
+                            RemoveEffects(firstObject, graphicsEffectType, GraphicsEffectMode.Replace);
                             if (ribbonCheckBox.Checked)
                             {
                                 GraphicsEffect graphicsEffect = new GraphicsEffect(firstObject.OwnerComposition);
                                 graphicsEffect.Type = graphicsEffectType;
-                                graphicsEffect.Mode = GraphicsEffectMode.Default;
+                                graphicsEffect.Mode = GraphicsEffectMode.Replace;
                                 firstObject.Effects.Insert(0, graphicsEffect);
                             }
                         }

@@ -818,7 +818,7 @@ namespace TitleEditor
             // The Tag on each gallery item holds the geometry type. UpdateUI matches on it, and
             // the selection handler converts it back through Convert.ToInt32.
             geo.Items.Clear();
-            geo.Items.Add(Lang.GetText("Plane", "")).Tag = GraphicsGeometryType.Quad;
+            geo.Items.Add(Lang.GetText("Plane", "")).Tag = GraphicsGeometryType.Plane;
             geo.Items.Add(Lang.GetText("Cube", "")).Tag = GraphicsGeometryType.Cube;
             m_Geometry = geo;
             m_TickerGroup = gtick;

@@ -56,9 +56,9 @@ namespace TitleEditor
 
             // Normal and Bold are listed first, then the other weights in enum order; if iValue is
             // not defined nothing is selected.
-            string sText = GraphicsFontWeight.Normal.ToString();
+            string sText = GraphicsFontWeight.Regular.ToString();
             cCombo.Items.Add(sText);
-            if (iValue == GraphicsFontWeight.Normal) cCombo.SelectedIndex = 0;
+            if (iValue == GraphicsFontWeight.Regular) cCombo.SelectedIndex = 0;
 
             sText = GraphicsFontWeight.Bold.ToString();
             cCombo.Items.Add(sText);
@@ -66,7 +66,7 @@ namespace TitleEditor
 
             foreach (GraphicsFontWeight weight in Enum.GetValues(iValue.GetType()))
             {
-                if (weight != GraphicsFontWeight.Normal && weight != GraphicsFontWeight.Bold)
+                if (weight != GraphicsFontWeight.Regular && weight != GraphicsFontWeight.Bold)
                 {
                     sText = weight.ToString();
                     cCombo.Items.Add(sText);

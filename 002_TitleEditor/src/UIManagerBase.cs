@@ -260,7 +260,7 @@ namespace TitleEditor
                 // picker is added to the recent colours.
                 if (ReferenceEquals(m_ColorPicker, sender))
                 {
-                    UIColorHelper.RecentColorsToString(D2DEngine.GDIHelper.ToColor(c), GraphicsUI.UIColorHelper.RecentColorsFromString(My.MySettingsProperty.Settings.RecentColors), My.MySettingsProperty.Settings.RecentColors);
+                    My.MySettingsProperty.Settings.RecentColors = UIColorHelper.RecentColorsToString(D2DEngine.GDIHelper.ToColor(c), GraphicsUI.UIColorHelper.RecentColorsFromString(My.MySettingsProperty.Settings.RecentColors));
                 }
                 // A colour pick records its own undo step (undo true); a transparency drag does
                 // not, because BeginChange already recorded "Color Alpha" when the drag started.
@@ -301,7 +301,7 @@ namespace TitleEditor
                 // colour; cancelling leaves the settings untouched.
                 if (f.HasApplied)
                 {
-                    UIColorHelper.RecentColorsToString(f.SelectedColor, f.RecentColors, My.MySettingsProperty.Settings.RecentColors);
+                    My.MySettingsProperty.Settings.RecentColors = UIColorHelper.RecentColorsToString(f.SelectedColor, f.RecentColors);
                     My.MySettingsProperty.Settings.Save();
                 }
             }
@@ -521,7 +521,7 @@ namespace TitleEditor
             if ((object)ge != null && o != null)
             {
                 ge.Begin(szDescription);
-                ge.Add(o, GraphicsEditorChangeType.AllProperty);
+                ge.Add(o, GraphicsEditorChangeType.UpdateObject);
                 ge.Commit(false);
             }
         }

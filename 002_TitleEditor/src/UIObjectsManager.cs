@@ -771,24 +771,24 @@ namespace TitleEditor
 				switch (e.KeyData)
 				{
 				default:
-					c = GraphicsCommandKey.CKEY_NONE;
+					c = GraphicsCommandKey.None;
 					if (e.KeyData != Keys.Delete)
 					{
 						break;
 					}
-					c = GraphicsCommandKey.CKEY_DELETE;
+					c = GraphicsCommandKey.Delete;
 					break;
 				case Keys.Left:
-					c = GraphicsCommandKey.CKEY_ARROWLEFT;
+					c = GraphicsCommandKey.Left;
 					break;
 				case Keys.Up:
-					c = GraphicsCommandKey.CKEY_ARROWUP;
+					c = GraphicsCommandKey.Up;
 					break;
 				case Keys.Right:
-					c = GraphicsCommandKey.CKEY_ARROWRIGHT;
+					c = GraphicsCommandKey.Right;
 					break;
 				case Keys.Down:
-					c = GraphicsCommandKey.CKEY_ARROWDOWN;
+					c = GraphicsCommandKey.Down;
 					break;
 				}
 				// After the command runs, the list selection is rebuilt from the editors, because
@@ -1181,7 +1181,7 @@ namespace TitleEditor
 					if (editorUndo != null)
 					{
 						editorUndo.Begin("Delete Layer");
-						editorUndo.Add(firstSelectedLayer, GraphicsEditorChangeType.ECHANGE_DELETE);
+						editorUndo.Add(firstSelectedLayer, GraphicsEditorChangeType.RemoveObject);
 						editorUndo.Commit(false);
 					}
 					m_Composition.Remove(firstSelectedLayer, false, true);
@@ -1578,13 +1578,13 @@ namespace TitleEditor
 					GraphicsObject[] array = srcObjects;
 					foreach (GraphicsObject graphicsObject in array)
 					{
-						editorUndo.Add(graphicsObject, GraphicsEditorChangeType.ECHANGE_DELETE);
+						editorUndo.Add(graphicsObject, GraphicsEditorChangeType.RemoveObject);
 						// The object is unselected in its old editor before the move, and the
 						// object returned by MoveTo is selected afterwards. The undo insert entry
 						// refers to that returned object, not the original.
 						graphicsCompositionRenderBase.Editor.UnselectObject(graphicsObject);
 						GraphicsObject graphicsObject2 = graphicsCompositionRenderBase.MoveTo(graphicsObject, graphicsCompositionRenderBase2, num);
-						editorUndo.Add(graphicsObject2, GraphicsEditorChangeType.ECHANGE_INSERT);
+						editorUndo.Add(graphicsObject2, GraphicsEditorChangeType.AddObject);
 						graphicsCompositionRenderBase2.Editor.SelectObject(graphicsObject2);
 						// Consecutive indices keep the dragged objects in their original relative
 						// order at the drop point.
@@ -1601,7 +1601,7 @@ namespace TitleEditor
 					GraphicsObject[] array2 = srcObjects;
 					foreach (GraphicsObject graphicsObject3 in array2)
 					{
-						editorUndo.Add(graphicsObject3, GraphicsEditorChangeType.ECHANGE_INDEX);
+						editorUndo.Add(graphicsObject3, GraphicsEditorChangeType.MoveObject);
 						graphicsObject3.ZIndex = num;
 						num = checked(num + 1);
 					}
@@ -1628,7 +1628,7 @@ namespace TitleEditor
 				graphicsComposition.UpdateReferences(name, e.NewName);
 				GraphicsEditorUndo editorUndo = GetEditorUndo();
 				editorUndo.Begin("NameChange");
-				editorUndo.Add(e.TheObject, GraphicsEditorChangeType.ECHANGE_NAME);
+				editorUndo.Add(e.TheObject, GraphicsEditorChangeType.RenameObject);
 				editorUndo.Commit(false);
 			}
 			catch (Exception ex)

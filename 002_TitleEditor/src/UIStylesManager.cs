@@ -162,7 +162,7 @@ namespace TitleEditor
                             {
                                 // Each object is recorded before FromXML changes it, so the whole
                                 // apply undoes as one step.
-                                editorUndo.Add(obj, GraphicsEditorChangeType.ApplySettings);
+                                editorUndo.Add(obj, GraphicsEditorChangeType.ChangeObject);
 
                                 // Location, dimensions, transform and name are passed to FromXML
                                 // along with the style, so the object stays in place and keeps its

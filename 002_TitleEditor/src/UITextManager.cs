@@ -558,7 +558,7 @@ public class UITextManager : UIManagerBase
                         SetVAlignToggle(m_Top);
                         break;
                     }
-                case GraphicsVerticalAlign.Middle:
+                case GraphicsVerticalAlign.Center:
                     {
                         SetVAlignToggle(m_Middle);
                         break;
@@ -579,7 +579,7 @@ public class UITextManager : UIManagerBase
                 m_WordWrapping.Pressed = false;
             }
 
-            if (txt.ReadingDirection == GraphicsReadingDirection.RTL)
+            if (txt.ReadingDirection == GraphicsReadingDirection.RightToLeft)
             {
                 m_RTL.Pressed = true;
             }
@@ -617,7 +617,7 @@ public class UITextManager : UIManagerBase
                             m_Strikethrough.Pressed = true;
                             break;
                         }
-                    case GraphicsTextDecorationLocation.Under:
+                    case GraphicsTextDecorationLocation.Underline:
                         {
                             m_Underline.Pressed = true;
                             break;
@@ -872,7 +872,7 @@ public class UITextManager : UIManagerBase
                 // treated as strikethrough.
                 if (RuntimeHelpers.GetObjectValue(sender) == RuntimeHelpers.GetObjectValue(m_Underline))
                 {
-                    loc = GraphicsTextDecorationLocation.Under;
+                    loc = GraphicsTextDecorationLocation.Underline;
                 }
 
                 var cmd = (C1.Win.C1Ribbon.RibbonToggleButton)sender;
@@ -926,7 +926,7 @@ public class UITextManager : UIManagerBase
     {
         if (!Updating)
         {
-            SetVAlign(GraphicsVerticalAlign.Middle, (C1.Win.C1Ribbon.RibbonToggleButton)sender);
+            SetVAlign(GraphicsVerticalAlign.Center, (C1.Win.C1Ribbon.RibbonToggleButton)sender);
         }
     }
 
@@ -943,7 +943,7 @@ public class UITextManager : UIManagerBase
                     var txt = GetTextObject();
                     if (txt is object)
                     {
-                        txt.ReadingDirection = GraphicsReadingDirection.RTL;
+                        txt.ReadingDirection = GraphicsReadingDirection.RightToLeft;
                     }
                 }
                 else
@@ -951,7 +951,7 @@ public class UITextManager : UIManagerBase
                     var txt = GetTextObject();
                     if (txt is object)
                     {
-                        txt.ReadingDirection = GraphicsReadingDirection.LTR;
+                        txt.ReadingDirection = GraphicsReadingDirection.LeftToRight;
                     }
                 }
             }

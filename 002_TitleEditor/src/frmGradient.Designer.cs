@@ -685,7 +685,7 @@ namespace TitleEditor
 
 		private void SaveRecentColors()
 		{
-			GraphicsUI.UIColorHelper.RecentColorsToString(_cColor.Color, _cColor.RecentColors, My.MySettingsProperty.Settings.RecentColors);
+			My.MySettingsProperty.Settings.RecentColors = GraphicsUI.UIColorHelper.RecentColorsToString(_cColor.Color, _cColor.RecentColors);
 			My.MySettingsProperty.Settings.Save();
 		}
 

@@ -202,7 +202,7 @@ namespace TitleEditor
                 // window can bind to it.
                 ptr = pctPreview.Handle;
                 m_Window = new HwndWindow(ptr);
-                CreateNew(GraphicsFormat.FHD);
+                CreateNew(GraphicsFormat.LANDSCAPE_HD1080);
                 UpdateTitle();
                 timTick.Enabled = true;
                 RefreshRecent();

@@ -156,7 +156,7 @@ namespace TitleEditor
 					// The default value is passed to GetEnumFromCombo to give it the enum type to
 					// parse into.
 					var format = default(GraphicsFormat);
-					format = (GraphicsFormat)UIHelper.GetEnumFromCombo(f.cboFormat, format);
+					format = (GraphicsFormat)UIHelper.GetEnumFromCombo2(f.cboFormat, format);
 					GraphicsSize size = GraphicsHelper.GetSizeFromFormat(format);
 					// The current composition is serialized so the resize works on a separate copy
 					// rather than the live instance.

@@ -26,10 +26,12 @@ namespace TitleEditor
         private const string GT_FILTER = "GT Documents (*.gtxml;*.gtzip)|*.gtxml;*.gtzip|GT Zip (*.gtzip)|*.gtzip|GT XML (*.gtxml)|*.gtxml";
         private GraphicsVector m_PanZoom;
         private string m_Filename;
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         /// <summary>
         /// Container whose components are disposed together in Dispose.
         /// </summary>
         private System.ComponentModel.IContainer components;
+#endif
 
         /// <summary>
         /// The designer container is disposed first; it releases the components that were created
@@ -72,6 +74,7 @@ namespace TitleEditor
         /// </summary>
         private System.Windows.Forms.Timer _timTick;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         /// <summary>
         /// Unlike the control wrappers, this property attaches no handlers. It only reads and
         /// writes _m_Objects, so replacing the manager needs no unhooking here.
@@ -118,9 +121,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private System.Windows.Forms.Panel _pContent;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         /// <summary>
         /// Each of the nine handlers attached below has a matching removal above. Keep the two
         /// lists identical when adding or dropping an event. A handler left out of the removal list
@@ -165,9 +170,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private System.Windows.Forms.Panel _pLayers;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal System.Windows.Forms.Panel pLayers
         {
             get
@@ -196,9 +203,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private UIObjectList _oObjects;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal UIObjectList oObjects
         {
             get
@@ -221,9 +230,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private System.Windows.Forms.Panel _pLayersToolbar;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal System.Windows.Forms.Panel pLayersToolbar
         {
             get
@@ -246,9 +257,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private GraphicsUI.UIButton _cmdAddObject;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal GraphicsUI.UIButton cmdAddObject
         {
             get
@@ -269,9 +282,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private GraphicsUI.UIButton _cmdDeleteObject;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal GraphicsUI.UIButton cmdDeleteObject
         {
             get
@@ -292,9 +307,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private UIObjectPanel _pObjectsHolder;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal UIObjectPanel pObjectsHolder
         {
             get
@@ -315,9 +332,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private System.Windows.Forms.Panel _pTools;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal System.Windows.Forms.Panel pTools
         {
             get
@@ -340,9 +359,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private System.Windows.Forms.ToolStrip _tControls;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         /// <summary>
         /// ToolStrip.ItemClicked fires for a click on any item of the strip. A tool button placed
         /// on tControls that also has its own Click handler runs both handlers for a single click.
@@ -367,9 +388,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private System.Windows.Forms.ToolStripButton _toolCursor;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal System.Windows.Forms.ToolStripButton toolCursor
         {
             get
@@ -390,9 +413,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private System.Windows.Forms.ToolStripButton _toolText;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal System.Windows.Forms.ToolStripButton toolText
         {
             get
@@ -413,9 +438,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private System.Windows.Forms.ToolStripButton _toolRectangle;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal System.Windows.Forms.ToolStripButton toolRectangle
         {
             get
@@ -436,9 +463,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private System.Windows.Forms.ToolStripButton _toolEllipse;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal System.Windows.Forms.ToolStripButton toolEllipse
         {
             get
@@ -459,9 +488,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private System.Windows.Forms.ToolStripButton _toolImage;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal System.Windows.Forms.ToolStripButton toolImage
         {
             get
@@ -482,9 +513,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private UIRenderTarget _pctPreview;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         /// <summary>
         /// The three rendering events are removed from the old render target before the new one is
         /// stored. Two targets therefore never drive the same handlers at once, and the removal
@@ -514,9 +547,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.C1Ribbon _rMenu;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.C1Ribbon rMenu
         {
             get
@@ -537,9 +572,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonApplicationMenu _rAppMenu;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonApplicationMenu rAppMenu
         {
             get
@@ -560,6 +597,7 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         /// <summary>
         /// Fields declared without a wrapper property, like these, get no event handlers from the
@@ -572,6 +610,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonTab _rHome;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonTab rHome
         {
             get
@@ -592,11 +631,13 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonTopToolBar _RibbonTopToolBar1;
 
         private global::C1.Win.C1Ribbon.RibbonTab _rFormat;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonTab rFormat
         {
             get
@@ -621,6 +662,7 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonGroup _gLocation;
         private global::C1.Win.C1Ribbon.RibbonGroup _gDimensions;
@@ -633,6 +675,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonToggleButton _cmdItalic;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonToggleButton cmdItalic
         {
             get
@@ -653,9 +696,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonToggleButton _cmdStrikethrough;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonToggleButton cmdStrikethrough
         {
             get
@@ -676,9 +721,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonTab _rStoryboards;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonTab rStoryboards
         {
             get
@@ -699,11 +746,13 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonGroup _gStoryboard;
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdTransitionsPlayStop;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdTransitionsPlayStop
         {
             get
@@ -724,6 +773,7 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private C1.Win.C1Ribbon.RibbonSeparator _RibbonSeparatorLang;
 
@@ -731,6 +781,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdNew;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdNew
         {
             get
@@ -751,11 +802,13 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdOpen;
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdSave;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdSave
         {
             get
@@ -776,9 +829,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdSaveAs;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdSaveAs
         {
             get
@@ -799,9 +854,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdSavedCast;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdSavedCast
         {
             get
@@ -822,6 +879,7 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonGroup _gRadius;
         private global::C1.Win.C1Ribbon.RibbonGroup _gText;
@@ -829,6 +887,7 @@ namespace TitleEditor
         private global::C1.Win.C1Ribbon.RibbonToolBar _tblTextHAlign;
         private global::C1.Win.C1Ribbon.RibbonToggleButton _cmdTextLeft;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonToggleButton cmdTextLeft
         {
             get
@@ -849,9 +908,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonToggleButton _cmdTextCenter;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonToggleButton cmdTextCenter
         {
             get
@@ -872,9 +933,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonToggleButton _cmdTextRight;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonToggleButton cmdTextRight
         {
             get
@@ -895,9 +958,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonToggleButton _cmdTextJustify;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonToggleButton cmdTextJustify
         {
             get
@@ -918,9 +983,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonToggleButton _cmdUnderline;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonToggleButton cmdUnderline
         {
             get
@@ -941,10 +1008,12 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonToolBar _tblTextValign;
         private global::C1.Win.C1Ribbon.RibbonToggleButton _cmdTextVAlignTop;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonToggleButton cmdTextVAlignTop
         {
             get
@@ -965,9 +1034,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonToggleButton _cmdTextVAlignMiddle;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonToggleButton cmdTextVAlignMiddle
         {
             get
@@ -988,9 +1059,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonToggleButton _cmdTextVAlignBottom;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonToggleButton cmdTextVAlignBottom
         {
             get
@@ -1011,6 +1084,7 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonGroup _gTransitions;
         private global::C1.Win.C1Ribbon.RibbonGallery _glTransitions;
@@ -1027,6 +1101,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _RibbonButton1;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton RibbonButton1
         {
             get
@@ -1047,6 +1122,7 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonGallery _RibbonGallery1;
         private global::C1.Win.C1Ribbon.RibbonGalleryItem _RibbonGalleryItem1;
@@ -1060,6 +1136,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _RibbonButton11;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton RibbonButton11
         {
             get
@@ -1080,6 +1157,7 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonGallery _RibbonGallery11;
         private global::C1.Win.C1Ribbon.RibbonGalleryItem _RibbonGalleryItem11;
@@ -1087,6 +1165,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonComboBox _cboStrokeStyle;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonComboBox cboStrokeStyle
         {
             get
@@ -1107,6 +1186,7 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonGroup _gArrange;
         private global::C1.Win.C1Ribbon.RibbonToolBar _RibbonToolBar1;
@@ -1115,6 +1195,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonSplitButton _cmdBringForward;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         /// <summary>
         /// Two events are wired here. ButtonClick goes to cmdBringForward_ButtonClick.
         /// cmdBringForward_Click, despite its name, is attached to MenuButtonClick and not to
@@ -1144,9 +1225,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonSplitButton _cmdSendBackward;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         /// <summary>
         /// Same split as cmdBringForward. ButtonClick is wired to cmdSendBackward_ButtonClick, and
         /// MenuButtonClick is wired to the handler named cmdSendBackward_Click.
@@ -1173,9 +1256,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdAlignLeft;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdAlignLeft
         {
             get
@@ -1196,9 +1281,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdAlignCenter;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdAlignCenter
         {
             get
@@ -1219,9 +1306,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdAlignRight;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdAlignRight
         {
             get
@@ -1242,11 +1331,13 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonSeparator _sepAlign;
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdAlignTop;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdAlignTop
         {
             get
@@ -1267,9 +1358,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdAlignMiddle;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdAlignMiddle
         {
             get
@@ -1290,9 +1383,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdAlignBottom;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdAlignBottom
         {
             get
@@ -1313,6 +1408,7 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonTab _rEffects;
         private global::C1.Win.C1Ribbon.RibbonGroup _gShadow;
@@ -1328,6 +1424,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonCheckBox _chkVertical;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonCheckBox chkVertical
         {
             get
@@ -1350,9 +1447,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonCheckBox _chkHorizontal;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonCheckBox chkHorizontal
         {
             get
@@ -1373,8 +1472,10 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonSeparator _RibbonSeparator1;
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         private global::C1.Win.C1Ribbon.RibbonButton _cmdImportPSD;
 
         internal global::C1.Win.C1Ribbon.RibbonButton cmdImportPSD
@@ -1397,8 +1498,10 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonLabel _lblFPS;
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         private global::C1.Win.C1Ribbon.RibbonButton _cmdExportPNG;
 
         internal global::C1.Win.C1Ribbon.RibbonButton cmdExportPNG
@@ -1421,6 +1524,7 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonSeparator _RibbonSeparator2;
         private global::C1.Win.C1Ribbon.RibbonLabel _lblPosition;
@@ -1429,6 +1533,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdDockTop;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdDockTop
         {
             get
@@ -1449,9 +1554,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdDockFill;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdDockFill
         {
             get
@@ -1472,9 +1579,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdDockLeft;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdDockLeft
         {
             get
@@ -1495,9 +1604,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdDockRight;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdDockRight
         {
             get
@@ -1518,9 +1629,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdDockBottom;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdDockBottom
         {
             get
@@ -1541,6 +1654,7 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonGroup _gTransitionOptions;
 
@@ -1552,6 +1666,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdPlayInOut;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdPlayInOut
         {
             get
@@ -1572,6 +1687,7 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonComboBox _cboAnimationStyle;
 
@@ -1579,6 +1695,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdTest;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdTest
         {
             get
@@ -1622,11 +1739,13 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonGroup _gMask;
         private global::C1.Win.C1Ribbon.RibbonMenu _mnuMask;
 
         private global::C1.Win.C1Ribbon.RibbonToggleButton _cmdWordWrapping;
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         private System.Windows.Forms.ToolStripButton _toolTicker;
 
         internal System.Windows.Forms.ToolStripButton toolTicker
@@ -1649,6 +1768,7 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonGroup _gGeometry;
 
@@ -1660,6 +1780,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdClockPlay;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdClockPlay
         {
             get
@@ -1680,9 +1801,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdClockPause;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdClockPause
         {
             get
@@ -1703,6 +1826,7 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonGroup _gDirection;
 
@@ -1710,6 +1834,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonToggleButton _cmdUppercase;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonToggleButton cmdUppercase
         {
             get
@@ -1730,6 +1855,7 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonGroup _gTransitionOptionsContinuous;
 
@@ -1743,6 +1869,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonToggleButton _tbTransition1;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonToggleButton tbTransition1
         {
             get
@@ -1763,9 +1890,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonToggleButton _tbTransition2;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonToggleButton tbTransition2
         {
             get
@@ -1786,9 +1915,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonToggleButton _tbTransition3;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonToggleButton tbTransition3
         {
             get
@@ -1809,6 +1940,7 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private UIDragNumberBoxHost _txtLocationX;
         private UIDragNumberBoxHost _txtLocationY;
@@ -1832,6 +1964,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonSplitButton _cmdUndoSmall;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         /// <summary>
         /// The small and big undo split buttons route MenuButtonClick to the same
         /// cmdUndo_MenuButtonClick, while each has its own ButtonClick handler. Unhooking here
@@ -1860,9 +1993,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonSplitButton _cmdRedoSmall;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         /// <summary>
         /// Same sharing as undo. cmdRedo_MenuButtonClick is attached to the menu part of both redo
         /// split buttons, and each main part has its own ButtonClick handler.
@@ -1889,6 +2024,7 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonMenu _mnuTextAutoSize;
 
@@ -1904,6 +2040,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonCheckBox _chkDataHidden;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonCheckBox chkDataHidden
         {
             get
@@ -1924,9 +2061,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonCheckBox _chkDataNoEvents;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonCheckBox chkDataNoEvents
         {
             get
@@ -1947,6 +2086,7 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonGroup _gCrop;
         private global::C1.Win.C1Ribbon.RibbonToolBar _RibbonToolBar2;
@@ -1970,6 +2110,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdImageBrowse;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdImageBrowse
         {
             get
@@ -1990,10 +2131,12 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonComboBox _cboImageSize;
         private global::C1.Win.C1Ribbon.RibbonButton _cmdGroup;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdGroup
         {
             get
@@ -2014,9 +2157,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private System.Windows.Forms.ToolTip _ToolTip1;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         /// <summary>
         /// ToolTip.Popup is raised before each tip is shown. Its PopupEventArgs lets ToolTip1_Popup
         /// change the tip's size or set Cancel to suppress it.
@@ -2041,9 +2186,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdCutSmall;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdCutSmall
         {
             get
@@ -2064,9 +2211,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdCopySmall;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdCopySmall
         {
             get
@@ -2087,9 +2236,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdPasteSmall;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdPasteSmall
         {
             get
@@ -2110,6 +2261,7 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonSeparator _RibbonSeparator3;
 
@@ -2122,6 +2274,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonListItem _lstRecent;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         /// <summary>
         /// The recent-files list item has a single Click handler, moved from the old item to the
         /// new one like the other wrappers.
@@ -2146,6 +2299,7 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonGroup _gAdvanced;
 
@@ -2153,6 +2307,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdTest2;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdTest2
         {
             get
@@ -2219,6 +2374,7 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonGroup _gPlayback;
 
@@ -2231,6 +2387,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdCut;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdCut
         {
             get
@@ -2251,9 +2408,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdCopy;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdCopy
         {
             get
@@ -2274,9 +2433,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdPaste;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdPaste
         {
             get
@@ -2297,9 +2458,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonSplitButton _cmdUndoBig;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         /// <summary>
         /// Shares cmdUndo_MenuButtonClick with cmdUndoSmall. Its ButtonClick goes to
         /// cmdUndoBig_ButtonClick, kept separate from the small button's handler.
@@ -2326,9 +2489,11 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonSplitButton _cmdRedoBig;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         /// <summary>
         /// Shares cmdRedo_MenuButtonClick with cmdRedoSmall. Its ButtonClick goes to its own
         /// cmdRedoBig_ButtonClick.
@@ -2355,12 +2520,15 @@ namespace TitleEditor
                 }
             }
         }
+#endif
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdSkewReset;
         private global::C1.Win.C1Ribbon.RibbonButton _cmdCropReset;
         private global::C1.Win.C1Ribbon.RibbonButton _cmdRadiusReset;
 
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         private global::C1.Win.C1Ribbon.RibbonToggleButton _cmdSafeAreas;
+#endif
 
         private System.Windows.Forms.ContextMenuStrip _ctxRightClick;
         private GraphicsUI.UIButton _cmdPlayTransitions;
@@ -2369,6 +2537,7 @@ namespace TitleEditor
         private global::C1.Win.C1Ribbon.RibbonGroup _gTransitionExtra;
 
         private global::C1.Win.C1Ribbon.RibbonComboBox _cboAxis;
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         private System.Windows.Forms.HScrollBar _ContentHScroll;
 
         /// <summary>
@@ -2425,8 +2594,10 @@ namespace TitleEditor
         }
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdFitWindow;
+#endif
         private global::C1.Win.C1Ribbon.RibbonToggleButton _cmdRTL;
         private global::C1.Win.C1Ribbon.RibbonComboBox _cboFontWeight;
+#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
         private global::C1.Win.C1Ribbon.RibbonToggleButton _cmdAlignLock;
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdAnimationReport;
@@ -2489,5 +2660,6 @@ namespace TitleEditor
 
         private UIDragNumberBoxHost _txtBoundingY1;
         private global::C1.Win.C1Ribbon.RibbonMenu _mnuTextLineHeight;
+#endif
     }
 }

@@ -20,6 +20,14 @@ namespace C1.Win.C1Ribbon
         internal virtual RibbonItemCollection NewCollection() { return new RibbonItemCollection(this); }
         internal void RaiseDropDown() { DropDown?.Invoke(this, EventArgs.Empty); }
 
+        // Items that are not in the drop-down now (hidden, never opened) are disposed here.
+        protected override void Dispose(bool disposing)
+        {
+            if (disposing)
+                foreach (RibbonItem i in Items) i.Dispose();
+            base.Dispose(disposing);
+        }
+
         C1Ribbon IItemOwner.Ribbon { get { return Ribbon; } }
         void IItemOwner.Changed(bool structure) { if (structure) FillDropDown(); else ItemChanged(); }
         internal virtual void ItemChanged() { }
@@ -260,6 +268,17 @@ namespace C1.Win.C1Ribbon
             arrow.Click += (s, e) => menu.Show(arrow, new Point(0, arrow.Height));
             FillMenu();
             Resize();
+        }
+
+        protected override void Dispose(bool disposing)
+        {
+            if (disposing)
+            {
+                inlineHost.Dispose();
+                fullHost.Dispose();
+                menu.Dispose();
+            }
+            base.Dispose(disposing);
         }
 
         public new RibbonGalleryItemCollection Items { get { return (RibbonGalleryItemCollection)base.Items; } }

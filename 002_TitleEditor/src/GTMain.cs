@@ -1,0 +1,35 @@
+using GraphicsEngine;
+
+namespace TitleEditor
+{
+    /// <summary>
+    /// The editor's engine objects: the renderer factory, a device for the user interface's own
+    /// drawing (font lists) and the preview that renders gallery thumbnails.
+    /// </summary>
+    public static class GTMain
+    {
+        public static GraphicsFactory Factory { get; private set; }
+        public static GraphicsDevice UIDevice { get; private set; }
+        public static GraphicsPreview Preview { get; private set; }
+
+        public static void Startup()
+        {
+            Factory = new D2DEngine.D2DFactory(25, 1);
+            UIDevice = Factory.CreateDevice();
+            Preview = new GraphicsPreview(Factory.Device);
+        }
+
+        public static void Shutdown()
+        {
+            if (Preview != null)
+                Preview.Dispose();
+            if (UIDevice != null)
+                UIDevice.Dispose();
+            if (Factory != null)
+                Factory.Dispose();
+            Preview = null;
+            UIDevice = null;
+            Factory = null;
+        }
+    }
+}
