@@ -917,7 +917,7 @@ namespace TitleEditor
             {
                 foreach (RibbonButton b in m_EventType.Items)
                 {
-                    if (b.Text == evt.ToString())
+                    if (((GraphicsEventItem)b.Tag).EventType == evt)
                     {
                         // Setting the selected item raises cboTransition_SelectedIndexChanged,
                         // which updates m_CurrentEvent before the check below.
@@ -1395,13 +1395,14 @@ namespace TitleEditor
         }
 
         /// <summary>
-        /// Every state except Completed counts as playing, so the button offers Stop.
+        /// Every state except Stopped counts as playing, and so does a storyboard queued for the
+        /// next frame, so the button offers Stop.
         /// </summary>
         private void UpdateTimelineUI()
         {
             if (m_Composition != null)
             {
-                if (m_Composition.TimelineState != GraphicsTimelineState.Stopped)
+                if (m_Composition.TimelineState != GraphicsTimelineState.Stopped || m_Composition.IsTimelinePending(m_CurrentEvent.EventType))
                 {
                     m_PlayStop.Text =Lang.GetText("Stop", "");
                     m_PlayStop.LargeImage = My.Resources.Resources.Stop32;
@@ -1582,6 +1583,7 @@ namespace TitleEditor
                 RevealTransition trans = GetRevealTransition();
                 if (trans != null)
                 {
+                    AddAnimationUndo("AnimationAxis", GetFirstObject(), GraphicsEditorChangeStoryboardType.Update);
                     trans.CenterAxis = (GraphicsAxis)UIHelper.GetEnumFromCombo(m_Axis, trans.CenterAxis);
                 }
             }

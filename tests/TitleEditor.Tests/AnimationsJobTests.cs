@@ -1,0 +1,313 @@
+using System;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using C1.Win.C1Ribbon;
+using GraphicsEngine;
+using Xunit;
+
+namespace TitleEditor.Tests
+{
+    /// <summary>
+    /// The Animations, Styles and Data jobs and playback, done through the ribbon items and keys frmmain
+    /// and its managers wire, on a document opened in the editor.
+    /// </summary>
+    public class AnimationsJobTests
+    {
+        private static readonly string SettingsFile = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "TitleEditor", "settings.txt");
+
+        [Fact]
+        public void Animations_TabSetsTheSlotsOfAnEventUndoablyAndTheDocumentKeepsThem()
+        {
+            Editor.Run(form =>
+            {
+                GraphicsComposition c = Open(form);
+                Select(form, "Box");
+                ShowTab(form, "rStoryboards");
+                var evt = Control<RibbonComboBox>(form, "cboTransition");
+                var gallery = Control<RibbonGallery>(form, "glTransitions");
+                Func<int, GraphicsAnimationBuilder> slot = i => c.GetStoryboard(GraphicsEventType.TransitionIn, "").GetAnimationBuilderByIndex("Box", i);
+
+                Pick(evt, "Transition in");
+                Click(Control<RibbonToggleButton>(form, "tbTransition2"));
+                ClickGalleryItem(gallery, "Fly");
+                Undoable(c, () => slot(1) == null ? "None" : slot(1).XMLAttribute.TypeName, "None", "Fly");
+                Pick(Control<RibbonComboBox>(form, "cboTransitionDelay"), "2");
+                Undoable(c, () => slot(1).Delay, 0f, 2f);
+                Pick(Control<RibbonComboBox>(form, "cboTransitionDuration"), "3");
+                Undoable(c, () => slot(1).Duration, 1f, 3f);
+                Control<RibbonCheckBox>(form, "chkReverse").Checked = true;
+                Undoable(c, () => slot(1).Reverse, false, true);
+                Pick(Control<RibbonComboBox>(form, "cboAnimationStyle"), "Cubic easing out");
+                Undoable(c, () => slot(1).Interpolation, GraphicsInterpolation.Linear, GraphicsInterpolation.CubicEasingOut);
+                GraphicsDirection fly = ((DirectionBuilder)slot(1)).Direction;
+                ClickDirection(form, "cmdTop");
+                Undoable(c, () => ((DirectionBuilder)slot(1)).Direction, fly, GraphicsDirection.Top);
+
+                // Slot 3: a reveal toward the centre offers the axis.
+                Click(Control<RibbonToggleButton>(form, "tbTransition3"));
+                ClickGalleryItem(gallery, "Reveal");
+                ClickDirection(form, "cmdCenter");
+                Pick(Control<RibbonComboBox>(form, "cboAxis"), "Y");
+                Undoable(c, () => ((RevealTransition)slot(2)).CenterAxis, GraphicsAxis.Both, GraphicsAxis.Y);
+
+                // The continuous event's speed.
+                Pick(evt, "Continuous");
+                ClickGalleryItem(gallery, "Blink");
+                Pick(Control<RibbonComboBox>(form, "cboTransitionSpeed"), "2");
+                Undoable(c, () => c.GetStoryboard(GraphicsEventType.Continuous, "").GetAnimationBuilderByIndex("Box", 0).Speed, 1f, 2f);
+
+                // Next skips the empty pages to the outro, previous goes back to the intro.
+                Pick(evt, "Transition in");
+                Click(Control<RibbonButton>(form, "cmdNextEvent"));
+                Assert.Equal("Transition out", evt.Text);
+                Click(Control<RibbonButton>(form, "cmdPrevEvent"));
+                Assert.Equal("Transition in", evt.Text);
+
+                ClickMenuItem(Control<RibbonMenu>(form, "mnuStoryboardCopyTo"), "Transition out", Control<RibbonMenu>(form, "mnuStoryboardTools"));
+                Func<GraphicsAnimationBuilder[]> outro = () => c.GetStoryboard(GraphicsEventType.TransitionOut, "").GetAnimationBuildersForObject("Box");
+                Undoable(c, () => string.Join(",", outro().Where(a => !(a is NoneTransition)).Select(a => a.XMLAttribute.TypeName)), "", "Fly,Reveal");
+                Assert.NotSame(slot(1), outro()[1]);
+
+                Reopen(form, r =>
+                {
+                    var fly2 = (DirectionBuilder)r.GetStoryboard(GraphicsEventType.TransitionIn, "").GetAnimationBuilderByIndex("Box", 1);
+                    Assert.Equal(new object[] { "Fly", 2f, 3f, true, GraphicsInterpolation.CubicEasingOut, GraphicsDirection.Top }, new object[] { fly2.XMLAttribute.TypeName, fly2.Delay, fly2.Duration, fly2.Reverse, fly2.Interpolation, fly2.Direction });
+                    var reveal = (RevealTransition)r.GetStoryboard(GraphicsEventType.TransitionIn, "").GetAnimationBuilderByIndex("Box", 2);
+                    Assert.Equal(new object[] { GraphicsDirection.Center, GraphicsAxis.Y }, new object[] { reveal.Direction, reveal.CenterAxis });
+                    Assert.Equal(2f, r.GetStoryboard(GraphicsEventType.Continuous, "").GetAnimationBuilderByIndex("Box", 0).Speed);
+                    Assert.Equal("Fly", r.GetStoryboard(GraphicsEventType.TransitionOut, "").GetAnimationBuilderByIndex("Box", 1).XMLAttribute.TypeName);
+                });
+            });
+        }
+
+        /// <summary>
+        /// The value the last change gave is undone to the one before and redone.
+        /// </summary>
+        private static void Undoable(GraphicsComposition c, Func<object> value, object before, object after)
+        {
+            Assert.Equal(after, value());
+            c.Undo.Undo();
+            Assert.Equal(before, value());
+            c.Undo.Redo();
+            Assert.Equal(after, value());
+        }
+
+        [Fact]
+        public void Playback_IntroOutroAndInOutRunToTheEndAndTheButtonsReturnToIdle()
+        {
+            Editor.Run(form =>
+            {
+                GraphicsComposition c = Open(form);
+                Select(form, "Box");
+                ShowTab(form, "rStoryboards");
+                var evt = Control<RibbonComboBox>(form, "cboTransition");
+                foreach (string e in new[] { "Transition in", "Transition out" })
+                {
+                    Pick(evt, e);
+                    ClickGalleryItem(Control<RibbonGallery>(form, "glTransitions"), "Fade");
+                    Pick(Control<RibbonComboBox>(form, "cboTransitionDuration"), "0.5");
+                }
+                var play = Control<RibbonButton>(form, "cmdTransitionsPlayStop");
+
+                // The intro from the ribbon, the outro from the layer toolbar.
+                Pick(evt, "Transition in");
+                Click(play);
+                Assert.Equal(new[] { GraphicsEventType.TransitionIn }, WaitForIdle(c, play));
+                Pick(evt, "Transition out");
+                Control<GraphicsUI.UIButton>(form, "cmdPlayTransitions").PerformClick();
+                Assert.Equal(new[] { GraphicsEventType.TransitionOut }, WaitForIdle(c, play));
+
+                // Intro then outro: ribbon, layer toolbar, Home key on the canvas.
+                var inOut = new Action[]
+                {
+                    () => Click(Control<RibbonButton>(form, "cmdPlayInOut")),
+                    () => Control<GraphicsUI.UIButton>(form, "cmdPlayInOutTransitions").PerformClick(),
+                    () => typeof(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(Control<Control>(form, "pctPreview"), new object[] { new KeyEventArgs(Keys.Home) }),
+                };
+                foreach (Action start in inOut)
+                {
+                    start();
+                    Assert.Equal(new[] { GraphicsEventType.TransitionIn, GraphicsEventType.TransitionOut }, WaitForIdle(c, play));
+                }
+
+                // A paused clock holds the timeline; playing it again lets it run to the end.
+                Click(play);
+                Click(Control<RibbonButton>(form, "cmdClockPause"));
+                Assert.False(c.GetClock().Running);
+                Assert.True(Control<RibbonButton>(form, "cmdClockPlay").Visible);
+                Pump(1000);
+                Assert.Equal(GraphicsTimelineState.Running, c.TimelineState);
+                Click(Control<RibbonButton>(form, "cmdClockPlay"));
+                Assert.True(c.GetClock().Running);
+                Assert.True(Control<RibbonButton>(form, "cmdClockPause").Visible);
+                WaitForIdle(c, play);
+            });
+        }
+
+        /// <summary>
+        /// Pumps the window until the timeline has stopped and the play button shows Play again
+        /// (at most ten seconds); gives the events whose timelines were seen running, in order.
+        /// </summary>
+        private static GraphicsEventType[] WaitForIdle(GraphicsComposition c, RibbonButton play)
+        {
+            Assert.Equal("Stop", play.Text);
+            var seen = new System.Collections.Generic.List<GraphicsEventType>();
+            var clock = System.Diagnostics.Stopwatch.StartNew();
+            while (c.TimelineState != GraphicsTimelineState.Stopped || play.Text != "Play")
+            {
+                Assert.True(clock.ElapsedMilliseconds < 10000, "the timeline did not end");
+                if (c.TimelineState == GraphicsTimelineState.Running && (seen.Count == 0 || seen[seen.Count - 1] != c.TimelineType))
+                    seen.Add(c.TimelineType);
+                Pump(10);
+            }
+            return seen.ToArray();
+        }
+
+        private static void Pump(int milliseconds)
+        {
+            var clock = System.Diagnostics.Stopwatch.StartNew();
+            do
+            {
+                Application.DoEvents();
+                System.Threading.Thread.Sleep(10);
+            }
+            while (clock.ElapsedMilliseconds < milliseconds);
+        }
+
+        // --- helpers ---
+
+        private static void ClickDirection(frmmain form, string button)
+        {
+            var direction = (UIDirection)Control<UIDirectionControlHost>(form, "UiDirectionControlHost1").Control;
+            direction.Controls.Cast<Control>().OfType<Button>().Single(x => x.Name == button).PerformClick();
+            Application.DoEvents();
+        }
+
+        /// <summary>
+        /// Opens, through the editor's own open path, a saved document whose layer holds a rectangle "Box".
+        /// </summary>
+        private static GraphicsComposition Open(frmmain form)
+        {
+            string file = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() + ".gtxml");
+            using (var factory = new DummyFactory())
+            {
+                var c = new GraphicsComposition(factory.Device, new GraphicsSize(1920, 1080));
+                GraphicsCompositionLayer layer = c.AddLayer().Composition;
+                var box = new RectangleObject(layer);
+                box.Name = "Box";
+                box.Location = new GraphicsVector(100, 100, 0);
+                box.Dimensions = new GraphicsVector(200, 100, 0);
+                layer.Add(box, false);
+                c.ToDocument().Save(file);
+            }
+            string settings = File.Exists(SettingsFile) ? File.ReadAllText(SettingsFile) : null;
+            try
+            {
+                Invoke(form, "OpenDocument", file);
+            }
+            finally
+            {
+                // Opening adds the file to the shared recent list: put the list back.
+                if (settings == null)
+                    File.Delete(SettingsFile);
+                else
+                    File.WriteAllText(SettingsFile, settings);
+                File.Delete(file);
+            }
+            return Editor.Field<GraphicsInstance>(form, "m_Instance").Composition;
+        }
+
+        /// <summary>
+        /// Selects the named object of the first layer, as a click in the layer list does.
+        /// </summary>
+        private static void Select(frmmain form, string name)
+        {
+            GraphicsComposition c = Editor.Field<GraphicsInstance>(form, "m_Instance").Composition;
+            var layer = (LayerObject)c.Objects[0];
+            c.Editor.UnselectAll(null);
+            layer.Composition.Editor.UnselectAll(null);
+            c.Editor.SelectObject(layer);
+            layer.Composition.Editor.SelectObject(c.FindObject(name));
+            form.m_Objects.UpdateSelectedObjects();
+            Application.DoEvents();
+        }
+
+        /// <summary>
+        /// Saves the document as the editor does and gives what opening the file again yields.
+        /// </summary>
+        private static void Reopen(frmmain form, Action<GraphicsComposition> check)
+        {
+            string file = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() + ".gtzip");
+            try
+            {
+                Invoke(form, "SaveDocument", file, false);
+                using (var factory = new DummyFactory())
+                using (var c = new GraphicsComposition(factory.Device, factory.OpenDocument(file)))
+                    check(c);
+            }
+            finally
+            {
+                File.Delete(file);
+            }
+        }
+
+        private static void Invoke(object owner, string method, params object[] args)
+        {
+            owner.GetType().GetMethod(method, BindingFlags.NonPublic | BindingFlags.Instance, null, args.Select(a => a.GetType()).ToArray(), null).Invoke(owner, args);
+        }
+
+        private static T Control<T>(frmmain form, string name)
+        {
+            return (T)typeof(frmmain).GetProperty(name, BindingFlags.NonPublic | BindingFlags.Public | BindingFlags.Instance).GetValue(form);
+        }
+
+        private static void ShowTab(frmmain form, string name)
+        {
+            var tab = Control<RibbonTab>(form, name);
+            typeof(C1Ribbon).GetMethod("Select", BindingFlags.NonPublic | BindingFlags.Instance, null, new[] { typeof(RibbonTab) }, null).Invoke(Editor.Field<C1Ribbon>(tab, "Ribbon"), new object[] { tab });
+            Application.DoEvents();
+        }
+
+        private static void Pick(RibbonComboBox combo, string text)
+        {
+            int i = 0;
+            while (combo.Items[i].Text != text)
+                i++;
+            combo.SelectedIndex = i;
+            Application.DoEvents();
+        }
+
+        private static void ClickGalleryItem(RibbonGallery gallery, string text)
+        {
+            int i = 0;
+            while (gallery.Items[i].Text != text)
+                i++;
+            typeof(RibbonGallery).GetMethod("ItemClicked", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(gallery, new object[] { i });
+            Application.DoEvents();
+        }
+
+        /// <summary>
+        /// Opens a ribbon menu, which fills it, and clicks its item with the given text.
+        /// </summary>
+        private static void ClickMenuItem(RibbonDropDownBase menu, string text, RibbonDropDownBase parent = null)
+        {
+            if (parent != null)
+                ((ToolStripDropDownItem)Editor.Field<ToolStripItem>(parent, "Item")).ShowDropDown();
+            ((ToolStripDropDownItem)Editor.Field<ToolStripItem>(menu, "Item")).ShowDropDown();
+            Application.DoEvents();
+            Click(menu.Items.Cast<RibbonItem>().First(i => i.Text == text));
+            ((ToolStripDropDownItem)Editor.Field<ToolStripItem>(parent ?? menu, "Item")).HideDropDown();
+        }
+
+        /// <summary>
+        /// Clicks the Windows Forms item that shows a ribbon item.
+        /// </summary>
+        private static void Click(RibbonItem item)
+        {
+            Editor.Field<ToolStripItem>(item, "Item").PerformClick();
+            Application.DoEvents();
+        }
+    }
+}
