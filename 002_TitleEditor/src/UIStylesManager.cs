@@ -90,6 +90,9 @@ namespace TitleEditor
                 if (Path.GetExtension(sFile) == ".gtxml")
                 {
                     m_StyleSets.Add(sFile);
+                    C1.Win.C1Ribbon.RibbonItem item = m_Sets.Items.Add(Path.GetFileNameWithoutExtension(sFile));
+                    item.Tag = sFile;
+                    item.Click += m_Sets_Click;
                 }
             }
 
@@ -141,6 +144,17 @@ namespace TitleEditor
             }
         }
         #endregion
+
+        /// <summary>
+        /// Loads the chosen style set into the gallery.
+        /// </summary>
+        private void m_Sets_Click(object sender, EventArgs e)
+        {
+            C1.Win.C1Ribbon.RibbonItem item = (C1.Win.C1Ribbon.RibbonItem)sender;
+            GraphicsDispatcher.Current.Invoke(new System.Threading.WaitCallback(a => RenderStyles((string)item.Tag)));
+            m_Sets.Text = item.Text;
+            UpdateUI();
+        }
 
         private void m_Styles_SelectedIndexChanged(object sender, EventArgs e)
         {
@@ -196,8 +210,7 @@ namespace TitleEditor
         private void RenderStyles(string szFilename)
         {
             m_Templates.Clear();
-            // The argument is ignored; the first style set is always opened.
-            using (GraphicsDocument d = m_Factory.OpenDocument(m_StyleSets[0]))
+            using (GraphicsDocument d = m_Factory.OpenDocument(szFilename))
             using (GraphicsComposition comp = new GraphicsComposition(m_Factory.Device, d))
             {
                 //Each layer should be a temp object

@@ -146,6 +146,88 @@ namespace TitleEditor.Tests
             });
         }
 
+        [Fact]
+        public void AnimationView_ListsTheStoryboardsAndTheirAnimations()
+        {
+            Editor.Run(form =>
+            {
+                Open(form, c =>
+                {
+                    foreach (var e in new[] { Tuple.Create(GraphicsEventType.TransitionIn, "Fly"), Tuple.Create(GraphicsEventType.TransitionOut, "Fade") })
+                    {
+                        GraphicsStoryboard sb = c.GetStoryboard(e.Item1, "");
+                        GraphicsAnimationBuilder b = sb.Create(e.Item2);
+                        b.Object = "Box";
+                        b.Duration = 2;
+                        sb.SetAnimationBuilderByIndex(0, b);
+                    }
+                });
+                ShowTab(form, "rStoryboards");
+                string[] rows = null;
+                var timer = new Timer { Interval = 50 };
+                timer.Tick += (s, e) =>
+                {
+                    var view = Application.OpenForms.OfType<frmAnimationView>().FirstOrDefault(f => f.Visible);
+                    if (view == null)
+                        return;
+                    timer.Stop();
+                    rows = view.lstAnimations.Items.Cast<ListViewItem>().Select(i => string.Join("|", i.SubItems.Cast<ListViewItem.ListViewSubItem>().Take(5).Select(x => x.Text))).ToArray();
+                    view.Close();
+                };
+                timer.Start();
+                Click(Control<RibbonButton>(form, "cmdAnimationReport"));
+                timer.Dispose();
+                Assert.Equal(new[] { "Box|Transition in|(1) Fly|0|2", "Box|Transition out|(1) Fade|0|2" }, rows.OrderBy(r => r));
+            });
+        }
+
+        [Fact]
+        public void Styles_TheSetFillsTheGalleryAndAStyleIsAppliedToTheSelection()
+        {
+            Editor.Run(form =>
+            {
+                GraphicsComposition c = Open(form);
+                Select(form, "Box");
+                ShowTab(form, "tStyles");
+                var gallery = Control<RibbonGallery>(form, "galStyles");
+                gallery.Items.Clear();
+                ClickMenuItem(Control<RibbonMenu>(form, "mnuStyleSets"), "Basic");
+                Assert.Equal(new[] { "Blue", "Red", "Green", "Dark", "Light" }, gallery.Items.Cast<RibbonItem>().Select(i => i.Text));
+
+                var box = (RectangleObject)c.FindObject("Box");
+                ColorF fill = box.Fill.Color;
+                ClickGalleryItem(gallery, "Red");
+                Assert.Equal(new ColorF(0xC0 / 255f, 0x28 / 255f, 0x2D / 255f, 1f), box.Fill.Color);
+                Assert.Equal(4f, box.StrokeThickness);
+                Assert.Equal(new GraphicsVector(100, 100, 0), box.Location);
+                Assert.Equal(new GraphicsVector(200, 100, 0), box.Dimensions);
+                Assert.Equal("Box", box.Name);
+                c.Undo.Undo();
+                Assert.Equal(fill, ((RectangleObject)c.FindObject("Box")).Fill.Color);
+                c.Undo.Redo();
+                Reopen(form, r => Assert.Equal(4f, ((RectangleObject)r.FindObject("Box")).StrokeThickness));
+            });
+        }
+
+        [Fact]
+        public void Data_FlagsAreSetOnTheSelectionAndKeptInTheDocument()
+        {
+            Editor.Run(form =>
+            {
+                GraphicsComposition c = Open(form);
+                Select(form, "Box");
+                ShowTab(form, "tData");
+                Control<RibbonCheckBox>(form, "chkDataHidden").Checked = true;
+                Assert.Equal(GraphicsDataFlags.Hidden, c.FindObject("Box").DataFlags);
+                Control<RibbonCheckBox>(form, "chkDataNoEvents").Checked = true;
+                Control<RibbonCheckBox>(form, "chkDataVisible").Checked = true;
+                Assert.Equal(GraphicsDataFlags.Hidden | GraphicsDataFlags.Transit | GraphicsDataFlags.Visible, c.FindObject("Box").DataFlags);
+                Control<RibbonCheckBox>(form, "chkDataHidden").Checked = false;
+                Assert.Equal(GraphicsDataFlags.Transit | GraphicsDataFlags.Visible, c.FindObject("Box").DataFlags);
+                Reopen(form, r => Assert.Equal(GraphicsDataFlags.Transit | GraphicsDataFlags.Visible, r.FindObject("Box").DataFlags));
+            });
+        }
+
         /// <summary>
         /// Pumps the window until the timeline has stopped and the play button shows Play again
         /// (at most ten seconds); gives the events whose timelines were seen running, in order.
@@ -188,7 +270,7 @@ namespace TitleEditor.Tests
         /// <summary>
         /// Opens, through the editor's own open path, a saved document whose layer holds a rectangle "Box".
         /// </summary>
-        private static GraphicsComposition Open(frmmain form)
+        private static GraphicsComposition Open(frmmain form, Action<GraphicsComposition> more = null)
         {
             string file = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() + ".gtxml");
             using (var factory = new DummyFactory())
@@ -200,6 +282,8 @@ namespace TitleEditor.Tests
                 box.Location = new GraphicsVector(100, 100, 0);
                 box.Dimensions = new GraphicsVector(200, 100, 0);
                 layer.Add(box, false);
+                if (more != null)
+                    more(c);
                 c.ToDocument().Save(file);
             }
             string settings = File.Exists(SettingsFile) ? File.ReadAllText(SettingsFile) : null;
