@@ -303,6 +303,13 @@ namespace C1.Win.C1Ribbon
                 if (!i.Available) continue;
                 var host = i as ToolStripControlHost;
                 Size s = host != null ? host.Control.Size : i.GetPreferredSize(Size.Empty);
+                // A hosted check box is shown in the strip's font, and its text may be wider than its size.
+                if (host != null && host.Control is CheckBox)
+                {
+                    host.Control.Font = row.Font;
+                    host.Control.Width = Math.Max(host.Control.Width, host.Control.GetPreferredSize(Size.Empty).Width);
+                    s = host.Control.Size;
+                }
                 w += s.Width + i.Margin.Horizontal;
                 h = Math.Max(h, s.Height + i.Margin.Vertical);
             }

@@ -217,12 +217,13 @@ namespace TitleEditor.Tests
                 GraphicsComposition c = Open(form);
                 Select(form, "Box");
                 ShowTab(form, "tData");
-                Control<RibbonCheckBox>(form, "chkDataHidden").Checked = true;
-                Assert.Equal(GraphicsDataFlags.Hidden, c.FindObject("Box").DataFlags);
-                Control<RibbonCheckBox>(form, "chkDataNoEvents").Checked = true;
-                Control<RibbonCheckBox>(form, "chkDataVisible").Checked = true;
-                Assert.Equal(GraphicsDataFlags.Hidden | GraphicsDataFlags.Transit | GraphicsDataFlags.Visible, c.FindObject("Box").DataFlags);
+                // A rectangle starts hidden.
+                Assert.True(Control<RibbonCheckBox>(form, "chkDataHidden").Checked);
                 Control<RibbonCheckBox>(form, "chkDataHidden").Checked = false;
+                Assert.Equal(GraphicsDataFlags.None, c.FindObject("Box").DataFlags);
+                Control<RibbonCheckBox>(form, "chkDataNoEvents").Checked = true;
+                Assert.Equal(GraphicsDataFlags.Transit, c.FindObject("Box").DataFlags);
+                Control<RibbonCheckBox>(form, "chkDataVisible").Checked = true;
                 Assert.Equal(GraphicsDataFlags.Transit | GraphicsDataFlags.Visible, c.FindObject("Box").DataFlags);
                 Reopen(form, r => Assert.Equal(GraphicsDataFlags.Transit | GraphicsDataFlags.Visible, r.FindObject("Box").DataFlags));
             });
