@@ -1581,10 +1581,11 @@ namespace TitleEditor
             if (!Updating)
             {
                 RevealTransition trans = GetRevealTransition();
-                if (trans != null)
+                GraphicsAxis axis = trans == null ? 0 : (GraphicsAxis)UIHelper.GetEnumFromCombo(m_Axis, trans.CenterAxis);
+                if (trans != null && axis != trans.CenterAxis)
                 {
                     AddAnimationUndo("AnimationAxis", GetFirstObject(), GraphicsEditorChangeStoryboardType.Update);
-                    trans.CenterAxis = (GraphicsAxis)UIHelper.GetEnumFromCombo(m_Axis, trans.CenterAxis);
+                    trans.CenterAxis = axis;
                 }
             }
         }
