@@ -1,0 +1,149 @@
+using System;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using C1.Win.C1Ribbon;
+using GraphicsEngine;
+using Xunit;
+
+namespace TitleEditor.Tests
+{
+    /// <summary>
+    /// The Arrange, Format and Effects jobs, done through the ribbon items and boxes frmmain and its
+    /// managers wire, on a document opened in the editor; each change is undone and redone, and the
+    /// document saved and opened again keeps it.
+    /// </summary>
+    public class ArrangeFormatEffectsJobTests
+    {
+        private static readonly string SettingsFile = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "TitleEditor", "settings.txt");
+
+        [Fact]
+        public void Arrange_OrderMovesTheSelectionInTheLayer()
+        {
+            Editor.Run(form =>
+            {
+                GraphicsComposition c = Open(form);
+                Select(form, "Box");
+                Click(Control<RibbonSplitButton>(form, "cmdBringForward"));
+                Assert.Equal(new[] { "Dot", "Box", "Ticker", "Picture" }, Names(c));
+                Click(Editor.Field<RibbonButton>(Editor.Field<UIArrangeManager>(form, "m_Arrange"), "_m_BringToFront"));
+                Assert.Equal(new[] { "Dot", "Ticker", "Picture", "Box" }, Names(c));
+                Click(Control<RibbonSplitButton>(form, "cmdSendBackward"));
+                Assert.Equal(new[] { "Dot", "Ticker", "Box", "Picture" }, Names(c));
+                Click(Editor.Field<RibbonButton>(Editor.Field<UIArrangeManager>(form, "m_Arrange"), "_m_SendToBack"));
+                Assert.Equal(new[] { "Box", "Dot", "Ticker", "Picture" }, Names(c));
+                c.Undo.Undo();
+                Assert.Equal(new[] { "Dot", "Ticker", "Box", "Picture" }, Names(c));
+                c.Undo.Redo();
+                Reopen(form, r => Assert.Equal(new[] { "Box", "Dot", "Ticker", "Picture" }, Names(r)));
+            });
+        }
+
+        private static string[] Names(GraphicsComposition c)
+        {
+            return ((LayerObject)c.Objects[0]).Composition.Objects.OrderBy(o => o.ZIndex).Select(o => o.Name).ToArray();
+        }
+
+        // --- helpers ---
+
+        /// <summary>
+        /// Opens, through the editor's own open path, a saved document whose layer holds a rectangle
+        /// "Box", an ellipse "Dot", a ticker "Ticker" and an image "Picture".
+        /// </summary>
+        private static GraphicsComposition Open(frmmain form)
+        {
+            string file = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() + ".gtxml");
+            using (var factory = new DummyFactory())
+            {
+                var c = new GraphicsComposition(factory.Device, new GraphicsSize(1920, 1080));
+                GraphicsCompositionLayer layer = c.AddLayer().Composition;
+                Add(layer, new RectangleObject(layer), "Box", 100, 100);
+                Add(layer, new EllipseObject(layer), "Dot", 500, 300);
+                Add(layer, new TickerObject(layer), "Ticker", 0, 900);
+                Add(layer, new ImageObject(layer), "Picture", 1200, 200);
+                c.ToDocument().Save(file);
+            }
+            string settings = File.Exists(SettingsFile) ? File.ReadAllText(SettingsFile) : null;
+            try
+            {
+                Invoke(form, "OpenDocument", file);
+            }
+            finally
+            {
+                // Opening adds the file to the shared recent list: put the list back.
+                if (settings == null)
+                    File.Delete(SettingsFile);
+                else
+                    File.WriteAllText(SettingsFile, settings);
+                File.Delete(file);
+            }
+            return Editor.Field<GraphicsInstance>(form, "m_Instance").Composition;
+        }
+
+        private static void Add(GraphicsCompositionLayer layer, GraphicsObject o, string name, float x, float y)
+        {
+            o.Name = name;
+            o.Location = new GraphicsVector(x, y, 0);
+            o.Dimensions = new GraphicsVector(200, 100, 0);
+            layer.Add(o, false);
+        }
+
+        /// <summary>
+        /// Selects the named objects of the first layer, as a click in the layer list does.
+        /// </summary>
+        private static void Select(frmmain form, params string[] names)
+        {
+            GraphicsComposition c = Editor.Field<GraphicsInstance>(form, "m_Instance").Composition;
+            var layer = (LayerObject)c.Objects[0];
+            c.Editor.UnselectAll(null);
+            layer.Composition.Editor.UnselectAll(null);
+            c.Editor.SelectObject(layer);
+            foreach (string name in names)
+                layer.Composition.Editor.SelectObject(c.FindObject(name));
+            form.m_Objects.UpdateSelectedObjects();
+        }
+
+        /// <summary>
+        /// Saves the document as the editor does and gives what opening the file again yields.
+        /// </summary>
+        private static void Reopen(frmmain form, Action<GraphicsComposition> check)
+        {
+            string file = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() + ".gtzip");
+            try
+            {
+                Invoke(form, "SaveDocument", file, false);
+                using (var factory = new DummyFactory())
+                using (var c = new GraphicsComposition(factory.Device, factory.OpenDocument(file)))
+                    check(c);
+            }
+            finally
+            {
+                File.Delete(file);
+            }
+        }
+
+        private static void Invoke(object owner, string method, params object[] args)
+        {
+            owner.GetType().GetMethod(method, BindingFlags.NonPublic | BindingFlags.Instance, null, args.Select(a => a.GetType()).ToArray(), null).Invoke(owner, args);
+        }
+
+        private static T Control<T>(frmmain form, string name)
+        {
+            return (T)typeof(frmmain).GetProperty(name, BindingFlags.NonPublic | BindingFlags.Public | BindingFlags.Instance).GetValue(form);
+        }
+
+        /// <summary>
+        /// Clicks the Windows Forms item that shows a ribbon item (the main part of a split button).
+        /// </summary>
+        private static void Click(RibbonItem item)
+        {
+            var shown = Editor.Field<ToolStripItem>(item, "Item");
+            if (shown is ToolStripSplitButton)
+                ((ToolStripSplitButton)shown).PerformButtonClick();
+            else
+                shown.PerformClick();
+            Application.DoEvents();
+        }
+    }
+}
