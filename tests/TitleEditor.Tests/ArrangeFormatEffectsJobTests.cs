@@ -40,6 +40,105 @@ namespace TitleEditor.Tests
             });
         }
 
+        [Fact]
+        public void Arrange_AlignmentsMoveTheSelectionAsOneBlock()
+        {
+            Editor.Run(form =>
+            {
+                GraphicsComposition c = Open(form);
+                Select(form, "Box", "Dot"); // together 100..700 x 100..400
+                var expected = new[]
+                {
+                    Tuple.Create("cmdAlignRight", 1320f, 100f, 1720f, 300f),
+                    Tuple.Create("cmdAlignBottom", 1320f, 780f, 1720f, 980f),
+                    Tuple.Create("cmdAlignLeft", 0f, 780f, 400f, 980f),
+                    Tuple.Create("cmdAlignTop", 0f, 0f, 400f, 200f),
+                    Tuple.Create("cmdAlignCenter", 660f, 0f, 1060f, 200f),
+                    Tuple.Create("cmdAlignMiddle", 660f, 390f, 1060f, 590f),
+                };
+                foreach (var e in expected)
+                {
+                    Click(Control<RibbonButton>(form, e.Item1));
+                    Assert.Equal(new[] { e.Item2, e.Item3, e.Item4, e.Item5 }, new[] { c.FindObject("Box").X, c.FindObject("Box").Y, c.FindObject("Dot").X, c.FindObject("Dot").Y });
+                }
+                c.Undo.Undo();
+                Assert.Equal(new GraphicsVector(660, 0, 0), c.FindObject("Box").Location);
+                c.Undo.Redo();
+                Reopen(form, r => Assert.Equal(new GraphicsVector(1060, 590, 0), r.FindObject("Dot").Location));
+            });
+        }
+
+        [Fact]
+        public void Arrange_DocksFitTheSelectionToTheComposition()
+        {
+            Editor.Run(form =>
+            {
+                GraphicsComposition c = Open(form);
+                Select(form, "Box");
+                var expected = new[]
+                {
+                    Tuple.Create("cmdDockRight", new GraphicsVector(1720, 0, 0), new GraphicsVector(200, 1080, 0)),
+                    Tuple.Create("cmdDockBottom", new GraphicsVector(0, 980, 0), new GraphicsVector(1920, 100, 0)),
+                    Tuple.Create("cmdDockLeft", new GraphicsVector(0, 0, 0), new GraphicsVector(200, 1080, 0)),
+                    Tuple.Create("cmdDockTop", new GraphicsVector(0, 0, 0), new GraphicsVector(1920, 100, 0)),
+                    Tuple.Create("cmdDockFill", new GraphicsVector(0, 0, 0), new GraphicsVector(1920, 1080, 0)),
+                };
+                foreach (var e in expected)
+                {
+                    Click(Control<RibbonButton>(form, e.Item1));
+                    Assert.Equal(e.Item2, c.FindObject("Box").Location);
+                    Assert.Equal(e.Item3, c.FindObject("Box").Dimensions);
+                    c.Undo.Undo();
+                    Assert.Equal(new GraphicsVector(100, 100, 0), c.FindObject("Box").Location);
+                    Assert.Equal(new GraphicsVector(200, 100, 0), c.FindObject("Box").Dimensions);
+                }
+                c.Undo.Redo();
+                Reopen(form, r => Assert.Equal(new GraphicsVector(1920, 1080, 0), r.FindObject("Box").Dimensions));
+            });
+        }
+
+        [Fact]
+        public void Arrange_GroupPutsTheSelectionIntoANewLayer()
+        {
+            Editor.Run(form =>
+            {
+                GraphicsComposition c = Open(form);
+                Select(form, "Box", "Dot");
+                Click(Control<RibbonButton>(form, "cmdGroup"));
+                Assert.Equal(2, c.Objects.Length);
+                var group = (LayerObject)c.Objects[1];
+                Assert.Equal(new[] { "Box", "Dot" }, group.Composition.Objects.Select(o => o.Name));
+                Assert.Equal(new[] { "Ticker", "Picture" }, ((LayerObject)c.Objects[0]).Composition.Objects.Select(o => o.Name));
+                Assert.Same(group, form.m_Objects.GetFirstSelectedObject());
+                c.Undo.Undo();
+                Assert.Single(c.Objects);
+                Assert.Equal(4, ((LayerObject)c.Objects[0]).Composition.Objects.Length);
+                c.Undo.Redo();
+                Reopen(form, r => Assert.Equal(new[] { "Box", "Dot" }, ((LayerObject)r.Objects[1]).Composition.Objects.Select(o => o.Name)));
+            });
+        }
+
+        [Fact]
+        public void Arrange_AlignLockInTheStatusBarSwitchesSnapping()
+        {
+            Editor.Run(form =>
+            {
+                var lockButton = Control<RibbonToggleButton>(form, "cmdAlignLock");
+                Assert.True(lockButton.Pressed);
+                Assert.True(GraphicsEditor.AlignLock);
+                try
+                {
+                    Click(lockButton);
+                    Assert.False(GraphicsEditor.AlignLock);
+                }
+                finally
+                {
+                    Click(lockButton);
+                }
+                Assert.True(GraphicsEditor.AlignLock);
+            });
+        }
+
         private static string[] Names(GraphicsComposition c)
         {
             return ((LayerObject)c.Objects[0]).Composition.Objects.OrderBy(o => o.ZIndex).Select(o => o.Name).ToArray();
