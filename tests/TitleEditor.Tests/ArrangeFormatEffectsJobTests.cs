@@ -139,6 +139,98 @@ namespace TitleEditor.Tests
             });
         }
 
+        [Fact]
+        public void Format_NumberBoxesSetLocationRotationDimensionsRadiusAndPadding()
+        {
+            Editor.Run(form =>
+            {
+                GraphicsComposition c = Open(form);
+                Select(form, "Box");
+                ShowTab(form, "rFormat");
+                Type(form, "txtLocationY", "130");
+                Type(form, "txtRotateZ", "90");
+                Type(form, "txtDimensionsWidth", "300");
+                Type(form, "txtRadiusX", "12");
+                Click(Control<RibbonButton>(form, "cmdRadiusReset"));
+                Type(form, "txtBoundingY1", "7");
+                Action<GraphicsComposition> check = r =>
+                {
+                    var box = (RectangleObject)r.FindObject("Box");
+                    Assert.Equal(new GraphicsVector(100, 130, 0), box.Location);
+                    Assert.Equal(90f, GraphicsHelper.RadiansToDegrees(box.Transform.Rotate.Z), 3);
+                    Assert.Equal(new GraphicsVector(300, 100, 0), box.Dimensions);
+                    Assert.Equal(GraphicsVector2.Zero, box.Radius);
+                    Assert.Equal(7f, box.Bounding.Padding.Y1);
+                };
+                check(c);
+
+                c.Undo.Undo();
+                Assert.Equal(0f, c.FindObject("Box").Bounding.Padding.Y1);
+                c.Undo.Undo();
+                Assert.Equal(12f, ((RectangleObject)c.FindObject("Box")).RadiusX);
+                c.Undo.Undo();
+                Assert.Equal(0f, ((RectangleObject)c.FindObject("Box")).RadiusX);
+                c.Undo.Undo();
+                Assert.Equal(new GraphicsVector(200, 100, 0), c.FindObject("Box").Dimensions);
+                c.Undo.Undo();
+                Assert.Equal(0f, c.FindObject("Box").Transform.Rotate.Z);
+                c.Undo.Undo();
+                Assert.Equal(new GraphicsVector(100, 100, 0), c.FindObject("Box").Location);
+                for (int i = 0; i < 6; i++)
+                    c.Undo.Redo();
+                check(c);
+                Reopen(form, check);
+            });
+        }
+
+        [Fact]
+        public void Format_GeometryTickerImageCompositingAndBoundingSource()
+        {
+            Editor.Run(form =>
+            {
+                GraphicsComposition c = Open(form);
+                Select(form, "Box");
+                ShowTab(form, "rFormat");
+                ClickGalleryItem(Control<RibbonGallery>(form, "galGeometry"), "Cube");
+                Assert.Equal(GraphicsGeometryType.Cube, c.FindObject("Box").Geometry.Type);
+                Pick(Control<RibbonComboBox>(form, "cboCompositingMode"), Lang.GetText("Blend"));
+                Assert.Equal(GraphicsCompositingMode.Blend, c.FindObject("Box").CompositingMode);
+                ClickMenuItem(Control<RibbonMenu>(form, "mnuBoundingSource"), "Dot");
+                Assert.Equal("Dot", c.FindObject("Box").Bounding.Object);
+
+                Select(form, "Ticker");
+                Pick(Control<RibbonComboBox>(form, "cboTickerType"), "Add");
+                Pick(Control<RibbonComboBox>(form, "cboTickerSpeed"), "5");
+                Pick(Control<RibbonComboBox>(form, "cboTickerDirection"), "Top");
+
+                Select(form, "Picture");
+                Pick(Control<RibbonComboBox>(form, "cboImageSize"), Lang.GetText("Stretch"));
+
+                Action<GraphicsComposition> check = r =>
+                {
+                    Assert.Equal(GraphicsGeometryType.Cube, r.FindObject("Box").Geometry.Type);
+                    Assert.Equal("Dot", r.FindObject("Box").Bounding.Object);
+                    var ticker = (TickerObject)r.FindObject("Ticker");
+                    Assert.Equal(GraphicsTickerType.Add, ticker.TickerType);
+                    Assert.Equal(5f, ticker.TickerSpeed);
+                    Assert.Equal(GraphicsTickerDirection.Top, ticker.TickerDirection);
+                    Assert.Equal(GraphicsBitmapSizeMode.Stretch, ((ImageObject)r.FindObject("Picture")).SizeMode);
+                };
+                check(c);
+                for (int i = 0; i < 6; i++)
+                    c.Undo.Undo();
+                var t = (TickerObject)c.FindObject("Ticker");
+                Assert.Equal(GraphicsTickerType.Replace, t.TickerType);
+                Assert.Equal(GraphicsTickerDirection.Left, t.TickerDirection);
+                Assert.Equal(GraphicsGeometryType.Plane, c.FindObject("Box").Geometry.Type);
+                Assert.True(string.IsNullOrEmpty(c.FindObject("Box").Bounding.Object));
+                for (int i = 0; i < 6; i++)
+                    c.Undo.Redo();
+                check(c);
+                Reopen(form, check);
+            });
+        }
+
         private static string[] Names(GraphicsComposition c)
         {
             return ((LayerObject)c.Objects[0]).Composition.Objects.OrderBy(o => o.ZIndex).Select(o => o.Name).ToArray();
@@ -230,6 +322,55 @@ namespace TitleEditor.Tests
         private static T Control<T>(frmmain form, string name)
         {
             return (T)typeof(frmmain).GetProperty(name, BindingFlags.NonPublic | BindingFlags.Public | BindingFlags.Instance).GetValue(form);
+        }
+
+        /// <summary>
+        /// Types a number into a Format tab box as a person does: the box takes the focus first.
+        /// </summary>
+        private static void Type(frmmain form, string box, string text)
+        {
+            var input = Editor.Field<TextBox>(Control<RibbonControlHost>(form, box).Control, "txtValue");
+            input.Focus();
+            Application.DoEvents();
+            input.Text = text;
+            form.ActiveControl = null;
+            Application.DoEvents();
+        }
+
+        private static void ShowTab(frmmain form, string name)
+        {
+            var tab = Control<RibbonTab>(form, name);
+            typeof(C1Ribbon).GetMethod("Select", BindingFlags.NonPublic | BindingFlags.Instance, null, new[] { typeof(RibbonTab) }, null).Invoke(Editor.Field<C1Ribbon>(tab, "Ribbon"), new object[] { tab });
+            Application.DoEvents();
+        }
+
+        private static void Pick(RibbonComboBox combo, string text)
+        {
+            int i = 0;
+            while (combo.Items[i].Text != text)
+                i++;
+            combo.SelectedIndex = i;
+            Application.DoEvents();
+        }
+
+        private static void ClickGalleryItem(RibbonGallery gallery, string text)
+        {
+            int i = 0;
+            while (gallery.Items[i].Text != text)
+                i++;
+            typeof(RibbonGallery).GetMethod("ItemClicked", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(gallery, new object[] { i });
+            Application.DoEvents();
+        }
+
+        /// <summary>
+        /// Opens a ribbon menu, which fills it, and clicks its item with the given text.
+        /// </summary>
+        private static void ClickMenuItem(RibbonDropDownBase menu, string text)
+        {
+            ((ToolStripDropDownItem)Editor.Field<ToolStripItem>(menu, "Item")).ShowDropDown();
+            Application.DoEvents();
+            Click(menu.Items.Cast<RibbonItem>().First(i => i.Text == text));
+            ((ToolStripDropDownItem)Editor.Field<ToolStripItem>(menu, "Item")).HideDropDown();
         }
 
         /// <summary>
