@@ -1278,10 +1278,13 @@ namespace TitleEditor
                     var io = (ImageObject)go;
                     var om = io.OwnerComposition;
                     // BrowseBitmap receives the bitmap by ref and may replace it. The result is
-                    // written back whether or not it changed, and no undo is recorded for it.
-                    var bmp = io.Bitmap;
-                    UIGraphicsHelper.BrowseBitmap(om, ref bmp);
-                    io.Bitmap = bmp;
+                    // written back whether or not it changed, as one undo step.
+                    using (CreateUndoXML("Image"))
+                    {
+                        var bmp = io.Bitmap;
+                        UIGraphicsHelper.BrowseBitmap(om, ref bmp);
+                        io.Bitmap = bmp;
+                    }
                 }
             }
         }

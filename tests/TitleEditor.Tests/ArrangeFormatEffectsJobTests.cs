@@ -231,6 +231,56 @@ namespace TitleEditor.Tests
             });
         }
 
+        [Fact]
+        public void Format_ImageBrowseChangesThePicture()
+        {
+            Editor.Run(form =>
+            {
+                GraphicsComposition c = Open(form);
+                Select(form, "Picture");
+                ShowTab(form, "rFormat");
+                string png = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() + ".png");
+                using (var bmp = new System.Drawing.Bitmap(8, 4))
+                    bmp.Save(png, System.Drawing.Imaging.ImageFormat.Png);
+                try
+                {
+                    ChooseFile(png, () => Click(Control<RibbonButton>(form, "cmdImageBrowse")));
+                    Func<GraphicsComposition, string> source = r => ((GraphicsBitmapSource)((ImageObject)r.FindObject("Picture")).Bitmap).Source;
+                    Assert.Equal(png, source(c));
+                    c.Undo.Undo();
+                    Assert.Equal("", source(c));
+                    c.Undo.Redo();
+                    Assert.Equal(png, source(c));
+                    Reopen(form, r => Assert.EndsWith(Path.GetFileName(png), source(r))); // packed into the .gtzip
+                }
+                finally
+                {
+                    File.Delete(png);
+                }
+            });
+        }
+
+        /// <summary>
+        /// Runs an action that opens a file dialog, and chooses the given file in it.
+        /// </summary>
+        private static void ChooseFile(string file, Action open)
+        {
+            var timer = new Timer { Interval = 200 };
+            timer.Tick += (s, e) =>
+            {
+                Form dialog = Application.OpenForms.Cast<Form>().FirstOrDefault(f => !(f is frmmain) && f.Visible);
+                if (dialog == null)
+                    return;
+                timer.Stop();
+                var controls = dialog.Controls.Cast<Control>();
+                controls.OfType<ComboBox>().Single(b => b.GetType() == typeof(ComboBox) && b.DropDownStyle == ComboBoxStyle.DropDown).Text = file;
+                controls.OfType<Button>().Single(b => b.Text == "Open").PerformClick();
+            };
+            timer.Start();
+            open();
+            timer.Dispose();
+        }
+
         private static string[] Names(GraphicsComposition c)
         {
             return ((LayerObject)c.Objects[0]).Composition.Objects.OrderBy(o => o.ZIndex).Select(o => o.Name).ToArray();
