@@ -260,6 +260,128 @@ namespace TitleEditor.Tests
             });
         }
 
+        [Fact]
+        public void Effects_OpacitySkewAndCropSlidersWithTheirResets()
+        {
+            Editor.Run(form =>
+            {
+                GraphicsComposition c = Open(form);
+                Select(form, "Box");
+                ShowTab(form, "rEffects");
+                Drag(form, "tbTransparencyHost", 40);
+                Drag(form, "skewX", 10);
+                Drag(form, "skewY", -5);
+                Click(Control<RibbonButton>(form, "cmdSkewReset"));
+                Drag(form, "tbCropX0", 20);
+                Drag(form, "tbCropX1", 90);
+                Drag(form, "tbCropY0", 10);
+                Drag(form, "tbCropY1", 70);
+                Drag(form, "tbCropFeather", 15);
+                Func<GraphicsComposition, GraphicsObject> box = r => r.FindObject("Box");
+                Func<GraphicsComposition, GraphicsVector2> skew = r => Effect(box(r), GraphicsEffectType.Rotate).Angle;
+                Assert.Equal(0.4f, box(c).Opacity);
+                Assert.Equal(GraphicsVector2.Zero, skew(c));
+                Assert.Equal(new GraphicsRange(0.2f, 0.1f, 0.9f, 0.7f), box(c).Crop.Range);
+                Assert.Equal(new GraphicsRange(15, 15, 15, 15), box(c).Crop.Feather);
+                Click(Control<RibbonButton>(form, "cmdCropReset"));
+                Assert.Equal(new GraphicsRange(0, 0, 1, 1), box(c).Crop.Range);
+                Assert.Equal(new GraphicsRange(8, 8, 8, 8), box(c).Crop.Feather);
+
+                c.Undo.Undo();
+                Assert.Equal(new GraphicsRange(15, 15, 15, 15), box(c).Crop.Feather);
+                c.Undo.Undo();
+                Assert.Equal(new GraphicsRange(8, 8, 8, 8), box(c).Crop.Feather);
+                for (int i = 0; i < 4; i++)
+                    c.Undo.Undo();
+                Assert.Equal(new GraphicsRange(0, 0, 1, 1), box(c).Crop.Range);
+                c.Undo.Undo();
+                Assert.Equal(new GraphicsVector2(10, -5), skew(c));
+                c.Undo.Undo();
+                Assert.Equal(new GraphicsVector2(10, 0), skew(c));
+                c.Undo.Undo();
+                Assert.Null(Effect(box(c), GraphicsEffectType.Rotate));
+                c.Undo.Undo();
+                Assert.Equal(1f, box(c).Opacity);
+                for (int i = 0; i < 9; i++)
+                    c.Undo.Redo();
+                Assert.Equal(new GraphicsRange(0.2f, 0.1f, 0.9f, 0.7f), box(c).Crop.Range);
+                Drag(form, "skewY", 30);
+                Reopen(form, r =>
+                {
+                    Assert.Equal(0.4f, box(r).Opacity);
+                    Assert.Equal(new GraphicsVector2(0, 30), skew(r));
+                    Assert.Equal(new GraphicsRange(0.2f, 0.1f, 0.9f, 0.7f), box(r).Crop.Range);
+                    Assert.Equal(new GraphicsRange(15, 15, 15, 15), box(r).Crop.Feather);
+                });
+            });
+        }
+
+        [Fact]
+        public void Effects_ShadowAndReflectionGalleriesFlipsAndMask()
+        {
+            Editor.Run(form =>
+            {
+                GraphicsComposition c = Open(form);
+                Select(form, "Box");
+                ShowTab(form, "rEffects");
+                ClickGalleryItem(Control<RibbonGallery>(form, "galShadow"), Lang.GetText("BottomRightSmooth"));
+                ClickGalleryItem(Control<RibbonGallery>(form, "galReflection"), Lang.GetText("Half"));
+                ClickCheckBox(Control<RibbonCheckBox>(form, "chkVertical"));
+                ClickCheckBox(Control<RibbonCheckBox>(form, "chkHorizontal"));
+                ClickMenuItem(Control<RibbonMenu>(form, "mnuMask"), "Dot");
+                Action<GraphicsComposition> check = r =>
+                {
+                    GraphicsObject box = r.FindObject("Box");
+                    GraphicsEffect shadow = Effect(box, GraphicsEffectType.Shadow);
+                    Assert.Equal(new GraphicsVector2(5, 5), shadow.Offset);
+                    Assert.Equal(3f, shadow.BlurAmount);
+                    Assert.Equal(0.5f, Effect(box, GraphicsEffectType.Reflection).Depth);
+                    Assert.NotNull(Effect(box, GraphicsEffectType.FlipVertical));
+                    Assert.NotNull(Effect(box, GraphicsEffectType.FlipHorizontal));
+                    Assert.Equal("Dot", box.Mask.Object);
+                };
+                check(c);
+                for (int i = 0; i < 5; i++)
+                    c.Undo.Undo();
+                Assert.Empty(Effects(c.FindObject("Box")));
+                Assert.True(string.IsNullOrEmpty(c.FindObject("Box").Mask.Object));
+                for (int i = 0; i < 5; i++)
+                    c.Undo.Redo();
+                check(c);
+                Reopen(form, check);
+            });
+        }
+
+        private static GraphicsEffect Effect(GraphicsObject o, GraphicsEffectType type)
+        {
+            return Effects(o).SingleOrDefault(e => e.Type == type);
+        }
+
+        private static GraphicsEffect[] Effects(GraphicsObject o)
+        {
+            return Enumerable.Range(0, o.Effects.Count).Select(i => (GraphicsEffect)o.Effects[i]).ToArray();
+        }
+
+        /// <summary>
+        /// Drags an Effects tab slider to a value: press on the bar, move, release.
+        /// </summary>
+        private static void Drag(frmmain form, string host, int value)
+        {
+            TrackBar bar = ((UITrackTextBar)Control<RibbonControlHost>(form, host).Control).tbValue;
+            var press = new MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0);
+            typeof(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(bar, new object[] { press });
+            bar.Value = value;
+            typeof(Control).GetMethod("OnMouseUp", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(bar, new object[] { press });
+            Application.DoEvents();
+        }
+
+        private static void ClickCheckBox(RibbonCheckBox box)
+        {
+            var check = ((ToolStripControlHost)Editor.Field<ToolStripItem>(box, "Item")).Control;
+            typeof(CheckBox).GetMethod("OnClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(check, new object[] { EventArgs.Empty });
+            Application.DoEvents();
+        }
+
         /// <summary>
         /// Runs an action that opens a file dialog, and chooses the given file in it.
         /// </summary>
