@@ -46,9 +46,20 @@ namespace C1.Win.C1Ribbon
         internal override void Hook(ToolStripItem it)
         {
             base.Hook(it);
-            ((ToolStripDropDownItem)it).DropDownOpening += (s, e) => RaiseDropDown();
+            ((ToolStripDropDownItem)it).DropDownOpening += (s, e) => { RaiseDropDown(); AttachHosts(((ToolStripDropDownItem)it).DropDown); };
             Item = it;
             FillDropDown();
+        }
+
+        // Refilling a drop-down's items takes hosted controls (galleries, colour swatches, sliders) off it under
+        // Mono, so they are not shown: puts them back before it opens.
+        internal static void AttachHosts(ToolStripDropDown d)
+        {
+            foreach (ToolStripItem i in d.Items)
+            {
+                var h = i as ToolStripControlHost;
+                if (h != null && h.Control.Parent != d) d.Controls.Add(h.Control);
+            }
         }
 
         // Closes the drop-down that holds a hosted control, and the menus it was opened from.
@@ -264,7 +275,7 @@ namespace C1.Win.C1Ribbon
             inlineHost = new ToolStripControlHost(inlinePanel);
             fullHost = new ToolStripControlHost(full);
             MenuItems = new RibbonItemCollection(new MenuOwner(this));
-            menu.Opening += (s, e) => RaiseDropDown();
+            menu.Opening += (s, e) => { RaiseDropDown(); AttachHosts(menu); };
             arrow.Click += (s, e) => menu.Show(arrow, new Point(0, arrow.Height));
             FillMenu();
             Resize();

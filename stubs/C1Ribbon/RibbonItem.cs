@@ -348,8 +348,15 @@ namespace C1.Win.C1Ribbon
 
         public RibbonControlHost(Control control)
         {
-            host = new ToolStripControlHost(control);
+            host = new Host(control);
             control.Click += (s, e) => RaiseClick();
+        }
+
+        // Shows the control at its own size, not at its preferred one (a docked slider's is 0 wide).
+        class Host : ToolStripControlHost
+        {
+            public Host(Control c) : base(c) { }
+            public override Size GetPreferredSize(Size constrainingSize) { return Control.Size; }
         }
 
         public Control Control { get { return host.Control; } }
