@@ -368,6 +368,7 @@ namespace TitleEditor.Tests
         private static void Drag(frmmain form, string host, int value)
         {
             TrackBar bar = ((UITrackTextBar)Control<RibbonControlHost>(form, host).Control).tbValue;
+            Assert.True(bar.Width > 0, host + " shows its slider");
             var press = new MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0);
             typeof(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(bar, new object[] { press });
             bar.Value = value;
@@ -525,12 +526,23 @@ namespace TitleEditor.Tests
             Application.DoEvents();
         }
 
+        /// <summary>
+        /// Clicks a gallery item where it is shown: in the ribbon or in the gallery's opened drop-down.
+        /// </summary>
         private static void ClickGalleryItem(RibbonGallery gallery, string text)
         {
             int i = 0;
             while (gallery.Items[i].Text != text)
                 i++;
-            typeof(RibbonGallery).GetMethod("ItemClicked", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(gallery, new object[] { i });
+            var dropDown = Editor.Field<ToolStripItem>(gallery, "Item") as ToolStripDropDownItem;
+            if (dropDown != null)
+                dropDown.ShowDropDown();
+            Application.DoEvents();
+            var view = Editor.Field<Control>(gallery, dropDown != null ? "full" : "inline");
+            Assert.NotNull(view.Parent);
+            var cell = (System.Drawing.Rectangle)view.GetType().GetMethod("Cell", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(view, new object[] { i });
+            var click = new MouseEventArgs(MouseButtons.Left, 1, cell.X + cell.Width / 2, cell.Y + cell.Height / 2, 0);
+            typeof(Control).GetMethod("OnMouseClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(view, new object[] { click });
             Application.DoEvents();
         }
 
