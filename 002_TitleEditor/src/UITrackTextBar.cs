@@ -279,6 +279,9 @@ namespace TitleEditor
                         value = tbValue.Minimum;
                     if (value > tbValue.Maximum)
                         value = tbValue.Maximum;
+                    // A typed value is a change of its own, as a drag of the slider is.
+                    if (value != tbValue.Value)
+                        OnBeginChange();
                     tbValue.Value = value;
                 }
             }

@@ -268,7 +268,9 @@ namespace TitleEditor.Tests
                 GraphicsComposition c = Open(form);
                 Select(form, "Box");
                 ShowTab(form, "rEffects");
-                Drag(form, "tbTransparencyHost", 40);
+                var opacity = (UITrackTextBar)Control<RibbonControlHost>(form, "tbTransparencyHost").Control;
+                Assert.True(opacity.tbValue.Width > 0);
+                opacity.txtValue.Text = "40"; // typed into the slider's box
                 Drag(form, "skewX", 10);
                 Drag(form, "skewY", -5);
                 Click(Control<RibbonButton>(form, "cmdSkewReset"));
