@@ -279,6 +279,11 @@ namespace C1.Win.C1Ribbon
                     n = 0;
                 }
                 row.Bounds = new Rectangle(x, y, sz.Width, large ? BodyHeight : sz.Height);
+                // Measured again once the row has laid its items out: a first measure can be short (a drop-down
+                // button's lacks its image), which would leave the item in the row's hidden overflow.
+                row.PerformLayout();
+                sz.Width = Math.Max(sz.Width, RowSize(row).Width);
+                row.Width = sz.Width;
                 y += sz.Height;
                 colW = Math.Max(colW, sz.Width);
                 n++;
@@ -302,7 +307,10 @@ namespace C1.Win.C1Ribbon
             {
                 if (!i.Available) continue;
                 var host = i as ToolStripControlHost;
-                Size s = host != null ? host.Control.Size : i.GetPreferredSize(Size.Empty);
+                Size s = i.GetPreferredSize(Size.Empty);
+                // A hosted control keeps its height; its width is what the host asks for at least (a check box
+                // measures its text only here).
+                if (host != null) s = new Size(Math.Max(s.Width, host.Control.Width), host.Control.Height);
                 w += s.Width + i.Margin.Horizontal;
                 h = Math.Max(h, s.Height + i.Margin.Vertical);
             }
