@@ -516,11 +516,11 @@ namespace TitleEditor.Tests
         {
             var tab = Control<RibbonTab>(form, name);
             typeof(C1Ribbon).GetMethod("Select", BindingFlags.NonPublic | BindingFlags.Instance, null, new[] { typeof(RibbonTab) }, null).Invoke(Editor.Field<C1Ribbon>(tab, "Ribbon"), new object[] { tab });
-            Application.DoEvents();
             // Every item of the tab's groups is shown, none left in a row's hidden overflow.
             foreach (RibbonGroup g in tab.Groups.Where(g => g.Visible))
                 foreach (RibbonItem i in g.Items)
                     Assert.True((Editor.Field<ToolStripItem>(i, "Item") ?? new ToolStripButton()).Placement != ToolStripItemPlacement.Overflow, i.Name + " is shown");
+            Application.DoEvents();
         }
 
         private static void Pick(RibbonComboBox combo, string text)
