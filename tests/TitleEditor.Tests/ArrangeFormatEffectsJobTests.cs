@@ -25,6 +25,7 @@ namespace TitleEditor.Tests
             {
                 GraphicsComposition c = Open(form);
                 Select(form, "Box");
+                ShowTab(form, "rHome");
                 Click(Control<RibbonSplitButton>(form, "cmdBringForward"));
                 Assert.Equal(new[] { "Dot", "Box", "Ticker", "Picture" }, Names(c));
                 Click(Editor.Field<RibbonButton>(Editor.Field<UIArrangeManager>(form, "m_Arrange"), "_m_BringToFront"));
@@ -47,6 +48,7 @@ namespace TitleEditor.Tests
             {
                 GraphicsComposition c = Open(form);
                 Select(form, "Box", "Dot"); // together 100..700 x 100..400
+                ShowTab(form, "rHome");
                 var expected = new[]
                 {
                     Tuple.Create("cmdAlignRight", 1320f, 100f, 1720f, 300f),
@@ -75,6 +77,7 @@ namespace TitleEditor.Tests
             {
                 GraphicsComposition c = Open(form);
                 Select(form, "Box");
+                ShowTab(form, "rHome");
                 var expected = new[]
                 {
                     Tuple.Create("cmdDockRight", new GraphicsVector(1720, 0, 0), new GraphicsVector(200, 1080, 0)),
@@ -104,6 +107,7 @@ namespace TitleEditor.Tests
             {
                 GraphicsComposition c = Open(form);
                 Select(form, "Box", "Dot");
+                ShowTab(form, "rHome");
                 Click(Control<RibbonButton>(form, "cmdGroup"));
                 Assert.Equal(2, c.Objects.Length);
                 var group = (LayerObject)c.Objects[1];
@@ -204,6 +208,7 @@ namespace TitleEditor.Tests
                 Pick(Control<RibbonComboBox>(form, "cboTickerDirection"), "Top");
 
                 Select(form, "Picture");
+                ShowTab(form, "rHome"); // the Image group
                 Pick(Control<RibbonComboBox>(form, "cboImageSize"), Lang.GetText("Stretch"));
 
                 Action<GraphicsComposition> check = r =>
@@ -238,7 +243,7 @@ namespace TitleEditor.Tests
             {
                 GraphicsComposition c = Open(form);
                 Select(form, "Picture");
-                ShowTab(form, "rFormat");
+                ShowTab(form, "rHome"); // the Image group
                 string png = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() + ".png");
                 using (var bmp = new System.Drawing.Bitmap(8, 4))
                     bmp.Save(png, System.Drawing.Imaging.ImageFormat.Png);
