@@ -28,11 +28,11 @@ namespace TitleEditor.Tests
                 ShowTab(form, "rHome");
                 Click(Control<RibbonSplitButton>(form, "cmdBringForward"));
                 Assert.Equal(new[] { "Dot", "Box", "Ticker", "Picture" }, Names(c));
-                Click(Editor.Field<RibbonButton>(Editor.Field<UIArrangeManager>(form, "m_Arrange"), "_m_BringToFront"));
+                ClickMenuItem(Control<RibbonSplitButton>(form, "cmdBringForward"), Lang.GetText("BringToFront"));
                 Assert.Equal(new[] { "Dot", "Ticker", "Picture", "Box" }, Names(c));
                 Click(Control<RibbonSplitButton>(form, "cmdSendBackward"));
                 Assert.Equal(new[] { "Dot", "Ticker", "Box", "Picture" }, Names(c));
-                Click(Editor.Field<RibbonButton>(Editor.Field<UIArrangeManager>(form, "m_Arrange"), "_m_SendToBack"));
+                ClickMenuItem(Control<RibbonSplitButton>(form, "cmdSendBackward"), Lang.GetText("SendToBack"));
                 Assert.Equal(new[] { "Box", "Dot", "Ticker", "Picture" }, Names(c));
                 c.Undo.Undo();
                 Assert.Equal(new[] { "Dot", "Ticker", "Box", "Picture" }, Names(c));
@@ -123,7 +123,7 @@ namespace TitleEditor.Tests
         }
 
         [Fact]
-        public void Arrange_AlignLockInTheStatusBarSwitchesSnapping()
+        public void Arrange_AlignLockInTheStatusBarTurnsSnappingOffAndOn()
         {
             Editor.Run(form =>
             {
@@ -415,8 +415,6 @@ namespace TitleEditor.Tests
         {
             return ((LayerObject)c.Objects[0]).Composition.Objects.OrderBy(o => o.ZIndex).Select(o => o.Name).ToArray();
         }
-
-        // --- helpers ---
 
         /// <summary>
         /// Opens, through the editor's own open path, a saved document whose layer holds a rectangle
