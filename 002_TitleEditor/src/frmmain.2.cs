@@ -318,7 +318,8 @@ namespace TitleEditor
                 }
                 else
                 {
-                    y = width / (height * fr);
+                    height = width / fr;
+                    y = (size.Height - height) / 2f;
                 }
 
                 // The checked conversion throws on overflow instead of wrapping, and the catch
@@ -549,7 +550,6 @@ namespace TitleEditor
         private void SaveAlriLor()
         {
             string szFilePath, szName;
-            int I, pos;
             string[] arCast; string szCast;
             if (string.IsNullOrEmpty(m_Filename))
             {
@@ -558,11 +558,7 @@ namespace TitleEditor
             }
             else
             {
-                // The name is the text between the last backslash and the last dot; a path with no
-                // dot in its file name would make the Substring length negative and throw.
-                pos = m_Filename.LastIndexOf(@"\");
-                I = m_Filename.LastIndexOf(".");
-                szName = m_Filename.Substring(pos + 1, I - (pos + 1));
+                szName = System.IO.Path.GetFileNameWithoutExtension(m_Filename);
             }
 
             if (!string.IsNullOrEmpty(szName))
@@ -571,7 +567,7 @@ namespace TitleEditor
                 arCast = new[] { "dCast", "xMix" };
                 foreach (string szDir in arCast)
                 {
-                    szFilePath = System.IO.Path.Combine(Environment.ExpandEnvironmentVariables("%ProgramData%"), @"EvlaRo\" + szDir + @"\Titles");
+                    szFilePath = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), @"EvlaRo\" + szDir + @"\Titles");
                     // Only title folders that already exist receive a copy; each gets a "My"
                     // subfolder, and an existing file is overwritten only after the user confirms.
                     if (System.IO.Directory.Exists(szFilePath))

@@ -174,6 +174,7 @@ namespace TitleEditor
 					// overwriting the original file.
 					m_Filename = null;
 					UpdateInstance(GTMain.Factory.CreateInstance(doc));
+					UpdateTitle();
 				}
 			}
 			catch (Exception ex)

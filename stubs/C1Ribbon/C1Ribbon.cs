@@ -435,10 +435,16 @@ namespace C1.Win.C1Ribbon
 
         void Fill()
         {
-            strip.Items.Clear();
-            foreach (RibbonItem i in LeftPaneItems) strip.Items.Add(i.GetItem(Place.StatusBar));
-            strip.Items.Add(spring);
-            foreach (RibbonItem i in RightPaneItems) strip.Items.Add(i.GetItem(Place.StatusBar));
+            var want = new List<ToolStripItem>();
+            foreach (RibbonItem i in LeftPaneItems) want.Add(i.GetItem(Place.StatusBar));
+            want.Add(spring);
+            foreach (RibbonItem i in RightPaneItems) want.Add(i.GetItem(Place.StatusBar));
+            // Items already in place stay: under Mono a hosted control (the zoom bar) taken out and put back
+            // is no longer shown.
+            int k = 0;
+            while (k < want.Count && k < strip.Items.Count && strip.Items[k] == want[k]) k++;
+            while (strip.Items.Count > k) strip.Items.RemoveAt(k);
+            for (; k < want.Count; k++) strip.Items.Add(want[k]);
         }
 
         public void BeginInit() { }
