@@ -39,11 +39,11 @@ namespace TitleEditor
         }
 
         /// <summary>
-        /// Puts a file at the top of the recent list (once), keeping the newest ten.
+        /// Puts a file at the top of the recent list (once, whatever its casing), keeping the newest ten.
         /// </summary>
         public void AddRecent(string filename)
         {
-            m_Recent.Remove(filename);
+            m_Recent.RemoveAll(f => string.Equals(f, filename, StringComparison.OrdinalIgnoreCase));
             m_Recent.Insert(0, filename);
             if (m_Recent.Count > MAX_RECENT)
                 m_Recent.RemoveRange(MAX_RECENT, m_Recent.Count - MAX_RECENT);

@@ -657,9 +657,6 @@ namespace TitleEditor
 
         private void AddRecent(string szFilename)
         {
-            // Paths are lower-cased so the same file opened with different casing is stored once
-            // in the recent list.
-            szFilename = szFilename.ToLower();
             var s = new Settings();
             s.AddRecent(szFilename);
             s.Save();

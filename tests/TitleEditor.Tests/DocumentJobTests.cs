@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Diagnostics;
 using System.IO;
-using System.IO.Compression;
 using System.Linq;
 using System.Reflection;
 using System.Runtime.InteropServices;
@@ -39,24 +38,33 @@ namespace TitleEditor.Tests
             Directory.Delete(m_Dir, true);
         }
 
-        // Runs body while a timer answers the dialogs it opens, one answer per dialog, in order.
+        // Runs body while a timer answers the dialogs it opens, one answer per dialog, in order; a
+        // dialog beyond them (an error message) is closed and fails the test.
         private static void Answering(Action body, params Action<Form>[] answers)
         {
             var queue = new Queue<Action<Form>>(answers);
             var seen = new HashSet<Form>();
+            var unexpected = new List<string>();
             using (var timer = new System.Windows.Forms.Timer { Interval = 50 })
             {
                 timer.Tick += (s, e) =>
                 {
                     Form dialog = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Modal && f.Visible && !seen.Contains(f));
-                    if (dialog == null || queue.Count == 0)
+                    if (dialog == null)
                         return;
                     seen.Add(dialog);
-                    queue.Dequeue()(dialog);
+                    if (queue.Count > 0)
+                        queue.Dequeue()(dialog);
+                    else
+                    {
+                        unexpected.Add(string.Join(" ", dialog.Controls.Cast<Control>().Select(c => c.Text)));
+                        dialog.Close();
+                    }
                 };
                 timer.Start();
                 body();
             }
+            Assert.Empty(unexpected);
             Assert.Empty(queue);
         }
 
@@ -151,6 +159,133 @@ namespace TitleEditor.Tests
                 Assert.Equal(new[] { "Box" }, Names(form));
                 AssertShows(form, Lang.GetText("Untitled"), GraphicsFormat.LANDSCAPE_HD720);
             });
+        }
+        [Fact]
+        public void Open_ThroughDialogArgumentAndRecentList()
+        {
+            string[] made = MakeDocuments();
+            Editor.Run(form =>
+            {
+                Answering(() => Key(form, Keys.Control | Keys.O), Type(made[0], "Open"));
+                Assert.Equal(new[] { "Box" }, Names(form));
+                AssertShows(form, "Made.gtxml", GraphicsFormat.LANDSCAPE_HD720);
+                Answering(() => Click(form.cmdOpen), Type(made[1], "Open"));
+                AssertShows(form, "Made.gtzip", GraphicsFormat.LANDSCAPE_HD720);
+
+                // Newest first, kept in the settings; the menu's entry opens its file.
+                Assert.Equal(Enumerable.Reverse(made), new Settings().GetRecent().Take(2));
+                Assert.Equal(made[1], form.rAppMenu.RightPaneItems[0].Tag);
+                Answering(() => Click(form.rAppMenu.RightPaneItems[1]));
+                AssertShows(form, "Made.gtxml", GraphicsFormat.LANDSCAPE_HD720);
+                Assert.Equal(new[] { "Box" }, Names(form));
+            });
+
+            // The program's argument: a started editor opens it and lists it as recent in its own settings.
+            string config = Path.Combine(m_Dir, "config"), settings = Path.Combine(config, "TitleEditor", "settings.txt");
+            var start = new ProcessStartInfo("mono", "\"" + typeof(frmmain).Assembly.Location + "\" \"" + made[1] + "\"") { UseShellExecute = false };
+            start.EnvironmentVariables["XDG_CONFIG_HOME"] = config;
+            using (Process editor = Process.Start(start))
+            {
+                try
+                {
+                    for (int i = 0; i < 300 && !(File.Exists(settings) && File.ReadAllText(settings).Contains(made[1])); i++)
+                        Thread.Sleep(100);
+                    Assert.Contains("Recent=" + made[1], File.ReadAllLines(settings));
+                }
+                finally
+                {
+                    editor.Kill();
+                    editor.WaitForExit();
+                }
+            }
+        }
+
+        [Fact]
+        public void SaveAndSaveAs_WriteGtxmlAndGtzipWithThumbnail()
+        {
+            string xml = Path.Combine(m_Dir, "saved.gtxml"), zip = Path.Combine(m_Dir, "saved.gtzip");
+            Editor.Run(form =>
+            {
+                AddBox(form, "Box");
+                Answering(() => Key(form, Keys.Control | Keys.S), Type(xml, "Save"));
+                AssertShows(form, "saved.gtxml", GraphicsFormat.LANDSCAPE_HD1080);
+                Assert.Equal(0, Instance(form).Composition.Undo.CheckpointCount);
+
+                AddBox(form, "Second");
+                Key(form, Keys.Control | Keys.S); // to the same file, no dialog
+                Answering(() => Click(form.cmdSaveAs), Type(zip, "Save"));
+                AssertShows(form, "saved.gtzip", GraphicsFormat.LANDSCAPE_HD1080);
+            });
+            using (var factory = new DummyFactory())
+                foreach (string file in new[] { xml, zip })
+                    using (var c = new GraphicsComposition(factory.Device, factory.OpenDocument(file)))
+                        Assert.Equal(new[] { "Box", "Second" }, c.Objects.OfType<LayerObject>().First().Composition.Objects.Select(o => o.Name));
+            using (var png = new System.Drawing.Bitmap(new MemoryStream(GraphicsDocumentZip.GetThumbnail(zip))))
+                Assert.Equal(new System.Drawing.Size(640, 360), png.Size);
+        }
+
+        [Fact]
+        public void SaveToTitleFolders_AsksNameThenOverwrite()
+        {
+            string titles = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "EvlaRo");
+            string saved = Path.Combine(titles, "dCast", "Titles", "My", "Named.gtzip");
+            Assert.False(Directory.Exists(titles));
+            Directory.CreateDirectory(Path.Combine(titles, "dCast", "Titles"));
+            try
+            {
+                Editor.Run(form =>
+                {
+                    AddBox(form, "Box");
+                    Answering(() => Click(form.cmdSavedCast), Type("Named", "OK"));
+                    Assert.True(File.Exists(saved));
+                    Assert.False(Directory.Exists(Path.Combine(titles, "xMix"))); // only folders that exist
+                    AssertShows(form, Lang.GetText("Untitled"), GraphicsFormat.LANDSCAPE_HD1080);
+
+                    File.WriteAllText(saved, "");
+                    Answering(() => Click(form.cmdSavedCast), Type("Named", "OK"), Press("No"));
+                    Assert.Equal(0, new FileInfo(saved).Length);
+                    Answering(() => Click(form.cmdSavedCast), Type("Named", "OK"), Press("Yes"));
+                    Assert.NotEqual(0, new FileInfo(saved).Length);
+                });
+            }
+            finally
+            {
+                Directory.Delete(titles, true);
+            }
+        }
+
+        [Fact]
+        public void SavePrompt_GuardsAChangedDocument()
+        {
+            string file = Path.Combine(m_Dir, "kept.gtxml");
+            Editor.Run(form =>
+            {
+                Answering(() => Click(form.cmdSaveAs), Type(file, "Save"));
+                AddBox(form, "Box");
+
+                // Closing the window: Cancel keeps it open with the change.
+                Answering(() => form.Close(), Press("Cancel"));
+                Assert.True(form.Visible);
+                // Replacing it by a new document: Yes saves it first, then the new document comes.
+                Answering(() => Click(form.cmdNew), Press("Yes"), Choose(GraphicsFormat.LANDSCAPE_HD720));
+                Assert.Equal(new GraphicsSize(1280, 720), Instance(form).Document.Size);
+                Assert.Contains("Box", File.ReadAllText(file));
+                // An unchanged document is replaced without a question.
+                Answering(() => Click(form.cmdNew), Choose(GraphicsFormat.LANDSCAPE_HD1080));
+            });
+        }
+
+        [Fact]
+        public void ExportPNG_WritesAPictureOfTheDocumentsSize()
+        {
+            string png = Path.Combine(m_Dir, "frame.png");
+            Editor.Run(form =>
+            {
+                Answering(() => Key(form, Keys.Control | Keys.N), Choose(GraphicsFormat.PORTRAIT_HD1280));
+                Answering(() => Click(form.cmdExportPNG), Type(png, "Save"));
+            });
+            using (var image = new System.Drawing.Bitmap(png))
+                Assert.Equal(new System.Drawing.Size(720, 1280), image.Size);
         }
     }
 }
