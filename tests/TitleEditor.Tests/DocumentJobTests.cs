@@ -92,9 +92,15 @@ namespace TitleEditor.Tests
             };
         }
 
+        // The Windows Forms item that shows a ribbon item.
+        private static ToolStripItem Shown(RibbonItem item)
+        {
+            return (ToolStripItem)typeof(RibbonItem).GetField("Item", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(item);
+        }
+
         private static void Click(RibbonItem item)
         {
-            ((ToolStripItem)typeof(RibbonItem).GetField("Item", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(item)).PerformClick();
+            Shown(item).PerformClick();
         }
 
         private static void Key(frmmain form, Keys keys)
@@ -286,6 +292,123 @@ namespace TitleEditor.Tests
             });
             using (var image = new System.Drawing.Bitmap(png))
                 Assert.Equal(new System.Drawing.Size(720, 1280), image.Size);
+        }
+        private static void Raise(object c, string method, EventArgs e)
+        {
+            c.GetType().GetMethod(method, BindingFlags.NonPublic | BindingFlags.Instance, null, new[] { e.GetType() }, null).Invoke(c, new object[] { e });
+        }
+
+        // Holds Ctrl down as Mono's X11 driver records it: Control.ModifierKeys reads its key state table.
+        private static void HoldCtrl(bool down)
+        {
+            object keyboard = typeof(Control).Assembly.GetType("System.Windows.Forms.XplatUIX11").GetField("Keyboard", BindingFlags.NonPublic | BindingFlags.Static).GetValue(null);
+            var keys = (byte[])keyboard.GetType().GetField("key_state_table", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(keyboard);
+            keys[(int)Keys.ControlKey] = (byte)(down ? 0x80 : 0);
+        }
+
+        [Fact]
+        public void View_ZoomPanFitSafeAreasAndStatusBar()
+        {
+            Editor.Run(form =>
+            {
+                GraphicsInstance instance = Instance(form);
+                var zoom = (TrackBar)((ToolStripControlHost)Shown(form.tbZoom)).Control;
+                Assert.Same(form.cStatusBar, zoom.Parent.Parent);
+                zoom.Value = 200;
+                Assert.Equal(2f, instance.PanZoom.Z);
+                Assert.True(form.ContentVScroll.Visible);
+                HoldCtrl(true);
+                try { Raise(form.pctPreview, "OnMouseWheel", new MouseEventArgs(MouseButtons.None, 0, 10, 10, 120)); }
+                finally { HoldCtrl(false); }
+                Assert.Equal(212, form.tbZoom.Value);
+                Assert.Equal(2.12f, instance.PanZoom.Z, 3);
+
+                // The wheel alone pans down, the scroll bars pan either way (1000 is half the frame).
+                Raise(form.pctPreview, "OnMouseWheel", new MouseEventArgs(MouseButtons.None, 0, 10, 10, -1200));
+                Assert.Equal(120 * 540 / 1000f, instance.PanZoom.Y, 3);
+                form.ContentHScroll.Value = 500;
+                Assert.Equal(480f, instance.PanZoom.X, 3);
+
+                // Fit to window: whole frame, in the format's proportions, also in a narrow window.
+                Answering(() => Click(form.cmdFitWindow));
+                Assert.Equal(new GraphicsVector(0, 0, 1), instance.PanZoom);
+                Assert.False(form.ContentHScroll.Visible);
+                int width = form.Width;
+                form.Width = 700;
+                Assert.Equal(1920 / 1080f, form.pctPreview.Width / (float)form.pctPreview.Height, 1);
+                form.Width = width;
+
+                Assert.True(instance.SafeAreasVisible); // shown from the start
+                Answering(() => Click(form.cmdSafeAreas));
+                Assert.False(instance.SafeAreasVisible);
+                Answering(() => Click(form.cmdSafeAreas));
+                Assert.True(instance.SafeAreasVisible);
+
+                // The status bar: format, frame rate, position of the mouse in the frame.
+                Assert.Equal(Lang.GetText("LANDSCAPE_HD1080"), form.lblFormat.Text);
+                form.lblFPS.Text = "";
+                Raise(form.timTick, "OnTick", EventArgs.Empty);
+                Assert.Matches(@"^\d+ FPS$", form.lblFPS.Text);
+                Raise(form.pctPreview, "OnMouseMove", new MouseEventArgs(MouseButtons.None, 0, form.pctPreview.Width / 2, form.pctPreview.Height / 2, 0));
+                Assert.Equal(new[] { 960f, 540f }, form.lblPosition.Text.Split(',').Select(v => (float)Math.Round(float.Parse(v) / 10) * 10));
+            });
+        }
+
+        [Fact]
+        public void Language_IsSavedAndTheProgramStartsAgainInIt()
+        {
+            // The started program's runtime writes the assemblies it loads to this log.
+            string log = Path.Combine(m_Dir, "started.log");
+            StartTests.RunOnUiThread(() =>
+            {
+                frmmain form = Program.Start();
+                form.Show();
+                Application.DoEvents();
+                RibbonItem english = form.mnuLanguage.Items.Cast<RibbonItem>().Single();
+                Assert.Equal("English", english.Text);
+                var env = new Dictionary<string, string> { { "MONO_LOG_LEVEL", "info" }, { "MONO_LOG_MASK", "asm" }, { "MONO_LOG_DEST", log } };
+                foreach (var v in env)
+                    Environment.SetEnvironmentVariable(v.Key, v.Value);
+                try { Click(english); }
+                finally
+                {
+                    foreach (var v in env)
+                        Environment.SetEnvironmentVariable(v.Key, null);
+                }
+                Assert.True(form.IsDisposed); // this window's thread ended
+                GTMain.Shutdown();
+            });
+            Assert.Equal("en", new Settings().GetString("Language", ""));
+            for (int i = 0; i < 100 && !(File.Exists(log) && File.ReadAllText(log).Contains(Application.ExecutablePath)); i++)
+                Thread.Sleep(100);
+            Assert.Contains("'" + Application.ExecutablePath + "'", File.ReadAllText(log));
+            // Started again, the editor is in the saved language: its menu marks it.
+            Editor.Run(form => Assert.NotNull(form.mnuLanguage.Items[0].LargeImage));
+        }
+
+        [Fact]
+        public void CopyData_OpensTheHandedOverPath()
+        {
+            string file = MakeDocuments()[1];
+            Editor.Run(form =>
+            {
+                IntPtr text = Marshal.StringToHGlobalUni(file);
+                var data = new COPYDATASTRUCT { cbData = file.Length * 2, lpData = text };
+                IntPtr lParam = Marshal.AllocHGlobal(Marshal.SizeOf(data));
+                try
+                {
+                    Marshal.StructureToPtr(data, lParam, false);
+                    var message = Message.Create(form.Handle, 0x4A, IntPtr.Zero, lParam);
+                    Answering(() => typeof(Form).GetMethod("WndProc", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, new object[] { message }));
+                }
+                finally
+                {
+                    Marshal.FreeHGlobal(lParam);
+                    Marshal.FreeHGlobal(text);
+                }
+                AssertShows(form, "Made.gtzip", GraphicsFormat.LANDSCAPE_HD720);
+                Assert.Equal(new[] { "Box" }, Names(form));
+            });
         }
     }
 }
