@@ -34,9 +34,9 @@ Public MustInherit Class GraphicsBase
 
     ' IDisposable
     Protected Overridable Sub Dispose(disposing As Boolean)
-        ' Runs DisposeInternal at most once, whether reached from Dispose or the finalizer.
-        ' The disposing flag does not change what is released.
-        If Not Me.disposedValue Then
+        ' Runs DisposeInternal at most once, from Dispose only: when the finalizer runs, the
+        ' objects it would release may have been finalized already.
+        If Not Me.disposedValue And disposing Then
             DisposeInternal()
         End If
         Me.disposedValue = True
