@@ -869,7 +869,6 @@ namespace TitleEditor
             Load += frmmain_Load;
             FormClosing += frmmain_FormClosing;
             KeyPress += frmmain_KeyPress;
-            MouseWheel += pctPreview_MouseWheel;
             m_PanZoom = new GraphicsVector(0f, 0f, 1f);
             m_StopWatch = null;
             m_Updating = 0;

@@ -298,6 +298,13 @@ namespace TitleEditor.Tests
             c.GetType().GetMethod(method, BindingFlags.NonPublic | BindingFlags.Instance, null, new[] { e.GetType() }, null).Invoke(c, new object[] { e });
         }
 
+        // A wheel turn over the preview, as the window gets it (delta 120 is one notch).
+        private static void Wheel(frmmain form, int delta)
+        {
+            var message = Message.Create(form.pctPreview.Handle, 0x20A, new IntPtr(delta << 16), IntPtr.Zero);
+            typeof(Control).GetMethod("WndProc", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form.pctPreview, new object[] { message });
+        }
+
         // Holds Ctrl down as Mono's X11 driver records it: Control.ModifierKeys reads its key state table.
         private static void HoldCtrl(bool down)
         {
@@ -318,13 +325,13 @@ namespace TitleEditor.Tests
                 Assert.Equal(2f, instance.PanZoom.Z);
                 Assert.True(form.ContentVScroll.Visible);
                 HoldCtrl(true);
-                try { Raise(form.pctPreview, "OnMouseWheel", new MouseEventArgs(MouseButtons.None, 0, 10, 10, 120)); }
+                try { Wheel(form, 120); }
                 finally { HoldCtrl(false); }
                 Assert.Equal(212, form.tbZoom.Value);
                 Assert.Equal(2.12f, instance.PanZoom.Z, 3);
 
                 // The wheel alone pans down, the scroll bars pan either way (1000 is half the frame).
-                Raise(form.pctPreview, "OnMouseWheel", new MouseEventArgs(MouseButtons.None, 0, 10, 10, -1200));
+                Wheel(form, -1200);
                 Assert.Equal(120 * 540 / 1000f, instance.PanZoom.Y, 3);
                 form.ContentHScroll.Value = 500;
                 Assert.Equal(480f, instance.PanZoom.X, 3);
