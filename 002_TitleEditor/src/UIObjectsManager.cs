@@ -111,9 +111,11 @@ namespace TitleEditor
 				UIObjectList.ObjectNameChangedEventHandler val7 = new UIObjectList.ObjectNameChangedEventHandler(m_ObjectsList_ObjectNameChanged);
 				UIObjectList.MenuClickEventHandler val8 = new UIObjectList.MenuClickEventHandler(m_ObjectsList_MenuClick);
 				EventHandler val9 = new EventHandler(m_ObjectsList_SizeChanged);
+				PreviewKeyDownEventHandler val10 = new PreviewKeyDownEventHandler(m_RenderTarget_PreviewKeyDown);
 				UIObjectList uIObjectList = _m_ObjectsList;
 				if (uIObjectList != null)
 				{
+					uIObjectList.PreviewKeyDown -= val10;
 					uIObjectList.KeyDown -= val;
 					uIObjectList.KeyPress -= val2;
 					uIObjectList.VisibilityChanged -= val3;
@@ -128,6 +130,7 @@ namespace TitleEditor
 				uIObjectList = _m_ObjectsList;
 				if (uIObjectList != null)
 				{
+					uIObjectList.PreviewKeyDown += val10;
 					uIObjectList.KeyDown += val;
 					uIObjectList.KeyPress += val2;
 					uIObjectList.VisibilityChanged += val3;

@@ -464,7 +464,10 @@ namespace TitleEditor
                         bool ok = UIGraphicsHelper.BrowseBitmap(composition, ref rBitmap);
                         img.Bitmap = rBitmap;
                         if (ok)
+                        {
                             layer.Composition.Editor.AddImageObject(img);
+                            m_Objects.UpdateSelectedObjects();
+                        }
                         else
                             img.Dispose();
                         layer.Composition.Editor.ClearPendingObject();
