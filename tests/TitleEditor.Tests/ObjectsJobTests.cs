@@ -169,6 +169,7 @@ namespace TitleEditor.Tests
 
                 OnDialog(dlg =>
                 {
+                    // The file name goes into the dialog's editable combo box, as a person types it.
                     dlg.Controls.Cast<Control>().SelectMany(c => new[] { c }.Concat(c.Controls.Cast<Control>())).OfType<ComboBox>().First(c => c.DropDownStyle == ComboBoxStyle.DropDown).Text = picture;
                     ClickButton(dlg, "Open");
                 });
@@ -180,6 +181,7 @@ namespace TitleEditor.Tests
                 Row(form.oObjects, image);
                 Assert.True(form.toolCursor.Checked);
             });
+            File.Delete(picture);
         }
 
         [Fact]
