@@ -139,6 +139,8 @@ namespace TitleEditor
             if (m_Window != null)
                 m_Window.Dispose();
             GTMain.Shutdown();
+            // My.Settings are saved on exit, keeping the colours picked straight from a palette.
+            My.MySettingsProperty.Settings.Save();
         }
 
         private void CreateNew(GraphicsFormat fmt)
