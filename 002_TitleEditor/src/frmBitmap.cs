@@ -737,7 +737,7 @@ namespace TitleEditor
         {
             ThemeManager.SetupForm(this);
             // Textures are read from a textures folder under the application directory.
-            m_BasePath = My.MyProject.Application.Info.DirectoryPath + @"\textures";
+            m_BasePath = Path.Combine(My.MyProject.Application.Info.DirectoryPath, "textures");
             // Only the first Load scans the disk. Files added later are not shown until the
             // process restarts.
             if (m_TextureList is null)
@@ -821,7 +821,7 @@ namespace TitleEditor
         private void lstCategories_SelectedIndexChanged(object sender, EventArgs e)
         {
             string category = Conversions.ToString(_lstCategories.SelectedItem);
-            string basePath = m_BasePath + @"\" + category;
+            string basePath = Path.Combine(m_BasePath, category);
             // BeginUpdate and EndUpdate suppress repainting while the list is cleared and
             // refilled.
             _lstTextures.BeginUpdate();

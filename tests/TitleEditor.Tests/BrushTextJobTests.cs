@@ -1,6 +1,7 @@
 using System;
 using System.Drawing;
 using System.IO;
+using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
 using C1.Win.C1Ribbon;
@@ -70,6 +71,36 @@ namespace TitleEditor.Tests
             typeof(ComboBox).GetMethod("OnSelectionChangeCommitted", Any).Invoke(box, new object[] { EventArgs.Empty });
         }
 
+        // Runs act on the first shown form of type F (a modal dialog) from a timer on the UI thread.
+        private static void WhenShown<F>(Func<F, bool> match, Action<F> act) where F : Form
+        {
+            var timer = new Timer { Interval = 50 };
+            timer.Tick += (s, e) =>
+            {
+                foreach (Form f in Application.OpenForms.Cast<Form>().ToArray())
+                    if (f is F dialog && f.Visible && match(dialog))
+                    {
+                        timer.Dispose();
+                        act(dialog);
+                        return;
+                    }
+            };
+            timer.Start();
+        }
+
+        private static T Find<T>(Control root, Func<T, bool> match) where T : Control
+        {
+            foreach (Control c in root.Controls)
+            {
+                if (c is T t && match(t))
+                    return t;
+                T inner = Find(c, match);
+                if (inner != null)
+                    return inner;
+            }
+            return null;
+        }
+
         private static void Undo(frmmain form)
         {
             Click(form.cmdUndoBig);
@@ -84,6 +115,19 @@ namespace TitleEditor.Tests
             GraphicsInstance opened = GTMain.Factory.OpenInstance(file);
             File.Delete(file);
             return (T)opened.Composition.FindObject(name);
+        }
+
+        private class ColorComparer : System.Collections.Generic.IEqualityComparer<ColorF>
+        {
+            public bool Equals(ColorF x, ColorF y)
+            {
+                return Math.Abs(x.R - y.R) < 0.01 && Math.Abs(x.G - y.G) < 0.01 && Math.Abs(x.B - y.B) < 0.01 && Math.Abs(x.A - y.A) < 0.01;
+            }
+
+            public int GetHashCode(ColorF c)
+            {
+                return 0;
+            }
         }
 
         private static ColorF Rgb(Color c, float a = 1f)
@@ -127,6 +171,149 @@ namespace TitleEditor.Tests
                 My.MySettings.Default.RecentColors = recent;
                 My.MySettings.Default.Save();
             }
+        }
+
+        [Fact]
+        public void MoreColours_DialogColourApplied()
+        {
+            string recent = My.MySettings.Default.RecentColors;
+            try
+            {
+                Editor.Run(form =>
+                {
+                    var rect = Draw<RectangleObject>(form, form.toolRectangle);
+                    var stroke = Editor.Field<UIBrushManager>(form, "m_StrokeBrush");
+                    WhenShown<GraphicsUI.frmColorDialog>(f => true, f =>
+                    {
+                        f.SelectedColor = Color.FromArgb(128, Color.Blue);
+                        Find<Button>(f, b => b.Text == Lang.GetText("OK", "")).PerformClick();
+                    });
+                    Click(Get<RibbonButton>(stroke, "m_ColorPickerMore"));
+                    Assert.Equal(Rgb(Color.Blue, 128 / 255f), rect.StrokeBrush.Color, new ColorComparer());
+                    Assert.Equal(Rgb(Color.Blue, 128 / 255f), SaveAndReopen<RectangleObject>(form, rect.Name).StrokeBrush.Color, new ColorComparer());
+                    Undo(form);
+                    Assert.NotEqual(Rgb(Color.Blue, 128 / 255f), rect.StrokeBrush.Color, new ColorComparer());
+                });
+            }
+            finally
+            {
+                My.MySettings.Default.RecentColors = recent;
+                My.MySettings.Default.Save();
+            }
+        }
+
+        [Fact]
+        public void Gradient_StopsAngleRadial()
+        {
+            Editor.Run(form =>
+            {
+                var rect = Draw<RectangleObject>(form, form.toolRectangle);
+                var fill = Editor.Field<UIBrushManager>(form, "m_FillBrush");
+                WhenShown<frmGradient>(f => true, f =>
+                {
+                    f.cboGradientType.SelectedIndex = 1; // Radial
+                    f.tAngle.txtValue.Text = "45";
+                    f.cmdAddStop.PerformClick();
+                    typeof(GraphicsUI.UIColorPicker).GetMethod("Pick", Any).Invoke(f.cColor, new object[] { Color.Lime });
+                    f.cmdOK.PerformClick();
+                });
+                Click(Get<RibbonButton>(fill, "m_Gradient"));
+                Assert.Equal(GraphicsBrushType.RadialGradient, rect.Fill.Type);
+                Assert.Equal(45f, rect.Fill.GradientAngle);
+                Assert.Equal(3, rect.Fill.Stops.Count);
+                Assert.Equal(Rgb(Color.Lime), ((GraphicsGradientStop)rect.Fill.Stops[1]).Color);
+
+                GraphicsBrush saved = SaveAndReopen<RectangleObject>(form, rect.Name).Fill;
+                Assert.Equal(GraphicsBrushType.RadialGradient, saved.Type);
+                Assert.Equal(45f, saved.GradientAngle);
+                Assert.Equal(3, saved.Stops.Count);
+                Undo(form);
+                Assert.Equal(GraphicsBrushType.Color, rect.Fill.Type);
+            });
+        }
+
+        [Fact]
+        public void Picture_TextureBrowseScaleSizeModeWrap()
+        {
+            string picture = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() + ".png");
+            new Bitmap(4, 4).Save(picture);
+            try
+            {
+                Editor.Run(form =>
+                {
+                    var rect = Draw<RectangleObject>(form, form.toolRectangle);
+                    var fill = Editor.Field<UIBrushManager>(form, "m_FillBrush");
+                    string texture = null;
+                    WhenShown<frmBitmap>(f => true, f =>
+                    {
+                        f.lstTextures.Items[0].Selected = true;
+                        texture = f.txtSource.Text;
+                        // The file dialog, once it shows the chosen texture's name: a path typed in.
+                        Func<Form, ComboBox> fileName = d => Find<ComboBox>(d, c => c.Text == Path.GetFileName(texture));
+                        WhenShown<Form>(d => fileName(d) != null, d =>
+                        {
+                            fileName(d).Text = picture;
+                            Find<Button>(d, b => b.Text.Replace("&", "") == "Open").PerformClick();
+                        });
+                        f.cmdBrowse.PerformClick();
+                        // Stretch is the engine's only size mode.
+                        f.cboSizeMode.SelectedIndex = f.cboSizeMode.FindStringExact(Lang.GetText(GraphicsSizeMode.Stretch.ToString()));
+                        f.cboWrapX.SelectedIndex = f.cboWrapX.FindStringExact(Lang.GetText(GraphicsWrap.Mirror.ToString()));
+                        f.txtScaleX.Text = "2";
+                        f.txtScaleY.Text = "0.5";
+                        f.cmdOK.PerformClick();
+                    });
+                    Click(Get<RibbonButton>(fill, "m_Bitmap"));
+                    Assert.True(File.Exists(texture));
+                    Assert.Equal(GraphicsBrushType.Bitmap, rect.Fill.Type);
+                    Assert.Equal(picture, ((GraphicsBitmapSource)rect.Fill.Bitmap).Source);
+                    Assert.Equal(GraphicsSizeMode.Stretch, rect.Fill.BitmapSizeMode);
+                    Assert.Equal(GraphicsWrap.Mirror, rect.Fill.WrapX);
+                    Assert.Equal(GraphicsWrap.Clamp, rect.Fill.WrapY);
+                    Assert.Equal(new GraphicsVector2(2, 0.5f), rect.Fill.BitmapScale);
+
+                    GraphicsBrush saved = SaveAndReopen<RectangleObject>(form, rect.Name).Fill;
+                    Assert.Equal(GraphicsBrushType.Bitmap, saved.Type);
+                    Assert.Equal(picture, ((GraphicsBitmapSource)saved.Bitmap).Source);
+                    Assert.Equal(new GraphicsVector2(2, 0.5f), saved.BitmapScale);
+                    Undo(form);
+                    Assert.Equal(GraphicsBrushType.Color, rect.Fill.Type);
+                });
+            }
+            finally
+            {
+                File.Delete(picture);
+            }
+        }
+
+        [Fact]
+        public void Stroke_ThicknessDashCornersFromContextMenu()
+        {
+            Editor.Run(form =>
+            {
+                var rect = Draw<RectangleObject>(form, form.toolRectangle);
+                Choose(form.cboStrokeThickness, "4");
+                Choose(form.cboStrokeStyle, Lang.GetText("Dash"));
+                Choose(form.cboStrokeCorners, Lang.GetText("Square"));
+                Assert.Equal(4f, rect.StrokeThickness);
+                Assert.Equal(GraphicsDashStyle.Dash, rect.StrokeStyle.DashStyle);
+                Assert.Equal(GraphicsCornerStyle.Square, rect.CornerStyle);
+
+                var saved = SaveAndReopen<RectangleObject>(form, rect.Name);
+                Assert.Equal(4f, saved.StrokeThickness);
+                Assert.Equal(GraphicsDashStyle.Dash, saved.StrokeStyle.DashStyle);
+                Assert.Equal(GraphicsCornerStyle.Square, saved.CornerStyle);
+                Undo(form);
+                Assert.Equal(GraphicsCornerStyle.Rounded, rect.CornerStyle);
+
+                // The context menu's "Edit stroke" opens the stroke brush menu.
+                bool opened = false;
+                form.mnuStrokeBrush.DropDown += (s, e) => opened = true;
+                foreach (ToolStripItem item in form.ctxRightClick.Items)
+                    if (item.Text == Lang.GetText("EditStroke"))
+                        item.PerformClick();
+                Assert.True(opened);
+            });
         }
     }
 }
