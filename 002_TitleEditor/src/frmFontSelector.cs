@@ -71,7 +71,8 @@ namespace TitleEditor
                 // Row j covers y from j*30 up to j*30+30, so the first row whose bottom edge lies
                 // below the cursor is the one under it. Anything past the last whole row returns
                 // -1.
-                if ((int)Math.Round((double)((double)j * 30 + 30)) > e.Y)
+                // A row past the last font (fewer fonts than rows) holds none.
+                if ((int)Math.Round((double)((double)j * 30 + 30)) > e.Y && i + j < m_FontRenderer.Count)
                 {
                     result = (int)((int)i + j);
                     return result;
@@ -110,7 +111,8 @@ namespace TitleEditor
 			// Maximum is the first index of the last full page, so at the bottom the last page
 			// still fills every row; LargeChange is 1, so the top row can reach this value.
 			// Example: 50 fonts at 20 per page give a maximum of 30.
-			this._vertScroll.Maximum = (int)(this.m_FontRenderer.Count - this.m_FontsPerPage);
+			// With fewer fonts than rows there is nothing to scroll.
+			this._vertScroll.Maximum = Math.Max(0, this.m_FontRenderer.Count - this.m_FontsPerPage);
 
 			// The selection is clamped to the largest valid scroll value, so an index near the end
 			// still shows a full page.
@@ -145,7 +147,7 @@ namespace TitleEditor
             {
                 //update the image
                 first = this._vertScroll.Value;
-                last = (int)(first + this.m_FontsPerPage - 1);
+                last = Math.Min(first + this.m_FontsPerPage, this.m_FontRenderer.Count) - 1;
 
                 int loopTo = last;
                 for (i = first; i <= loopTo; i += 1)

@@ -315,5 +315,76 @@ namespace TitleEditor.Tests
                 Assert.True(opened);
             });
         }
+
+        [Fact]
+        public void Text_FontFromSelectorSizeWeight()
+        {
+            Editor.Run(form =>
+            {
+                var txt = Draw<TextObject>(form, form.toolText);
+                var box = (UIFontComboBox)form.cboRFontName.Control;
+                string family = txt.FontFamily;
+                typeof(Control).GetMethod("OnClick", Any).Invoke(box, new object[] { EventArgs.Empty });
+                var selector = Application.OpenForms.OfType<frmFontSelector>().Single();
+                // A click on the second row of the list picks its font.
+                Mouse(selector, "OnMouseClick", 20, 45);
+                Assert.Equal(1, box.SelectedIndex);
+                Assert.Equal(box.GetSelectedFont().FamilyName, txt.FontFamily);
+                Assert.NotEqual(family, txt.FontFamily);
+
+                form.cboRFontSize.Control.Text = "48";
+                Choose(form.cboFontWeight, GraphicsFontWeight.Bold.ToString());
+                Assert.Equal(48f, txt.FontSize);
+                Assert.Equal(GraphicsFontWeight.Bold, txt.FontWeight);
+
+                var saved = SaveAndReopen<TextObject>(form, txt.Name);
+                Assert.Equal(txt.FontFamily, saved.FontFamily);
+                Assert.Equal(48f, saved.FontSize);
+                Assert.Equal(GraphicsFontWeight.Bold, saved.FontWeight);
+                Undo(form);
+                Undo(form);
+                Undo(form);
+                Assert.Equal(family, txt.FontFamily);
+                Assert.NotEqual(48f, txt.FontSize);
+                Assert.NotEqual(GraphicsFontWeight.Bold, txt.FontWeight);
+            });
+        }
+
+        [Fact]
+        public void Text_StyleTogglesAlignWrapAutoSizeLineHeight()
+        {
+            Editor.Run(form =>
+            {
+                var txt = Draw<TextObject>(form, form.toolText);
+                string before = txt.ToXML(new System.Xml.XmlDocument(), GraphicsXMLFlags.Settings).OuterXml;
+                GraphicsAutoSize autoSize = txt.AutoSize;
+                GraphicsWordWrapping wrap = txt.WordWrapping;
+                foreach (RibbonToggleButton b in new[] { form.cmdItalic, form.cmdUnderline, form.cmdStrikethrough, form.cmdUppercase, form.cmdRTL, form.cmdTextRight, form.cmdTextVAlignBottom, form.cmdWordWrapping })
+                    Click(b);
+                foreach (RibbonToggleButton b in form.mnuTextAutoSize.Items)
+                    if ((GraphicsAutoSize)b.Tag == GraphicsAutoSize.WidthAndHeight)
+                        Click(b);
+                var lineHeight = Get<UITrackTextBar>(Editor.Field<UITextManager>(form, "m_Text"), "m_LineHeightValue");
+                Mouse(lineHeight.tbValue, "OnMouseDown", 5, 5);
+                lineHeight.tbValue.Value = 150;
+
+                foreach (TextObject t in new[] { txt, SaveAndReopen<TextObject>(form, txt.Name) })
+                {
+                    Assert.Equal(GraphicsFontStyle.Italic, t.FontStyle);
+                    Assert.Equal(new[] { GraphicsTextDecorationLocation.Underline, GraphicsTextDecorationLocation.StrikeThrough }, Enumerable.Range(0, t.TextDecorations.Count).Select(i => ((GraphicsTextDecoration)t.TextDecorations[i]).Location).ToArray());
+                    Assert.Equal(GraphicsTextEffect.Uppercase, t.TextEffect & GraphicsTextEffect.Uppercase);
+                    Assert.Equal(GraphicsReadingDirection.RightToLeft, t.ReadingDirection);
+                    Assert.Equal(GraphicsTextAlign.Right, t.TextAlign);
+                    Assert.Equal(GraphicsVerticalAlign.Bottom, t.VerticalAlign);
+                    Assert.NotEqual(wrap, t.WordWrapping);
+                    Assert.Equal(GraphicsAutoSize.WidthAndHeight, t.AutoSize);
+                    Assert.Equal(1.5f, t.LineSpacing);
+                }
+                // Every change can be undone.
+                for (int i = 0; i < 10; i++)
+                    Undo(form);
+                Assert.Equal(before, txt.ToXML(new System.Xml.XmlDocument(), GraphicsXMLFlags.Settings).OuterXml);
+            });
+        }
     }
 }
