@@ -235,8 +235,14 @@ namespace TitleEditor.Tests
         [Fact]
         public void Picture_TextureBrowseScaleSizeModeWrap()
         {
-            string picture = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() + ".png");
+            string folder = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
+            Directory.CreateDirectory(folder);
+            string picture = Path.Combine(folder, "picture.png");
             new Bitmap(4, 4).Save(picture);
+            // Browsing starts in the folder of the typed source. A folder without pictures: the
+            // file dialog's thumbnail thread can hang once PSD import has loaded Magick.NET.
+            string typed = Path.Combine(Directory.CreateDirectory(Path.Combine(folder, "start")).FullName, "notes.txt");
+            File.WriteAllText(typed, "");
             try
             {
                 Editor.Run(form =>
@@ -248,8 +254,9 @@ namespace TitleEditor.Tests
                     {
                         f.lstTextures.Items[0].Selected = true;
                         texture = f.txtSource.Text;
-                        // The file dialog, once it shows the chosen texture's name: a path typed in.
-                        Func<Form, ComboBox> fileName = d => Find<ComboBox>(d, c => c.Text == Path.GetFileName(texture));
+                        f.txtSource.Text = typed;
+                        // The file dialog, once it shows the typed file's name: the picture's path typed in.
+                        Func<Form, ComboBox> fileName = d => Find<ComboBox>(d, c => c.Text == Path.GetFileName(typed));
                         WhenShown<Form>(d => fileName(d) != null, d =>
                         {
                             fileName(d).Text = picture;
@@ -282,7 +289,7 @@ namespace TitleEditor.Tests
             }
             finally
             {
-                File.Delete(picture);
+                Directory.Delete(folder, true);
             }
         }
 
