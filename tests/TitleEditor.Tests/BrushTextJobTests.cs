@@ -113,6 +113,7 @@ namespace TitleEditor.Tests
             string file = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() + ".gtxml");
             typeof(frmmain).GetMethod("SaveDocument", Any, null, new[] { typeof(string), typeof(bool) }, null).Invoke(form, new object[] { file, false });
             GraphicsInstance opened = GTMain.Factory.OpenInstance(file);
+            form.FormClosing += (s, e) => opened.Dispose();
             File.Delete(file);
             return (T)opened.Composition.FindObject(name);
         }
