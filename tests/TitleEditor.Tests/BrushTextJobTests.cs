@@ -1,0 +1,398 @@
+using System;
+using System.Drawing;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using C1.Win.C1Ribbon;
+using GraphicsEngine;
+using Xunit;
+
+namespace TitleEditor.Tests
+{
+    /// <summary>
+    /// Issue 10, first half: fill and stroke brushes and text formatting, driven through the
+    /// ribbon controls the managers wire, on objects drawn with the editor's tools.
+    /// </summary>
+    public class BrushTextJobTests
+    {
+        private const BindingFlags Any = BindingFlags.NonPublic | BindingFlags.Public | BindingFlags.Instance;
+
+        // Arms a tool and drags it over the preview, as a person draws an object; returns the object.
+        private static T Draw<T>(frmmain form, ToolStripButton tool) where T : GraphicsObject
+        {
+            tool.PerformClick();
+            Control preview = form.pctPreview;
+            Mouse(preview, "OnMouseDown", preview.Width / 2 - 60, preview.Height / 2 - 30);
+            Mouse(preview, "OnMouseMove", preview.Width / 2, preview.Height / 2);
+            Mouse(preview, "OnMouseMove", preview.Width / 2 + 60, preview.Height / 2 + 30);
+            Mouse(preview, "OnMouseUp", preview.Width / 2 + 60, preview.Height / 2 + 30);
+            Application.DoEvents();
+            return (T)form.m_Objects.GetFirstSelectedObject();
+        }
+
+        private static void Mouse(Control c, string method, int x, int y)
+        {
+            typeof(Control).GetMethod(method, Any).Invoke(c, new object[] { new MouseEventArgs(MouseButtons.Left, 1, x, y, 0) });
+        }
+
+        // A manager's control or field, also one its base class declares.
+        private static T Get<T>(object owner, string name)
+        {
+            for (Type t = owner.GetType(); t != null; t = t.BaseType)
+            {
+                PropertyInfo p = t.GetProperty(name, Any | BindingFlags.DeclaredOnly);
+                if (p != null)
+                    return (T)p.GetValue(owner);
+                FieldInfo f = t.GetField(name, Any | BindingFlags.DeclaredOnly);
+                if (f != null)
+                    return (T)f.GetValue(owner);
+            }
+            throw new MissingMemberException(owner.GetType().Name, name);
+        }
+
+        // A click on a ribbon item (a toggle button flips).
+        private static void Click(RibbonItem item)
+        {
+            typeof(RibbonItem).GetMethod("OnItemClick", Any).Invoke(item, null);
+        }
+
+        // A pick from a ribbon colour grid.
+        private static void Pick(RibbonColorPickerItem picker, Color c)
+        {
+            typeof(RibbonColorPickerItem).GetMethod("Pick", Any).Invoke(picker, new object[] { c });
+        }
+
+        // A choice from a ribbon combo's list.
+        private static void Choose(RibbonComboBox combo, string text)
+        {
+            var box = Get<ComboBox>(combo, "combo");
+            box.SelectedIndex = box.FindStringExact(text);
+            typeof(ComboBox).GetMethod("OnSelectionChangeCommitted", Any).Invoke(box, new object[] { EventArgs.Empty });
+        }
+
+        // Runs act on the first shown form of type F (a modal dialog) from a timer on the UI thread.
+        private static void WhenShown<F>(Func<F, bool> match, Action<F> act) where F : Form
+        {
+            var timer = new Timer { Interval = 50 };
+            timer.Tick += (s, e) =>
+            {
+                foreach (Form f in Application.OpenForms.Cast<Form>().ToArray())
+                    if (f is F dialog && f.Visible && match(dialog))
+                    {
+                        timer.Dispose();
+                        act(dialog);
+                        return;
+                    }
+            };
+            timer.Start();
+        }
+
+        private static T Find<T>(Control root, Func<T, bool> match) where T : Control
+        {
+            foreach (Control c in root.Controls)
+            {
+                if (c is T t && match(t))
+                    return t;
+                T inner = Find(c, match);
+                if (inner != null)
+                    return inner;
+            }
+            return null;
+        }
+
+        private static void Undo(frmmain form)
+        {
+            Click(form.cmdUndoBig);
+            Application.DoEvents();
+        }
+
+        // Saves the document as the program does and opens the file again; returns the named object.
+        private static T SaveAndReopen<T>(frmmain form, string name) where T : GraphicsObject
+        {
+            string file = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() + ".gtxml");
+            typeof(frmmain).GetMethod("SaveDocument", Any, null, new[] { typeof(string), typeof(bool) }, null).Invoke(form, new object[] { file, false });
+            GraphicsInstance opened = GTMain.Factory.OpenInstance(file);
+            form.FormClosing += (s, e) => opened.Dispose();
+            File.Delete(file);
+            return (T)opened.Composition.FindObject(name);
+        }
+
+        private class ColorComparer : System.Collections.Generic.IEqualityComparer<ColorF>
+        {
+            public bool Equals(ColorF x, ColorF y)
+            {
+                return Math.Abs(x.R - y.R) < 0.01 && Math.Abs(x.G - y.G) < 0.01 && Math.Abs(x.B - y.B) < 0.01 && Math.Abs(x.A - y.A) < 0.01;
+            }
+
+            public int GetHashCode(ColorF c)
+            {
+                return 0;
+            }
+        }
+
+        private static ColorF Rgb(Color c, float a = 1f)
+        {
+            return new ColorF(c.R / 255f, c.G / 255f, c.B / 255f, a);
+        }
+
+        [Fact]
+        public void FillColour_PaletteAlphaTransparent_UndoneSavedAndRecentKept()
+        {
+            string recent = My.MySettings.Default.RecentColors;
+            try
+            {
+                Editor.Run(form =>
+                {
+                    var rect = Draw<RectangleObject>(form, form.toolRectangle);
+                    var fill = Editor.Field<UIBrushManager>(form, "m_FillBrush");
+                    Pick(Get<RibbonColorPickerItem>(fill, "m_ColorPicker"), Color.Red);
+                    Assert.Equal(GraphicsBrushType.Color, rect.Fill.Type);
+                    Assert.Equal(Rgb(Color.Red), rect.Fill.Color);
+
+                    var alpha = Get<UITrackTextBar>(fill, "m_ColorPickerAlpha");
+                    Mouse(alpha.tbValue, "OnMouseDown", 5, 5);
+                    alpha.tbValue.Value = 40;
+                    Assert.Equal(Rgb(Color.Red, 0.4f), rect.Fill.Color);
+                    Undo(form);
+                    Assert.Equal(Rgb(Color.Red), rect.Fill.Color);
+
+                    Click(Get<RibbonButton>(fill, "m_Transparent"));
+                    Assert.Equal(GraphicsBrushType.None, rect.Fill.Type);
+                    Assert.Equal(GraphicsBrushType.None, SaveAndReopen<RectangleObject>(form, rect.Name).Fill.Type);
+                    Undo(form);
+                    Assert.Equal(GraphicsBrushType.Color, rect.Fill.Type);
+                });
+                // The next run reads the recent colours from the saved settings.
+                My.MySettings.Default.Reload();
+                Assert.StartsWith(Color.Red.ToArgb().ToString("X8"), My.MySettings.Default.RecentColors);
+            }
+            finally
+            {
+                My.MySettings.Default.RecentColors = recent;
+                My.MySettings.Default.Save();
+            }
+        }
+
+        [Fact]
+        public void MoreColours_DialogColourApplied()
+        {
+            string recent = My.MySettings.Default.RecentColors;
+            try
+            {
+                Editor.Run(form =>
+                {
+                    var rect = Draw<RectangleObject>(form, form.toolRectangle);
+                    var stroke = Editor.Field<UIBrushManager>(form, "m_StrokeBrush");
+                    WhenShown<GraphicsUI.frmColorDialog>(f => true, f =>
+                    {
+                        f.SelectedColor = Color.FromArgb(128, Color.Blue);
+                        Find<Button>(f, b => b.Text == Lang.GetText("OK", "")).PerformClick();
+                    });
+                    Click(Get<RibbonButton>(stroke, "m_ColorPickerMore"));
+                    Assert.Equal(Rgb(Color.Blue, 128 / 255f), rect.StrokeBrush.Color, new ColorComparer());
+                    Assert.Equal(Rgb(Color.Blue, 128 / 255f), SaveAndReopen<RectangleObject>(form, rect.Name).StrokeBrush.Color, new ColorComparer());
+                    Undo(form);
+                    Assert.NotEqual(Rgb(Color.Blue, 128 / 255f), rect.StrokeBrush.Color, new ColorComparer());
+                });
+            }
+            finally
+            {
+                My.MySettings.Default.RecentColors = recent;
+                My.MySettings.Default.Save();
+            }
+        }
+
+        [Fact]
+        public void Gradient_StopsAngleRadial()
+        {
+            Editor.Run(form =>
+            {
+                var rect = Draw<RectangleObject>(form, form.toolRectangle);
+                var fill = Editor.Field<UIBrushManager>(form, "m_FillBrush");
+                WhenShown<frmGradient>(f => true, f =>
+                {
+                    f.cboGradientType.SelectedIndex = 1; // Radial
+                    f.tAngle.txtValue.Text = "45";
+                    f.cmdAddStop.PerformClick();
+                    typeof(GraphicsUI.UIColorPicker).GetMethod("Pick", Any).Invoke(f.cColor, new object[] { Color.Lime });
+                    f.cmdOK.PerformClick();
+                });
+                Click(Get<RibbonButton>(fill, "m_Gradient"));
+                Assert.Equal(GraphicsBrushType.RadialGradient, rect.Fill.Type);
+                Assert.Equal(45f, rect.Fill.GradientAngle);
+                Assert.Equal(3, rect.Fill.Stops.Count);
+                Assert.Equal(Rgb(Color.Lime), ((GraphicsGradientStop)rect.Fill.Stops[1]).Color);
+
+                GraphicsBrush saved = SaveAndReopen<RectangleObject>(form, rect.Name).Fill;
+                Assert.Equal(GraphicsBrushType.RadialGradient, saved.Type);
+                Assert.Equal(45f, saved.GradientAngle);
+                Assert.Equal(3, saved.Stops.Count);
+                Undo(form);
+                Assert.Equal(GraphicsBrushType.Color, rect.Fill.Type);
+            });
+        }
+
+        [Fact]
+        public void Picture_TextureBrowseScaleSizeModeWrap()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
+            Directory.CreateDirectory(folder);
+            string picture = Path.Combine(folder, "picture.png");
+            new Bitmap(4, 4).Save(picture);
+            // Browsing starts in the folder of the typed source. A folder without pictures: the
+            // file dialog's thumbnail thread can hang once PSD import has loaded Magick.NET.
+            string typed = Path.Combine(Directory.CreateDirectory(Path.Combine(folder, "start")).FullName, "notes.txt");
+            File.WriteAllText(typed, "");
+            try
+            {
+                Editor.Run(form =>
+                {
+                    var rect = Draw<RectangleObject>(form, form.toolRectangle);
+                    var fill = Editor.Field<UIBrushManager>(form, "m_FillBrush");
+                    string texture = null;
+                    WhenShown<frmBitmap>(f => true, f =>
+                    {
+                        f.lstTextures.Items[0].Selected = true;
+                        texture = f.txtSource.Text;
+                        f.txtSource.Text = typed;
+                        // The file dialog, once it shows the typed file's name: the picture's path typed in.
+                        Func<Form, ComboBox> fileName = d => Find<ComboBox>(d, c => c.Text == Path.GetFileName(typed));
+                        WhenShown<Form>(d => fileName(d) != null, d =>
+                        {
+                            fileName(d).Text = picture;
+                            Find<Button>(d, b => b.Text.Replace("&", "") == "Open").PerformClick();
+                        });
+                        f.cmdBrowse.PerformClick();
+                        // Stretch is the engine's only size mode.
+                        f.cboSizeMode.SelectedIndex = f.cboSizeMode.FindStringExact(Lang.GetText(GraphicsSizeMode.Stretch.ToString()));
+                        f.cboWrapX.SelectedIndex = f.cboWrapX.FindStringExact(Lang.GetText(GraphicsWrap.Mirror.ToString()));
+                        f.txtScaleX.Text = "2";
+                        f.txtScaleY.Text = "0.5";
+                        f.cmdOK.PerformClick();
+                    });
+                    Click(Get<RibbonButton>(fill, "m_Bitmap"));
+                    Assert.True(File.Exists(texture));
+                    Assert.Equal(GraphicsBrushType.Bitmap, rect.Fill.Type);
+                    Assert.Equal(picture, ((GraphicsBitmapSource)rect.Fill.Bitmap).Source);
+                    Assert.Equal(GraphicsSizeMode.Stretch, rect.Fill.BitmapSizeMode);
+                    Assert.Equal(GraphicsWrap.Mirror, rect.Fill.WrapX);
+                    Assert.Equal(GraphicsWrap.Clamp, rect.Fill.WrapY);
+                    Assert.Equal(new GraphicsVector2(2, 0.5f), rect.Fill.BitmapScale);
+
+                    GraphicsBrush saved = SaveAndReopen<RectangleObject>(form, rect.Name).Fill;
+                    Assert.Equal(GraphicsBrushType.Bitmap, saved.Type);
+                    Assert.Equal(picture, ((GraphicsBitmapSource)saved.Bitmap).Source);
+                    Assert.Equal(new GraphicsVector2(2, 0.5f), saved.BitmapScale);
+                    Undo(form);
+                    Assert.Equal(GraphicsBrushType.Color, rect.Fill.Type);
+                });
+            }
+            finally
+            {
+                Directory.Delete(folder, true);
+            }
+        }
+
+        [Fact]
+        public void Stroke_ThicknessDashCornersFromContextMenu()
+        {
+            Editor.Run(form =>
+            {
+                var rect = Draw<RectangleObject>(form, form.toolRectangle);
+                Choose(form.cboStrokeThickness, "4");
+                Choose(form.cboStrokeStyle, Lang.GetText("Dash"));
+                Choose(form.cboStrokeCorners, Lang.GetText("Square"));
+                Assert.Equal(4f, rect.StrokeThickness);
+                Assert.Equal(GraphicsDashStyle.Dash, rect.StrokeStyle.DashStyle);
+                Assert.Equal(GraphicsCornerStyle.Square, rect.CornerStyle);
+
+                var saved = SaveAndReopen<RectangleObject>(form, rect.Name);
+                Assert.Equal(4f, saved.StrokeThickness);
+                Assert.Equal(GraphicsDashStyle.Dash, saved.StrokeStyle.DashStyle);
+                Assert.Equal(GraphicsCornerStyle.Square, saved.CornerStyle);
+                Undo(form);
+                Assert.Equal(GraphicsCornerStyle.Rounded, rect.CornerStyle);
+
+                // The context menu's "Edit stroke" opens the stroke brush menu.
+                bool opened = false;
+                form.mnuStrokeBrush.DropDown += (s, e) => opened = true;
+                foreach (ToolStripItem item in form.ctxRightClick.Items)
+                    if (item.Text == Lang.GetText("EditStroke"))
+                        item.PerformClick();
+                Assert.True(opened);
+            });
+        }
+
+        [Fact]
+        public void Text_FontFromSelectorSizeWeight()
+        {
+            Editor.Run(form =>
+            {
+                var txt = Draw<TextObject>(form, form.toolText);
+                var box = (UIFontComboBox)form.cboRFontName.Control;
+                string family = txt.FontFamily;
+                typeof(Control).GetMethod("OnClick", Any).Invoke(box, new object[] { EventArgs.Empty });
+                var selector = Application.OpenForms.OfType<frmFontSelector>().Single();
+                // A click on the second row of the list picks its font.
+                Mouse(selector, "OnMouseClick", 20, 45);
+                Assert.Equal(1, box.SelectedIndex);
+                Assert.Equal(box.GetSelectedFont().FamilyName, txt.FontFamily);
+                Assert.NotEqual(family, txt.FontFamily);
+
+                form.cboRFontSize.Control.Text = "48";
+                Choose(form.cboFontWeight, GraphicsFontWeight.Bold.ToString());
+                Assert.Equal(48f, txt.FontSize);
+                Assert.Equal(GraphicsFontWeight.Bold, txt.FontWeight);
+
+                var saved = SaveAndReopen<TextObject>(form, txt.Name);
+                Assert.Equal(txt.FontFamily, saved.FontFamily);
+                Assert.Equal(48f, saved.FontSize);
+                Assert.Equal(GraphicsFontWeight.Bold, saved.FontWeight);
+                Undo(form);
+                Undo(form);
+                Undo(form);
+                Assert.Equal(family, txt.FontFamily);
+                Assert.NotEqual(48f, txt.FontSize);
+                Assert.NotEqual(GraphicsFontWeight.Bold, txt.FontWeight);
+            });
+        }
+
+        [Fact]
+        public void Text_StyleTogglesAlignWrapAutoSizeLineHeight()
+        {
+            Editor.Run(form =>
+            {
+                var txt = Draw<TextObject>(form, form.toolText);
+                string before = txt.ToXML(new System.Xml.XmlDocument(), GraphicsXMLFlags.Settings).OuterXml;
+                GraphicsAutoSize autoSize = txt.AutoSize;
+                GraphicsWordWrapping wrap = txt.WordWrapping;
+                foreach (RibbonToggleButton b in new[] { form.cmdItalic, form.cmdUnderline, form.cmdStrikethrough, form.cmdUppercase, form.cmdRTL, form.cmdTextRight, form.cmdTextVAlignBottom, form.cmdWordWrapping })
+                    Click(b);
+                foreach (RibbonToggleButton b in form.mnuTextAutoSize.Items)
+                    if ((GraphicsAutoSize)b.Tag == GraphicsAutoSize.WidthAndHeight)
+                        Click(b);
+                var lineHeight = Get<UITrackTextBar>(Editor.Field<UITextManager>(form, "m_Text"), "m_LineHeightValue");
+                Mouse(lineHeight.tbValue, "OnMouseDown", 5, 5);
+                lineHeight.tbValue.Value = 150;
+
+                foreach (TextObject t in new[] { txt, SaveAndReopen<TextObject>(form, txt.Name) })
+                {
+                    Assert.Equal(GraphicsFontStyle.Italic, t.FontStyle);
+                    Assert.Equal(new[] { GraphicsTextDecorationLocation.Underline, GraphicsTextDecorationLocation.StrikeThrough }, Enumerable.Range(0, t.TextDecorations.Count).Select(i => ((GraphicsTextDecoration)t.TextDecorations[i]).Location).ToArray());
+                    Assert.Equal(GraphicsTextEffect.Uppercase, t.TextEffect & GraphicsTextEffect.Uppercase);
+                    Assert.Equal(GraphicsReadingDirection.RightToLeft, t.ReadingDirection);
+                    Assert.Equal(GraphicsTextAlign.Right, t.TextAlign);
+                    Assert.Equal(GraphicsVerticalAlign.Bottom, t.VerticalAlign);
+                    Assert.NotEqual(wrap, t.WordWrapping);
+                    Assert.Equal(GraphicsAutoSize.WidthAndHeight, t.AutoSize);
+                    Assert.Equal(1.5f, t.LineSpacing);
+                }
+                // Every change can be undone.
+                for (int i = 0; i < 10; i++)
+                    Undo(form);
+                Assert.Equal(before, txt.ToXML(new System.Xml.XmlDocument(), GraphicsXMLFlags.Settings).OuterXml);
+            });
+        }
+    }
+}
