@@ -290,7 +290,9 @@ namespace TitleEditor.Tests
             }
             finally
             {
-                Directory.Delete(folder, true);
+                // The folders stay: Mono's file dialog opens the last folder it showed, and one deleted hangs it.
+                File.Delete(picture);
+                File.Delete(typed);
             }
         }
 

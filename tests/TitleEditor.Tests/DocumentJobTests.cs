@@ -35,7 +35,9 @@ namespace TitleEditor.Tests
                 File.WriteAllBytes(SettingsFile, m_Settings);
             else if (File.Exists(SettingsFile))
                 File.Delete(SettingsFile);
-            Directory.Delete(m_Dir, true);
+            // The folder stays: Mono's file dialog opens the last folder it showed, and one deleted hangs it.
+            foreach (string file in Directory.GetFiles(m_Dir))
+                File.Delete(file);
         }
 
         // Runs body while a timer answers the dialogs it opens, one answer per dialog, in order; a

@@ -1,4 +1,5 @@
 using System;
+using System.IO;
 using System.Reflection;
 using System.Windows.Forms;
 
@@ -10,6 +11,12 @@ namespace TitleEditor.Tests
     /// </summary>
     internal static class Editor
     {
+        static Editor()
+        {
+            // Mono's file dialog opens the last folder an earlier run showed, and hangs when that folder is gone.
+            File.Delete(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), ".mono", "mwf_config"));
+        }
+
         internal static void Run(Action<frmmain> body)
         {
             StartTests.RunOnUiThread(() =>
