@@ -6,6 +6,7 @@ using System.Windows.Forms;
 using C1.Win.C1Ribbon;
 using GraphicsEngine;
 using Xunit;
+using static TitleEditor.Tests.Editor;
 
 namespace TitleEditor.Tests
 {
@@ -15,8 +16,6 @@ namespace TitleEditor.Tests
     /// </summary>
     public class AnimationsJobTests
     {
-        private static readonly string SettingsFile = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "TitleEditor", "settings.txt");
-
         [Fact]
         public void Animations_TabSetsTheSlotsOfAnEventUndoablyAndTheDocumentKeepsThem()
         {
@@ -273,10 +272,8 @@ namespace TitleEditor.Tests
         /// </summary>
         private static GraphicsComposition Open(frmmain form, Action<GraphicsComposition> more = null)
         {
-            string file = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() + ".gtxml");
-            using (var factory = new DummyFactory())
+            return Editor.Open(form, c =>
             {
-                var c = new GraphicsComposition(factory.Device, new GraphicsSize(1920, 1080));
                 GraphicsCompositionLayer layer = c.AddLayer().Composition;
                 var box = new RectangleObject(layer);
                 box.Name = "Box";
@@ -285,83 +282,7 @@ namespace TitleEditor.Tests
                 layer.Add(box, false);
                 if (more != null)
                     more(c);
-                c.ToDocument().Save(file);
-            }
-            string settings = File.Exists(SettingsFile) ? File.ReadAllText(SettingsFile) : null;
-            try
-            {
-                Invoke(form, "OpenDocument", file);
-            }
-            finally
-            {
-                // Opening adds the file to the shared recent list: put the list back.
-                if (settings == null)
-                    File.Delete(SettingsFile);
-                else
-                    File.WriteAllText(SettingsFile, settings);
-                File.Delete(file);
-            }
-            return Editor.Field<GraphicsInstance>(form, "m_Instance").Composition;
-        }
-
-        /// <summary>
-        /// Selects the named object of the first layer, as a click in the layer list does.
-        /// </summary>
-        private static void Select(frmmain form, string name)
-        {
-            GraphicsComposition c = Editor.Field<GraphicsInstance>(form, "m_Instance").Composition;
-            var layer = (LayerObject)c.Objects[0];
-            c.Editor.UnselectAll(null);
-            layer.Composition.Editor.UnselectAll(null);
-            c.Editor.SelectObject(layer);
-            layer.Composition.Editor.SelectObject(c.FindObject(name));
-            form.m_Objects.UpdateSelectedObjects();
-            Application.DoEvents();
-        }
-
-        /// <summary>
-        /// Saves the document as the editor does and gives what opening the file again yields.
-        /// </summary>
-        private static void Reopen(frmmain form, Action<GraphicsComposition> check)
-        {
-            string file = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() + ".gtzip");
-            try
-            {
-                Invoke(form, "SaveDocument", file, false);
-                using (var factory = new DummyFactory())
-                using (var c = new GraphicsComposition(factory.Device, factory.OpenDocument(file)))
-                    check(c);
-            }
-            finally
-            {
-                File.Delete(file);
-            }
-        }
-
-        private static void Invoke(object owner, string method, params object[] args)
-        {
-            owner.GetType().GetMethod(method, BindingFlags.NonPublic | BindingFlags.Instance, null, args.Select(a => a.GetType()).ToArray(), null).Invoke(owner, args);
-        }
-
-        private static T Control<T>(frmmain form, string name)
-        {
-            return (T)typeof(frmmain).GetProperty(name, BindingFlags.NonPublic | BindingFlags.Public | BindingFlags.Instance).GetValue(form);
-        }
-
-        private static void ShowTab(frmmain form, string name)
-        {
-            var tab = Control<RibbonTab>(form, name);
-            typeof(C1Ribbon).GetMethod("Select", BindingFlags.NonPublic | BindingFlags.Instance, null, new[] { typeof(RibbonTab) }, null).Invoke(Editor.Field<C1Ribbon>(tab, "Ribbon"), new object[] { tab });
-            Application.DoEvents();
-        }
-
-        private static void Pick(RibbonComboBox combo, string text)
-        {
-            int i = 0;
-            while (combo.Items[i].Text != text)
-                i++;
-            combo.SelectedIndex = i;
-            Application.DoEvents();
+            });
         }
 
         private static void ClickGalleryItem(RibbonGallery gallery, string text)
@@ -370,28 +291,6 @@ namespace TitleEditor.Tests
             while (gallery.Items[i].Text != text)
                 i++;
             typeof(RibbonGallery).GetMethod("ItemClicked", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(gallery, new object[] { i });
-            Application.DoEvents();
-        }
-
-        /// <summary>
-        /// Opens a ribbon menu, which fills it, and clicks its item with the given text.
-        /// </summary>
-        private static void ClickMenuItem(RibbonDropDownBase menu, string text, RibbonDropDownBase parent = null)
-        {
-            if (parent != null)
-                ((ToolStripDropDownItem)Editor.Field<ToolStripItem>(parent, "Item")).ShowDropDown();
-            ((ToolStripDropDownItem)Editor.Field<ToolStripItem>(menu, "Item")).ShowDropDown();
-            Application.DoEvents();
-            Click(menu.Items.Cast<RibbonItem>().First(i => i.Text == text));
-            ((ToolStripDropDownItem)Editor.Field<ToolStripItem>(parent ?? menu, "Item")).HideDropDown();
-        }
-
-        /// <summary>
-        /// Clicks the Windows Forms item that shows a ribbon item.
-        /// </summary>
-        private static void Click(RibbonItem item)
-        {
-            Editor.Field<ToolStripItem>(item, "Item").PerformClick();
             Application.DoEvents();
         }
     }

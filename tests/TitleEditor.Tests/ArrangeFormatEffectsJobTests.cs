@@ -6,6 +6,7 @@ using System.Windows.Forms;
 using C1.Win.C1Ribbon;
 using GraphicsEngine;
 using Xunit;
+using static TitleEditor.Tests.Editor;
 
 namespace TitleEditor.Tests
 {
@@ -16,8 +17,6 @@ namespace TitleEditor.Tests
     /// </summary>
     public class ArrangeFormatEffectsJobTests
     {
-        private static readonly string SettingsFile = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "TitleEditor", "settings.txt");
-
         [Fact]
         public void Arrange_OrderMovesTheSelectionInTheLayer()
         {
@@ -422,32 +421,14 @@ namespace TitleEditor.Tests
         /// </summary>
         private static GraphicsComposition Open(frmmain form)
         {
-            string file = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() + ".gtxml");
-            using (var factory = new DummyFactory())
+            return Editor.Open(form, c =>
             {
-                var c = new GraphicsComposition(factory.Device, new GraphicsSize(1920, 1080));
                 GraphicsCompositionLayer layer = c.AddLayer().Composition;
                 Add(layer, new RectangleObject(layer), "Box", 100, 100);
                 Add(layer, new EllipseObject(layer), "Dot", 500, 300);
                 Add(layer, new TickerObject(layer), "Ticker", 0, 900);
                 Add(layer, new ImageObject(layer), "Picture", 1200, 200);
-                c.ToDocument().Save(file);
-            }
-            string settings = File.Exists(SettingsFile) ? File.ReadAllText(SettingsFile) : null;
-            try
-            {
-                Invoke(form, "OpenDocument", file);
-            }
-            finally
-            {
-                // Opening adds the file to the shared recent list: put the list back.
-                if (settings == null)
-                    File.Delete(SettingsFile);
-                else
-                    File.WriteAllText(SettingsFile, settings);
-                File.Delete(file);
-            }
-            return Editor.Field<GraphicsInstance>(form, "m_Instance").Composition;
+            });
         }
 
         private static void Add(GraphicsCompositionLayer layer, GraphicsObject o, string name, float x, float y)
@@ -456,50 +437,6 @@ namespace TitleEditor.Tests
             o.Location = new GraphicsVector(x, y, 0);
             o.Dimensions = new GraphicsVector(200, 100, 0);
             layer.Add(o, false);
-        }
-
-        /// <summary>
-        /// Selects the named objects of the first layer, as a click in the layer list does.
-        /// </summary>
-        private static void Select(frmmain form, params string[] names)
-        {
-            GraphicsComposition c = Editor.Field<GraphicsInstance>(form, "m_Instance").Composition;
-            var layer = (LayerObject)c.Objects[0];
-            c.Editor.UnselectAll(null);
-            layer.Composition.Editor.UnselectAll(null);
-            c.Editor.SelectObject(layer);
-            foreach (string name in names)
-                layer.Composition.Editor.SelectObject(c.FindObject(name));
-            form.m_Objects.UpdateSelectedObjects();
-        }
-
-        /// <summary>
-        /// Saves the document as the editor does and gives what opening the file again yields.
-        /// </summary>
-        private static void Reopen(frmmain form, Action<GraphicsComposition> check)
-        {
-            string file = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() + ".gtzip");
-            try
-            {
-                Invoke(form, "SaveDocument", file, false);
-                using (var factory = new DummyFactory())
-                using (var c = new GraphicsComposition(factory.Device, factory.OpenDocument(file)))
-                    check(c);
-            }
-            finally
-            {
-                File.Delete(file);
-            }
-        }
-
-        private static void Invoke(object owner, string method, params object[] args)
-        {
-            owner.GetType().GetMethod(method, BindingFlags.NonPublic | BindingFlags.Instance, null, args.Select(a => a.GetType()).ToArray(), null).Invoke(owner, args);
-        }
-
-        private static T Control<T>(frmmain form, string name)
-        {
-            return (T)typeof(frmmain).GetProperty(name, BindingFlags.NonPublic | BindingFlags.Public | BindingFlags.Instance).GetValue(form);
         }
 
         /// <summary>
@@ -517,22 +454,11 @@ namespace TitleEditor.Tests
 
         private static void ShowTab(frmmain form, string name)
         {
-            var tab = Control<RibbonTab>(form, name);
-            typeof(C1Ribbon).GetMethod("Select", BindingFlags.NonPublic | BindingFlags.Instance, null, new[] { typeof(RibbonTab) }, null).Invoke(Editor.Field<C1Ribbon>(tab, "Ribbon"), new object[] { tab });
+            RibbonTab tab = Editor.ShowTab(form, name);
             // Every item of the tab's groups is shown, none left in a row's hidden overflow.
             foreach (RibbonGroup g in tab.Groups.Where(g => g.Visible))
                 foreach (RibbonItem i in g.Items)
-                    Assert.True((Editor.Field<ToolStripItem>(i, "Item") ?? new ToolStripButton()).Placement != ToolStripItemPlacement.Overflow, i.Name + " is shown");
-            Application.DoEvents();
-        }
-
-        private static void Pick(RibbonComboBox combo, string text)
-        {
-            int i = 0;
-            while (combo.Items[i].Text != text)
-                i++;
-            combo.SelectedIndex = i;
-            Application.DoEvents();
+                    Assert.True((Shown(i) ?? new ToolStripButton()).Placement != ToolStripItemPlacement.Overflow, i.Name + " is shown");
         }
 
         /// <summary>
@@ -552,31 +478,6 @@ namespace TitleEditor.Tests
             var cell = (System.Drawing.Rectangle)view.GetType().GetMethod("Cell", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(view, new object[] { i });
             var click = new MouseEventArgs(MouseButtons.Left, 1, cell.X + cell.Width / 2, cell.Y + cell.Height / 2, 0);
             typeof(Control).GetMethod("OnMouseClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(view, new object[] { click });
-            Application.DoEvents();
-        }
-
-        /// <summary>
-        /// Opens a ribbon menu, which fills it, and clicks its item with the given text.
-        /// </summary>
-        private static void ClickMenuItem(RibbonDropDownBase menu, string text)
-        {
-            var shown = (ToolStripDropDownItem)Editor.Field<ToolStripItem>(menu, "Item");
-            shown.ShowDropDown();
-            Application.DoEvents();
-            Click(menu.Items.Cast<RibbonItem>().First(i => i.Text == text));
-            shown.HideDropDown();
-        }
-
-        /// <summary>
-        /// Clicks the Windows Forms item that shows a ribbon item (the main part of a split button).
-        /// </summary>
-        private static void Click(RibbonItem item)
-        {
-            var shown = Editor.Field<ToolStripItem>(item, "Item");
-            if (shown is ToolStripSplitButton)
-                ((ToolStripSplitButton)shown).PerformButtonClick();
-            else
-                shown.PerformClick();
             Application.DoEvents();
         }
     }

@@ -20,8 +20,7 @@ namespace TitleEditor.Tests
     public class DocumentJobTests : IDisposable
     {
         private readonly string m_Dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
-        private static readonly string SettingsFile = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "TitleEditor", "settings.txt");
-        private readonly byte[] m_Settings = File.Exists(SettingsFile) ? File.ReadAllBytes(SettingsFile) : null;
+        private readonly byte[] m_Settings = File.Exists(Editor.SettingsFile) ? File.ReadAllBytes(Editor.SettingsFile) : null;
 
         public DocumentJobTests()
         {
@@ -32,9 +31,9 @@ namespace TitleEditor.Tests
         {
             // The settings file is shared with other runs: it gets back what it held.
             if (m_Settings != null)
-                File.WriteAllBytes(SettingsFile, m_Settings);
-            else if (File.Exists(SettingsFile))
-                File.Delete(SettingsFile);
+                File.WriteAllBytes(Editor.SettingsFile, m_Settings);
+            else if (File.Exists(Editor.SettingsFile))
+                File.Delete(Editor.SettingsFile);
             // The folder stays: Mono's file dialog opens the last folder it showed, and one deleted hangs it.
             foreach (string file in Directory.GetFiles(m_Dir))
                 File.Delete(file);
@@ -94,15 +93,9 @@ namespace TitleEditor.Tests
             };
         }
 
-        // The Windows Forms item that shows a ribbon item.
-        private static ToolStripItem Shown(RibbonItem item)
-        {
-            return (ToolStripItem)typeof(RibbonItem).GetField("Item", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(item);
-        }
-
         private static void Click(RibbonItem item)
         {
-            Shown(item).PerformClick();
+            Editor.Shown(item).PerformClick();
         }
 
         private static void Key(frmmain form, Keys keys)
@@ -321,7 +314,7 @@ namespace TitleEditor.Tests
             Editor.Run(form =>
             {
                 GraphicsInstance instance = Instance(form);
-                var zoom = (TrackBar)((ToolStripControlHost)Shown(form.tbZoom)).Control;
+                var zoom = (TrackBar)((ToolStripControlHost)Editor.Shown(form.tbZoom)).Control;
                 Assert.Same(form.cStatusBar, zoom.Parent.Parent);
                 zoom.Value = 200;
                 Assert.Equal(2f, instance.PanZoom.Z);

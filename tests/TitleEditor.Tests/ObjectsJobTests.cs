@@ -69,11 +69,6 @@ namespace TitleEditor.Tests
             Application.DoEvents();
         }
 
-        static ToolStripItem Item(RibbonItem r)
-        {
-            return Editor.Field<ToolStripItem>(r, "Item");
-        }
-
         static void ClickButton(Form f, string text)
         {
             var all = f.Controls.Cast<Control>().SelectMany(c => new[] { c }.Concat(c.Controls.Cast<Control>()));
@@ -308,20 +303,20 @@ namespace TitleEditor.Tests
                 var first = Layer(form);
                 var a = Draw(form, form.toolRectangle, 0.2, 0.2);
 
-                Item(form.cmdCopy).PerformClick();
-                Item(form.cmdPaste).PerformClick();
+                Editor.Shown(form.cmdCopy).PerformClick();
+                Editor.Shown(form.cmdPaste).PerformClick();
                 Assert.Equal(2, first.Composition.Objects.Length);
-                Item(form.cmdCutSmall).PerformClick();
+                Editor.Shown(form.cmdCutSmall).PerformClick();
                 Assert.Equal(new[] { a }, first.Composition.Objects);
-                Item(form.cmdPasteSmall).PerformClick();
-                Item(form.cmdCopySmall).PerformClick();
+                Editor.Shown(form.cmdPasteSmall).PerformClick();
+                Editor.Shown(form.cmdCopySmall).PerformClick();
                 Editor.Field<ToolStripItem>(m, "_m_PasteMenu").PerformClick();
                 Assert.Equal(3, first.Composition.Objects.Length);
                 Editor.Field<ToolStripItem>(m, "_m_CutMenu").PerformClick();
                 Assert.Equal(2, first.Composition.Objects.Length);
                 Click(form.pctPreview, Center(form, 0.2, 0.2));
                 Editor.Field<ToolStripItem>(m, "_m_CopyMenu").PerformClick();
-                Item(form.cmdCut).PerformClick();
+                Editor.Shown(form.cmdCut).PerformClick();
                 Assert.Single(first.Composition.Objects);
 
                 Type(form.pctPreview, "\x16");
@@ -333,7 +328,7 @@ namespace TitleEditor.Tests
 
                 form.cmdAddObject.PerformClick();
                 var second = Layer(form);
-                Item(form.cmdPaste).PerformClick();
+                Editor.Shown(form.cmdPaste).PerformClick();
                 var pasted = second.Composition.Objects.Single();
                 Assert.IsType<RectangleObject>(pasted);
                 Assert.Equal(a.Location.X, pasted.Location.X);
@@ -352,27 +347,27 @@ namespace TitleEditor.Tests
                 Key(form.pctPreview, Keys.Right);
                 Assert.Equal(x + 2, a.Location.X);
 
-                ((ToolStripSplitButton)Item(form.cmdUndoBig)).PerformButtonClick();
+                ((ToolStripSplitButton)Editor.Shown(form.cmdUndoBig)).PerformButtonClick();
                 Assert.Equal(x + 1, a.Location.X);
                 Type(form.pctPreview, "\x1a");
                 Assert.Equal(x, a.Location.X);
-                ((ToolStripSplitButton)Item(form.cmdRedoSmall)).PerformButtonClick();
+                ((ToolStripSplitButton)Editor.Shown(form.cmdRedoSmall)).PerformButtonClick();
                 Assert.Equal(x + 1, a.Location.X);
                 Type(form.pctPreview, "\x19");
                 Assert.Equal(x + 2, a.Location.X);
-                ((ToolStripSplitButton)Item(form.cmdUndoSmall)).PerformButtonClick();
-                ((ToolStripSplitButton)Item(form.cmdRedoBig)).PerformButtonClick();
+                ((ToolStripSplitButton)Editor.Shown(form.cmdUndoSmall)).PerformButtonClick();
+                ((ToolStripSplitButton)Editor.Shown(form.cmdRedoBig)).PerformButtonClick();
                 Assert.Equal(x + 2, a.Location.X);
 
                 // Newest first: the third entry is the creation, so three steps are undone.
-                var undo = (ToolStripSplitButton)Item(form.cmdUndoBig);
+                var undo = (ToolStripSplitButton)Editor.Shown(form.cmdUndoBig);
                 undo.ShowDropDown();
                 Assert.Equal(3, undo.DropDownItems.Count);
                 undo.DropDownItems[2].PerformClick();
                 undo.HideDropDown();
                 Assert.Empty(layer.Composition.Objects);
 
-                var redo = (ToolStripSplitButton)Item(form.cmdRedoSmall);
+                var redo = (ToolStripSplitButton)Editor.Shown(form.cmdRedoSmall);
                 redo.ShowDropDown();
                 Assert.Equal(3, redo.DropDownItems.Count);
                 redo.DropDownItems[1].PerformClick();
