@@ -198,14 +198,7 @@ namespace C1.Win.C1Ribbon
         internal override ToolStripItem CreateItem(bool menu) { return host; }
         internal override void Hook(ToolStripItem it) { }
 
-        internal override void Apply(ToolStripItem it)
-        {
-            it.Name = Name;
-            it.AccessibleName = Name;
-            it.Enabled = Enabled;
-            it.Visible = Visible;
-            it.ToolTipText = ToolTip;
-        }
+        internal override void Apply(ToolStripItem it) { ApplyHosted(it, ToolTip); }
 
         internal override void FillDropDown()
         {
@@ -607,14 +600,7 @@ namespace C1.Win.C1Ribbon
         internal override ToolStripItem CreateItem(bool menu) { return host; }
         internal override void Hook(ToolStripItem it) { }
 
-        internal override void Apply(ToolStripItem it)
-        {
-            it.Name = Name;
-            it.AccessibleName = Name;
-            it.Enabled = Enabled;
-            it.Visible = Visible;
-            it.ToolTipText = ToolTip;
-        }
+        internal override void Apply(ToolStripItem it) { ApplyHosted(it, ToolTip); }
 
         class Swatches : Control
         {

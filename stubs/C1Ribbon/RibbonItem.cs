@@ -109,6 +109,16 @@ namespace C1.Win.C1Ribbon
             }
         }
 
+        // The state an item showing a control of its own takes: the control shows its own text.
+        internal void ApplyHosted(ToolStripItem it, string toolTip)
+        {
+            it.Name = name;
+            it.AccessibleName = name;
+            it.Enabled = enabled;
+            it.Visible = visible;
+            it.ToolTipText = toolTip;
+        }
+
         protected override void Dispose(bool disposing)
         {
             if (disposing && Item != null)
@@ -250,12 +260,8 @@ namespace C1.Win.C1Ribbon
 
         internal override void Apply(ToolStripItem it)
         {
-            it.Name = Name;
-            it.AccessibleName = Name;
-            it.Enabled = Enabled;
-            it.Visible = Visible;
             box.Text = Text;
-            it.ToolTipText = ToolTip;
+            ApplyHosted(it, ToolTip);
         }
     }
 
@@ -331,14 +337,7 @@ namespace C1.Win.C1Ribbon
         internal override ToolStripItem CreateItem(bool menu) { return new ToolStripControlHost(bar); }
         internal override void Hook(ToolStripItem it) { }
 
-        internal override void Apply(ToolStripItem it)
-        {
-            it.Name = Name;
-            it.AccessibleName = Name;
-            it.Enabled = Enabled;
-            it.Visible = Visible;
-            it.ToolTipText = ToolTip ?? Text;
-        }
+        internal override void Apply(ToolStripItem it) { ApplyHosted(it, ToolTip ?? Text); }
     }
 
     // Hosts any Windows Forms control as a ribbon item.
@@ -380,13 +379,6 @@ namespace C1.Win.C1Ribbon
         internal override ToolStripItem CreateItem(bool menu) { return host; }
         internal override void Hook(ToolStripItem it) { }
 
-        internal override void Apply(ToolStripItem it)
-        {
-            it.Name = Name;
-            it.AccessibleName = Name;
-            it.Enabled = Enabled;
-            it.Visible = Visible;
-            it.ToolTipText = ToolTip;
-        }
+        internal override void Apply(ToolStripItem it) { ApplyHosted(it, ToolTip); }
     }
 }
