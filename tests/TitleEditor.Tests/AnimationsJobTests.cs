@@ -1,7 +1,5 @@
 using System;
-using System.IO;
 using System.Linq;
-using System.Reflection;
 using System.Windows.Forms;
 using C1.Win.C1Ribbon;
 using GraphicsEngine;
@@ -123,7 +121,7 @@ namespace TitleEditor.Tests
                 {
                     () => Click(Control<RibbonButton>(form, "cmdPlayInOut")),
                     () => Control<GraphicsUI.UIButton>(form, "cmdPlayInOutTransitions").PerformClick(),
-                    () => typeof(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(Control<Control>(form, "pctPreview"), new object[] { new KeyEventArgs(Keys.Home) }),
+                    () => Raise(Control<Control>(form, "pctPreview"), "OnKeyDown", new KeyEventArgs(Keys.Home)),
                 };
                 foreach (Action start in inOut)
                 {
@@ -290,7 +288,7 @@ namespace TitleEditor.Tests
             int i = 0;
             while (gallery.Items[i].Text != text)
                 i++;
-            typeof(RibbonGallery).GetMethod("ItemClicked", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(gallery, new object[] { i });
+            Invoke(gallery, "ItemClicked", i);
             Application.DoEvents();
         }
     }

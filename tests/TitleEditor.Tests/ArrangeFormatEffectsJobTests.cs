@@ -376,16 +376,15 @@ namespace TitleEditor.Tests
             TrackBar bar = ((UITrackTextBar)Control<RibbonControlHost>(form, host).Control).tbValue;
             Assert.True(bar.Width > 0, host + " shows its slider");
             var press = new MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0);
-            typeof(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(bar, new object[] { press });
+            Raise(bar, "OnMouseDown", press);
             bar.Value = value;
-            typeof(Control).GetMethod("OnMouseUp", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(bar, new object[] { press });
+            Raise(bar, "OnMouseUp", press);
             Application.DoEvents();
         }
 
         private static void ClickCheckBox(RibbonCheckBox box)
         {
-            var check = ((ToolStripControlHost)Editor.Field<ToolStripItem>(box, "Item")).Control;
-            typeof(CheckBox).GetMethod("OnClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(check, new object[] { EventArgs.Empty });
+            Raise(((ToolStripControlHost)Shown(box)).Control, "OnClick", EventArgs.Empty);
             Application.DoEvents();
         }
 
@@ -477,7 +476,7 @@ namespace TitleEditor.Tests
             Assert.NotNull(view.Parent);
             var cell = (System.Drawing.Rectangle)view.GetType().GetMethod("Cell", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(view, new object[] { i });
             var click = new MouseEventArgs(MouseButtons.Left, 1, cell.X + cell.Width / 2, cell.Y + cell.Height / 2, 0);
-            typeof(Control).GetMethod("OnMouseClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(view, new object[] { click });
+            Raise(view, "OnMouseClick", click);
             Application.DoEvents();
         }
     }

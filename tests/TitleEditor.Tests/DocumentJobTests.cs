@@ -288,11 +288,6 @@ namespace TitleEditor.Tests
             using (var image = new System.Drawing.Bitmap(png))
                 Assert.Equal(new System.Drawing.Size(720, 1280), image.Size);
         }
-        private static void Raise(object c, string method, EventArgs e)
-        {
-            c.GetType().GetMethod(method, BindingFlags.NonPublic | BindingFlags.Instance, null, new[] { e.GetType() }, null).Invoke(c, new object[] { e });
-        }
-
         // A wheel turn over the preview, as the window gets it (delta 120 is one notch).
         private static void Wheel(frmmain form, int delta)
         {
@@ -349,9 +344,9 @@ namespace TitleEditor.Tests
                 // The status bar: format, frame rate, position of the mouse in the frame.
                 Assert.Equal(Lang.GetText("LANDSCAPE_HD1080"), form.lblFormat.Text);
                 form.lblFPS.Text = "";
-                Raise(form.timTick, "OnTick", EventArgs.Empty);
+                Editor.Raise(form.timTick, "OnTick", EventArgs.Empty);
                 Assert.Matches(@"^\d+ FPS$", form.lblFPS.Text);
-                Raise(form.pctPreview, "OnMouseMove", new MouseEventArgs(MouseButtons.None, 0, form.pctPreview.Width / 2, form.pctPreview.Height / 2, 0));
+                Editor.Raise(form.pctPreview, "OnMouseMove", new MouseEventArgs(MouseButtons.None, 0, form.pctPreview.Width / 2, form.pctPreview.Height / 2, 0));
                 Assert.Equal(new[] { 960f, 540f }, form.lblPosition.Text.Split(',').Select(v => (float)Math.Round(float.Parse(v) / 10) * 10));
             });
         }

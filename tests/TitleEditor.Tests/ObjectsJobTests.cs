@@ -3,7 +3,6 @@ using System.Collections;
 using System.Drawing;
 using System.IO;
 using System.Linq;
-using System.Reflection;
 using System.Windows.Forms;
 using C1.Win.C1Ribbon;
 using GraphicsEngine;
@@ -20,11 +19,6 @@ namespace TitleEditor.Tests
     {
         // ---- driving the window as a person does ----
 
-        static void Raise(Control c, string method, EventArgs e)
-        {
-            typeof(Control).GetMethod(method, BindingFlags.NonPublic | BindingFlags.Instance, null, new[] { e.GetType() }, null).Invoke(c, new object[] { e });
-        }
-
         static MouseEventArgs At(Point p, int clicks = 1)
         {
             return new MouseEventArgs(MouseButtons.Left, clicks, p.X, p.Y, 0);
@@ -32,18 +26,18 @@ namespace TitleEditor.Tests
 
         static void Click(Control c, Point p)
         {
-            Raise(c, "OnMouseDown", At(p));
-            Raise(c, "OnMouseUp", At(p));
+            Editor.Raise(c, "OnMouseDown", At(p));
+            Editor.Raise(c, "OnMouseUp", At(p));
             Application.DoEvents();
         }
 
         static void Drag(Control c, Point from, Point to)
         {
-            Raise(c, "OnMouseDown", At(from));
+            Editor.Raise(c, "OnMouseDown", At(from));
             System.Threading.Thread.Sleep(150); // the editor moves a pressed object only after 100 ms
-            Raise(c, "OnMouseMove", At(new Point((from.X + to.X) / 2, (from.Y + to.Y) / 2)));
-            Raise(c, "OnMouseMove", At(to));
-            Raise(c, "OnMouseUp", At(to));
+            Editor.Raise(c, "OnMouseMove", At(new Point((from.X + to.X) / 2, (from.Y + to.Y) / 2)));
+            Editor.Raise(c, "OnMouseMove", At(to));
+            Editor.Raise(c, "OnMouseUp", At(to));
             Application.DoEvents();
         }
 
@@ -188,7 +182,7 @@ namespace TitleEditor.Tests
                 foreach (var tool in new[] { form.toolText3D, form.toolTicker, form.toolQRCode })
                 {
                     var o = Draw(form, tool, fx, 0.2);
-                    Raise(form.pctPreview, "OnMouseDoubleClick", At(Center(form, fx, 0.2), 2));
+                    Editor.Raise(form.pctPreview, "OnMouseDoubleClick", At(Center(form, fx, 0.2), 2));
                     var input = Application.OpenForms.OfType<frmTextInput>().Single();
                     input.Controls.OfType<TextBox>().Single().Text = "News " + tool.Text;
                     ClickButton(input, Lang.GetText("OK"));
@@ -199,7 +193,7 @@ namespace TitleEditor.Tests
                 }
 
                 var text = Draw(form, form.toolText, 0.5, 0.5);
-                Raise(form.pctPreview, "OnMouseDoubleClick", At(Center(form, 0.5, 0.5), 2));
+                Editor.Raise(form.pctPreview, "OnMouseDoubleClick", At(Center(form, 0.5, 0.5), 2));
                 Type(form.pctPreview, "On air");
                 Assert.Contains("On air", Convert.ToString(text.GetProperty("Text").Value));
             });
@@ -265,7 +259,7 @@ namespace TitleEditor.Tests
 
                 var a = Draw(form, form.toolRectangle, 0.2, 0.2);
                 var b = Draw(form, form.toolEllipse, 0.5, 0.5);
-                Raise(list, "OnMouseDoubleClick", At(Mid(Row(list, a, "LabelRectangle")), 2));
+                Editor.Raise(list, "OnMouseDoubleClick", At(Mid(Row(list, a, "LabelRectangle")), 2));
                 var box = list.m_Text;
                 box.Text = "Logo";
                 Key(box, Keys.Return);
@@ -278,7 +272,7 @@ namespace TitleEditor.Tests
                     if (item.GetType().GetField("Element").GetValue(item) == a)
                         dragged.Add(item);
                 Point drop = list.PointToScreen(Mid(Row(list, b)));
-                Raise(list, "OnDragDrop", new DragEventArgs(new DataObject("Object"), 0, drop.X, drop.Y, DragDropEffects.Move, DragDropEffects.Move));
+                Editor.Raise(list, "OnDragDrop", new DragEventArgs(new DataObject("Object"), 0, drop.X, drop.Y, DragDropEffects.Move, DragDropEffects.Move));
                 Assert.Equal(new[] { b, a }, first.Composition.Objects);
 
                 Click(list, Mid(Row(list, a, "EyeRectangle")));
