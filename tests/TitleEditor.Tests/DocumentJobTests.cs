@@ -20,8 +20,7 @@ namespace TitleEditor.Tests
     public class DocumentJobTests : IDisposable
     {
         private readonly string m_Dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
-        private static readonly string SettingsFile = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "TitleEditor", "settings.txt");
-        private readonly byte[] m_Settings = File.Exists(SettingsFile) ? File.ReadAllBytes(SettingsFile) : null;
+        private readonly byte[] m_Settings = File.Exists(Editor.SettingsFile) ? File.ReadAllBytes(Editor.SettingsFile) : null;
 
         public DocumentJobTests()
         {
@@ -32,9 +31,9 @@ namespace TitleEditor.Tests
         {
             // The settings file is shared with other runs: it gets back what it held.
             if (m_Settings != null)
-                File.WriteAllBytes(SettingsFile, m_Settings);
-            else if (File.Exists(SettingsFile))
-                File.Delete(SettingsFile);
+                File.WriteAllBytes(Editor.SettingsFile, m_Settings);
+            else if (File.Exists(Editor.SettingsFile))
+                File.Delete(Editor.SettingsFile);
             // The folder stays: Mono's file dialog opens the last folder it showed, and one deleted hangs it.
             foreach (string file in Directory.GetFiles(m_Dir))
                 File.Delete(file);
@@ -94,15 +93,9 @@ namespace TitleEditor.Tests
             };
         }
 
-        // The Windows Forms item that shows a ribbon item.
-        private static ToolStripItem Shown(RibbonItem item)
-        {
-            return (ToolStripItem)typeof(RibbonItem).GetField("Item", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(item);
-        }
-
         private static void Click(RibbonItem item)
         {
-            Shown(item).PerformClick();
+            Editor.Shown(item).PerformClick();
         }
 
         private static void Key(frmmain form, Keys keys)
@@ -295,11 +288,6 @@ namespace TitleEditor.Tests
             using (var image = new System.Drawing.Bitmap(png))
                 Assert.Equal(new System.Drawing.Size(720, 1280), image.Size);
         }
-        private static void Raise(object c, string method, EventArgs e)
-        {
-            c.GetType().GetMethod(method, BindingFlags.NonPublic | BindingFlags.Instance, null, new[] { e.GetType() }, null).Invoke(c, new object[] { e });
-        }
-
         // A wheel turn over the preview, as the window gets it (delta 120 is one notch).
         private static void Wheel(frmmain form, int delta)
         {
@@ -321,7 +309,7 @@ namespace TitleEditor.Tests
             Editor.Run(form =>
             {
                 GraphicsInstance instance = Instance(form);
-                var zoom = (TrackBar)((ToolStripControlHost)Shown(form.tbZoom)).Control;
+                var zoom = (TrackBar)((ToolStripControlHost)Editor.Shown(form.tbZoom)).Control;
                 Assert.Same(form.cStatusBar, zoom.Parent.Parent);
                 zoom.Value = 200;
                 Assert.Equal(2f, instance.PanZoom.Z);
@@ -356,9 +344,9 @@ namespace TitleEditor.Tests
                 // The status bar: format, frame rate, position of the mouse in the frame.
                 Assert.Equal(Lang.GetText("LANDSCAPE_HD1080"), form.lblFormat.Text);
                 form.lblFPS.Text = "";
-                Raise(form.timTick, "OnTick", EventArgs.Empty);
+                Editor.Raise(form.timTick, "OnTick", EventArgs.Empty);
                 Assert.Matches(@"^\d+ FPS$", form.lblFPS.Text);
-                Raise(form.pctPreview, "OnMouseMove", new MouseEventArgs(MouseButtons.None, 0, form.pctPreview.Width / 2, form.pctPreview.Height / 2, 0));
+                Editor.Raise(form.pctPreview, "OnMouseMove", new MouseEventArgs(MouseButtons.None, 0, form.pctPreview.Width / 2, form.pctPreview.Height / 2, 0));
                 Assert.Equal(new[] { 960f, 540f }, form.lblPosition.Text.Split(',').Select(v => (float)Math.Round(float.Parse(v) / 10) * 10));
             });
         }

@@ -3,7 +3,6 @@ using System.Collections;
 using System.Drawing;
 using System.IO;
 using System.Linq;
-using System.Reflection;
 using System.Windows.Forms;
 using C1.Win.C1Ribbon;
 using GraphicsEngine;
@@ -20,11 +19,6 @@ namespace TitleEditor.Tests
     {
         // ---- driving the window as a person does ----
 
-        static void Raise(Control c, string method, EventArgs e)
-        {
-            typeof(Control).GetMethod(method, BindingFlags.NonPublic | BindingFlags.Instance, null, new[] { e.GetType() }, null).Invoke(c, new object[] { e });
-        }
-
         static MouseEventArgs At(Point p, int clicks = 1)
         {
             return new MouseEventArgs(MouseButtons.Left, clicks, p.X, p.Y, 0);
@@ -32,18 +26,18 @@ namespace TitleEditor.Tests
 
         static void Click(Control c, Point p)
         {
-            Raise(c, "OnMouseDown", At(p));
-            Raise(c, "OnMouseUp", At(p));
+            Editor.Raise(c, "OnMouseDown", At(p));
+            Editor.Raise(c, "OnMouseUp", At(p));
             Application.DoEvents();
         }
 
         static void Drag(Control c, Point from, Point to)
         {
-            Raise(c, "OnMouseDown", At(from));
+            Editor.Raise(c, "OnMouseDown", At(from));
             System.Threading.Thread.Sleep(150); // the editor moves a pressed object only after 100 ms
-            Raise(c, "OnMouseMove", At(new Point((from.X + to.X) / 2, (from.Y + to.Y) / 2)));
-            Raise(c, "OnMouseMove", At(to));
-            Raise(c, "OnMouseUp", At(to));
+            Editor.Raise(c, "OnMouseMove", At(new Point((from.X + to.X) / 2, (from.Y + to.Y) / 2)));
+            Editor.Raise(c, "OnMouseMove", At(to));
+            Editor.Raise(c, "OnMouseUp", At(to));
             Application.DoEvents();
         }
 
@@ -67,11 +61,6 @@ namespace TitleEditor.Tests
             if (c.PreProcessControlMessage(ref m) != PreProcessControlState.MessageProcessed)
                 c.WindowTarget.OnMessage(ref m);
             Application.DoEvents();
-        }
-
-        static ToolStripItem Item(RibbonItem r)
-        {
-            return Editor.Field<ToolStripItem>(r, "Item");
         }
 
         static void ClickButton(Form f, string text)
@@ -193,7 +182,7 @@ namespace TitleEditor.Tests
                 foreach (var tool in new[] { form.toolText3D, form.toolTicker, form.toolQRCode })
                 {
                     var o = Draw(form, tool, fx, 0.2);
-                    Raise(form.pctPreview, "OnMouseDoubleClick", At(Center(form, fx, 0.2), 2));
+                    Editor.Raise(form.pctPreview, "OnMouseDoubleClick", At(Center(form, fx, 0.2), 2));
                     var input = Application.OpenForms.OfType<frmTextInput>().Single();
                     input.Controls.OfType<TextBox>().Single().Text = "News " + tool.Text;
                     ClickButton(input, Lang.GetText("OK"));
@@ -204,7 +193,7 @@ namespace TitleEditor.Tests
                 }
 
                 var text = Draw(form, form.toolText, 0.5, 0.5);
-                Raise(form.pctPreview, "OnMouseDoubleClick", At(Center(form, 0.5, 0.5), 2));
+                Editor.Raise(form.pctPreview, "OnMouseDoubleClick", At(Center(form, 0.5, 0.5), 2));
                 Type(form.pctPreview, "On air");
                 Assert.Contains("On air", Convert.ToString(text.GetProperty("Text").Value));
             });
@@ -270,7 +259,7 @@ namespace TitleEditor.Tests
 
                 var a = Draw(form, form.toolRectangle, 0.2, 0.2);
                 var b = Draw(form, form.toolEllipse, 0.5, 0.5);
-                Raise(list, "OnMouseDoubleClick", At(Mid(Row(list, a, "LabelRectangle")), 2));
+                Editor.Raise(list, "OnMouseDoubleClick", At(Mid(Row(list, a, "LabelRectangle")), 2));
                 var box = list.m_Text;
                 box.Text = "Logo";
                 Key(box, Keys.Return);
@@ -283,7 +272,7 @@ namespace TitleEditor.Tests
                     if (item.GetType().GetField("Element").GetValue(item) == a)
                         dragged.Add(item);
                 Point drop = list.PointToScreen(Mid(Row(list, b)));
-                Raise(list, "OnDragDrop", new DragEventArgs(new DataObject("Object"), 0, drop.X, drop.Y, DragDropEffects.Move, DragDropEffects.Move));
+                Editor.Raise(list, "OnDragDrop", new DragEventArgs(new DataObject("Object"), 0, drop.X, drop.Y, DragDropEffects.Move, DragDropEffects.Move));
                 Assert.Equal(new[] { b, a }, first.Composition.Objects);
 
                 Click(list, Mid(Row(list, a, "EyeRectangle")));
@@ -308,20 +297,20 @@ namespace TitleEditor.Tests
                 var first = Layer(form);
                 var a = Draw(form, form.toolRectangle, 0.2, 0.2);
 
-                Item(form.cmdCopy).PerformClick();
-                Item(form.cmdPaste).PerformClick();
+                Editor.Shown(form.cmdCopy).PerformClick();
+                Editor.Shown(form.cmdPaste).PerformClick();
                 Assert.Equal(2, first.Composition.Objects.Length);
-                Item(form.cmdCutSmall).PerformClick();
+                Editor.Shown(form.cmdCutSmall).PerformClick();
                 Assert.Equal(new[] { a }, first.Composition.Objects);
-                Item(form.cmdPasteSmall).PerformClick();
-                Item(form.cmdCopySmall).PerformClick();
+                Editor.Shown(form.cmdPasteSmall).PerformClick();
+                Editor.Shown(form.cmdCopySmall).PerformClick();
                 Editor.Field<ToolStripItem>(m, "_m_PasteMenu").PerformClick();
                 Assert.Equal(3, first.Composition.Objects.Length);
                 Editor.Field<ToolStripItem>(m, "_m_CutMenu").PerformClick();
                 Assert.Equal(2, first.Composition.Objects.Length);
                 Click(form.pctPreview, Center(form, 0.2, 0.2));
                 Editor.Field<ToolStripItem>(m, "_m_CopyMenu").PerformClick();
-                Item(form.cmdCut).PerformClick();
+                Editor.Shown(form.cmdCut).PerformClick();
                 Assert.Single(first.Composition.Objects);
 
                 Type(form.pctPreview, "\x16");
@@ -333,7 +322,7 @@ namespace TitleEditor.Tests
 
                 form.cmdAddObject.PerformClick();
                 var second = Layer(form);
-                Item(form.cmdPaste).PerformClick();
+                Editor.Shown(form.cmdPaste).PerformClick();
                 var pasted = second.Composition.Objects.Single();
                 Assert.IsType<RectangleObject>(pasted);
                 Assert.Equal(a.Location.X, pasted.Location.X);
@@ -352,27 +341,27 @@ namespace TitleEditor.Tests
                 Key(form.pctPreview, Keys.Right);
                 Assert.Equal(x + 2, a.Location.X);
 
-                ((ToolStripSplitButton)Item(form.cmdUndoBig)).PerformButtonClick();
+                ((ToolStripSplitButton)Editor.Shown(form.cmdUndoBig)).PerformButtonClick();
                 Assert.Equal(x + 1, a.Location.X);
                 Type(form.pctPreview, "\x1a");
                 Assert.Equal(x, a.Location.X);
-                ((ToolStripSplitButton)Item(form.cmdRedoSmall)).PerformButtonClick();
+                ((ToolStripSplitButton)Editor.Shown(form.cmdRedoSmall)).PerformButtonClick();
                 Assert.Equal(x + 1, a.Location.X);
                 Type(form.pctPreview, "\x19");
                 Assert.Equal(x + 2, a.Location.X);
-                ((ToolStripSplitButton)Item(form.cmdUndoSmall)).PerformButtonClick();
-                ((ToolStripSplitButton)Item(form.cmdRedoBig)).PerformButtonClick();
+                ((ToolStripSplitButton)Editor.Shown(form.cmdUndoSmall)).PerformButtonClick();
+                ((ToolStripSplitButton)Editor.Shown(form.cmdRedoBig)).PerformButtonClick();
                 Assert.Equal(x + 2, a.Location.X);
 
                 // Newest first: the third entry is the creation, so three steps are undone.
-                var undo = (ToolStripSplitButton)Item(form.cmdUndoBig);
+                var undo = (ToolStripSplitButton)Editor.Shown(form.cmdUndoBig);
                 undo.ShowDropDown();
                 Assert.Equal(3, undo.DropDownItems.Count);
                 undo.DropDownItems[2].PerformClick();
                 undo.HideDropDown();
                 Assert.Empty(layer.Composition.Objects);
 
-                var redo = (ToolStripSplitButton)Item(form.cmdRedoSmall);
+                var redo = (ToolStripSplitButton)Editor.Shown(form.cmdRedoSmall);
                 redo.ShowDropDown();
                 Assert.Equal(3, redo.DropDownItems.Count);
                 redo.DropDownItems[1].PerformClick();
