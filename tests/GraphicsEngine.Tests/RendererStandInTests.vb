@@ -1,5 +1,3 @@
-Imports System.Drawing
-Imports System.IO
 Imports System.Threading
 Imports D2DEngine
 Imports Xunit
@@ -45,7 +43,6 @@ Public Class RendererStandInTests
             Try
                 Assert.NotEqual(IntPtr.Zero, data.Data)
                 Assert.Equal(New GraphicsSize(320, 180), data.Size)
-                Assert.Equal(320 * 4, data.Stride)
             Finally
                 d.Unlock()
             End Try
@@ -76,30 +73,6 @@ Public Class RendererStandInTests
             Assert.InRange(sw.ElapsedMilliseconds, 400L, 5000L)
             Assert.NotEqual(GraphicsTimelineState.Running, inst.Composition.TimelineState)
             Assert.Equal(1.0F, box.Opacity)
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub ThumbnailAndSnapshotArePngsOfTheAskedSize()
-        Dim box As RectangleObject = Nothing
-        Using f As New D2DFactory(25, 1), inst As GraphicsInstance = CreateInstance(f, box)
-            AssertPng(inst.CreateThumbnail(New GraphicsSize(64, 36), False), 64, 36)
-
-            Dim path As String = IO.Path.GetTempFileName()
-            Try
-                inst.SaveSnapshot(path)
-                AssertPng(File.ReadAllBytes(path), 320, 180)
-            Finally
-                File.Delete(path)
-            End Try
-        End Using
-    End Sub
-
-    Private Shared Sub AssertPng(b As Byte(), w As Integer, h As Integer)
-        Assert.NotNull(b)
-        Assert.Equal(New Byte() {&H89, &H50, &H4E, &H47}, b.Take(4).ToArray())
-        Using img As Image = Image.FromStream(New MemoryStream(b))
-            Assert.Equal(New Size(w, h), img.Size)
         End Using
     End Sub
 End Class

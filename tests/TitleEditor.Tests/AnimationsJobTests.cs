@@ -264,32 +264,5 @@ namespace TitleEditor.Tests
             direction.Controls.Cast<Control>().OfType<Button>().Single(x => x.Name == button).PerformClick();
             Application.DoEvents();
         }
-
-        /// <summary>
-        /// Opens, through the editor's own open path, a saved document whose layer holds a rectangle "Box".
-        /// </summary>
-        private static GraphicsComposition Open(frmmain form, Action<GraphicsComposition> more = null)
-        {
-            return Editor.Open(form, c =>
-            {
-                GraphicsCompositionLayer layer = c.AddLayer().Composition;
-                var box = new RectangleObject(layer);
-                box.Name = "Box";
-                box.Location = new GraphicsVector(100, 100, 0);
-                box.Dimensions = new GraphicsVector(200, 100, 0);
-                layer.Add(box, false);
-                if (more != null)
-                    more(c);
-            });
-        }
-
-        private static void ClickGalleryItem(RibbonGallery gallery, string text)
-        {
-            int i = 0;
-            while (gallery.Items[i].Text != text)
-                i++;
-            Invoke(gallery, "ItemClicked", i);
-            Application.DoEvents();
-        }
     }
 }

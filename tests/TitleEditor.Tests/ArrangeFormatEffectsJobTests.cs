@@ -1,7 +1,6 @@
 using System;
 using System.IO;
 using System.Linq;
-using System.Reflection;
 using System.Windows.Forms;
 using C1.Win.C1Ribbon;
 using GraphicsEngine;
@@ -407,77 +406,6 @@ namespace TitleEditor.Tests
             timer.Start();
             open();
             timer.Dispose();
-        }
-
-        private static string[] Names(GraphicsComposition c)
-        {
-            return ((LayerObject)c.Objects[0]).Composition.Objects.OrderBy(o => o.ZIndex).Select(o => o.Name).ToArray();
-        }
-
-        /// <summary>
-        /// Opens, through the editor's own open path, a saved document whose layer holds a rectangle
-        /// "Box", an ellipse "Dot", a ticker "Ticker" and an image "Picture".
-        /// </summary>
-        private static GraphicsComposition Open(frmmain form)
-        {
-            return Editor.Open(form, c =>
-            {
-                GraphicsCompositionLayer layer = c.AddLayer().Composition;
-                Add(layer, new RectangleObject(layer), "Box", 100, 100);
-                Add(layer, new EllipseObject(layer), "Dot", 500, 300);
-                Add(layer, new TickerObject(layer), "Ticker", 0, 900);
-                Add(layer, new ImageObject(layer), "Picture", 1200, 200);
-            });
-        }
-
-        private static void Add(GraphicsCompositionLayer layer, GraphicsObject o, string name, float x, float y)
-        {
-            o.Name = name;
-            o.Location = new GraphicsVector(x, y, 0);
-            o.Dimensions = new GraphicsVector(200, 100, 0);
-            layer.Add(o, false);
-        }
-
-        /// <summary>
-        /// Types a number into a Format tab box as a person does: the box takes the focus first.
-        /// </summary>
-        private static void Type(frmmain form, string box, string text)
-        {
-            var input = Editor.Field<TextBox>(Control<RibbonControlHost>(form, box).Control, "txtValue");
-            input.Focus();
-            Application.DoEvents();
-            input.Text = text;
-            form.ActiveControl = null;
-            Application.DoEvents();
-        }
-
-        private static void ShowTab(frmmain form, string name)
-        {
-            RibbonTab tab = Editor.ShowTab(form, name);
-            // Every item of the tab's groups is shown, none left in a row's hidden overflow.
-            foreach (RibbonGroup g in tab.Groups.Where(g => g.Visible))
-                foreach (RibbonItem i in g.Items)
-                    Assert.True((Shown(i) ?? new ToolStripButton()).Placement != ToolStripItemPlacement.Overflow, i.Name + " is shown");
-        }
-
-        /// <summary>
-        /// Clicks a gallery item where it is shown: in the ribbon or in the gallery's opened drop-down.
-        /// </summary>
-        private static void ClickGalleryItem(RibbonGallery gallery, string text)
-        {
-            int i = 0;
-            while (gallery.Items[i].Text != text)
-                i++;
-            var dropDown = Editor.Field<ToolStripItem>(gallery, "Item") as ToolStripDropDownItem;
-            if (dropDown != null)
-                dropDown.ShowDropDown();
-            Application.DoEvents();
-            var view = Editor.Field<Control>(gallery, dropDown != null ? "full" : "inline");
-            Assert.NotNull(view.Parent);
-            var cell = (System.Drawing.Rectangle)view.GetType().GetMethod("Cell", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(view, new object[] { i });
-            var click = new MouseEventArgs(MouseButtons.Left, 1, cell.X + cell.Width / 2, cell.Y + cell.Height / 2, 0);
-            Raise(view, "OnMouseClick", click);
-            Application.DoEvents();
         }
     }
 }

@@ -7,11 +7,12 @@ using System.Windows.Forms;
 using C1.Win.C1Ribbon;
 using GraphicsEngine;
 using Xunit;
+using static TitleEditor.Tests.Editor;
 
 namespace TitleEditor.Tests
 {
     /// <summary>
-    /// Issue 10, first half: fill and stroke brushes and text formatting, driven through the
+    /// Fill and stroke brushes and text formatting, driven through the
     /// ribbon controls the managers wire, on objects drawn with the editor's tools.
     /// </summary>
     public class BrushTextJobTests
@@ -23,17 +24,12 @@ namespace TitleEditor.Tests
         {
             tool.PerformClick();
             Control preview = form.pctPreview;
-            Mouse(preview, "OnMouseDown", preview.Width / 2 - 60, preview.Height / 2 - 30);
-            Mouse(preview, "OnMouseMove", preview.Width / 2, preview.Height / 2);
-            Mouse(preview, "OnMouseMove", preview.Width / 2 + 60, preview.Height / 2 + 30);
-            Mouse(preview, "OnMouseUp", preview.Width / 2 + 60, preview.Height / 2 + 30);
+            Raise(preview, "OnMouseDown", new MouseEventArgs(MouseButtons.Left, 1, preview.Width / 2 - 60, preview.Height / 2 - 30, 0));
+            Raise(preview, "OnMouseMove", new MouseEventArgs(MouseButtons.Left, 1, preview.Width / 2, preview.Height / 2, 0));
+            Raise(preview, "OnMouseMove", new MouseEventArgs(MouseButtons.Left, 1, preview.Width / 2 + 60, preview.Height / 2 + 30, 0));
+            Raise(preview, "OnMouseUp", new MouseEventArgs(MouseButtons.Left, 1, preview.Width / 2 + 60, preview.Height / 2 + 30, 0));
             Application.DoEvents();
             return (T)form.m_Objects.GetFirstSelectedObject();
-        }
-
-        private static void Mouse(Control c, string method, int x, int y)
-        {
-            typeof(Control).GetMethod(method, Any).Invoke(c, new object[] { new MouseEventArgs(MouseButtons.Left, 1, x, y, 0) });
         }
 
         // A manager's control or field, also one its base class declares.
@@ -51,71 +47,10 @@ namespace TitleEditor.Tests
             throw new MissingMemberException(owner.GetType().Name, name);
         }
 
-        // A click on a ribbon item (a toggle button flips).
-        private static void Click(RibbonItem item)
-        {
-            typeof(RibbonItem).GetMethod("OnItemClick", Any).Invoke(item, null);
-        }
-
-        // A pick from a ribbon colour grid.
-        private static void Pick(RibbonColorPickerItem picker, Color c)
-        {
-            typeof(RibbonColorPickerItem).GetMethod("Pick", Any).Invoke(picker, new object[] { c });
-        }
-
-        // A choice from a ribbon combo's list.
-        private static void Choose(RibbonComboBox combo, string text)
-        {
-            var box = Get<ComboBox>(combo, "combo");
-            box.SelectedIndex = box.FindStringExact(text);
-            typeof(ComboBox).GetMethod("OnSelectionChangeCommitted", Any).Invoke(box, new object[] { EventArgs.Empty });
-        }
-
-        // Runs act on the first shown form of type F (a modal dialog) from a timer on the UI thread.
-        private static void WhenShown<F>(Func<F, bool> match, Action<F> act) where F : Form
-        {
-            var timer = new Timer { Interval = 50 };
-            timer.Tick += (s, e) =>
-            {
-                foreach (Form f in Application.OpenForms.Cast<Form>().ToArray())
-                    if (f is F dialog && f.Visible && match(dialog))
-                    {
-                        timer.Dispose();
-                        act(dialog);
-                        return;
-                    }
-            };
-            timer.Start();
-        }
-
-        private static T Find<T>(Control root, Func<T, bool> match) where T : Control
-        {
-            foreach (Control c in root.Controls)
-            {
-                if (c is T t && match(t))
-                    return t;
-                T inner = Find(c, match);
-                if (inner != null)
-                    return inner;
-            }
-            return null;
-        }
-
         private static void Undo(frmmain form)
         {
             Click(form.cmdUndoBig);
             Application.DoEvents();
-        }
-
-        // Saves the document as the program does and opens the file again; returns the named object.
-        private static T SaveAndReopen<T>(frmmain form, string name) where T : GraphicsObject
-        {
-            string file = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() + ".gtxml");
-            typeof(frmmain).GetMethod("SaveDocument", Any, null, new[] { typeof(string), typeof(bool) }, null).Invoke(form, new object[] { file, false });
-            GraphicsInstance opened = GTMain.Factory.OpenInstance(file);
-            form.FormClosing += (s, e) => opened.Dispose();
-            File.Delete(file);
-            return (T)opened.Composition.FindObject(name);
         }
 
         private class ColorComparer : System.Collections.Generic.IEqualityComparer<ColorF>
@@ -146,12 +81,12 @@ namespace TitleEditor.Tests
                 {
                     var rect = Draw<RectangleObject>(form, form.toolRectangle);
                     var fill = Editor.Field<UIBrushManager>(form, "m_FillBrush");
-                    Pick(Get<RibbonColorPickerItem>(fill, "m_ColorPicker"), Color.Red);
+                    Invoke(Get<RibbonColorPickerItem>(fill, "m_ColorPicker"), "Pick", Color.Red);
                     Assert.Equal(GraphicsBrushType.Color, rect.Fill.Type);
                     Assert.Equal(Rgb(Color.Red), rect.Fill.Color);
 
                     var alpha = Get<UITrackTextBar>(fill, "m_ColorPickerAlpha");
-                    Mouse(alpha.tbValue, "OnMouseDown", 5, 5);
+                    Raise(alpha.tbValue, "OnMouseDown", new MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0));
                     alpha.tbValue.Value = 40;
                     Assert.Equal(Rgb(Color.Red, 0.4f), rect.Fill.Color);
                     Undo(form);
@@ -159,7 +94,7 @@ namespace TitleEditor.Tests
 
                     Click(Get<RibbonButton>(fill, "m_Transparent"));
                     Assert.Equal(GraphicsBrushType.None, rect.Fill.Type);
-                    Assert.Equal(GraphicsBrushType.None, SaveAndReopen<RectangleObject>(form, rect.Name).Fill.Type);
+                    Reopen(form, r => Assert.Equal(GraphicsBrushType.None, ((RectangleObject)r.FindObject(rect.Name)).Fill.Type));
                     Undo(form);
                     Assert.Equal(GraphicsBrushType.Color, rect.Fill.Type);
                 });
@@ -191,7 +126,7 @@ namespace TitleEditor.Tests
                     });
                     Click(Get<RibbonButton>(stroke, "m_ColorPickerMore"));
                     Assert.Equal(Rgb(Color.Blue, 128 / 255f), rect.StrokeBrush.Color, new ColorComparer());
-                    Assert.Equal(Rgb(Color.Blue, 128 / 255f), SaveAndReopen<RectangleObject>(form, rect.Name).StrokeBrush.Color, new ColorComparer());
+                    Reopen(form, r => Assert.Equal(Rgb(Color.Blue, 128 / 255f), ((RectangleObject)r.FindObject(rect.Name)).StrokeBrush.Color, new ColorComparer()));
                     Undo(form);
                     Assert.NotEqual(Rgb(Color.Blue, 128 / 255f), rect.StrokeBrush.Color, new ColorComparer());
                 });
@@ -215,7 +150,7 @@ namespace TitleEditor.Tests
                     f.cboGradientType.SelectedIndex = 1; // Radial
                     f.tAngle.txtValue.Text = "45";
                     f.cmdAddStop.PerformClick();
-                    typeof(GraphicsUI.UIColorPicker).GetMethod("Pick", Any).Invoke(f.cColor, new object[] { Color.Lime });
+                    Invoke(f.cColor, "Pick", Color.Lime);
                     f.cmdOK.PerformClick();
                 });
                 Click(Get<RibbonButton>(fill, "m_Gradient"));
@@ -224,10 +159,13 @@ namespace TitleEditor.Tests
                 Assert.Equal(3, rect.Fill.Stops.Count);
                 Assert.Equal(Rgb(Color.Lime), ((GraphicsGradientStop)rect.Fill.Stops[1]).Color);
 
-                GraphicsBrush saved = SaveAndReopen<RectangleObject>(form, rect.Name).Fill;
-                Assert.Equal(GraphicsBrushType.RadialGradient, saved.Type);
-                Assert.Equal(45f, saved.GradientAngle);
-                Assert.Equal(3, saved.Stops.Count);
+                Reopen(form, r =>
+                {
+                    GraphicsBrush saved = ((RectangleObject)r.FindObject(rect.Name)).Fill;
+                    Assert.Equal(GraphicsBrushType.RadialGradient, saved.Type);
+                    Assert.Equal(45f, saved.GradientAngle);
+                    Assert.Equal(3, saved.Stops.Count);
+                });
                 Undo(form);
                 Assert.Equal(GraphicsBrushType.Color, rect.Fill.Type);
             });
@@ -280,10 +218,13 @@ namespace TitleEditor.Tests
                     Assert.Equal(GraphicsWrap.Clamp, rect.Fill.WrapY);
                     Assert.Equal(new GraphicsVector2(2, 0.5f), rect.Fill.BitmapScale);
 
-                    GraphicsBrush saved = SaveAndReopen<RectangleObject>(form, rect.Name).Fill;
-                    Assert.Equal(GraphicsBrushType.Bitmap, saved.Type);
-                    Assert.Equal(picture, ((GraphicsBitmapSource)saved.Bitmap).Source);
-                    Assert.Equal(new GraphicsVector2(2, 0.5f), saved.BitmapScale);
+                    Reopen(form, r =>
+                    {
+                        GraphicsBrush saved = ((RectangleObject)r.FindObject(rect.Name)).Fill;
+                        Assert.Equal(GraphicsBrushType.Bitmap, saved.Type);
+                        Assert.Equal(picture, ((GraphicsBitmapSource)saved.Bitmap).Source);
+                        Assert.Equal(new GraphicsVector2(2, 0.5f), saved.BitmapScale);
+                    });
                     Undo(form);
                     Assert.Equal(GraphicsBrushType.Color, rect.Fill.Type);
                 });
@@ -302,17 +243,20 @@ namespace TitleEditor.Tests
             Editor.Run(form =>
             {
                 var rect = Draw<RectangleObject>(form, form.toolRectangle);
-                Choose(form.cboStrokeThickness, "4");
-                Choose(form.cboStrokeStyle, Lang.GetText("Dash"));
-                Choose(form.cboStrokeCorners, Lang.GetText("Square"));
+                Pick(form.cboStrokeThickness, "4");
+                Pick(form.cboStrokeStyle, Lang.GetText("Dash"));
+                Pick(form.cboStrokeCorners, Lang.GetText("Square"));
                 Assert.Equal(4f, rect.StrokeThickness);
                 Assert.Equal(GraphicsDashStyle.Dash, rect.StrokeStyle.DashStyle);
                 Assert.Equal(GraphicsCornerStyle.Square, rect.CornerStyle);
 
-                var saved = SaveAndReopen<RectangleObject>(form, rect.Name);
-                Assert.Equal(4f, saved.StrokeThickness);
-                Assert.Equal(GraphicsDashStyle.Dash, saved.StrokeStyle.DashStyle);
-                Assert.Equal(GraphicsCornerStyle.Square, saved.CornerStyle);
+                Reopen(form, r =>
+                {
+                    var saved = (RectangleObject)r.FindObject(rect.Name);
+                    Assert.Equal(4f, saved.StrokeThickness);
+                    Assert.Equal(GraphicsDashStyle.Dash, saved.StrokeStyle.DashStyle);
+                    Assert.Equal(GraphicsCornerStyle.Square, saved.CornerStyle);
+                });
                 Undo(form);
                 Assert.Equal(GraphicsCornerStyle.Rounded, rect.CornerStyle);
 
@@ -334,23 +278,26 @@ namespace TitleEditor.Tests
                 var txt = Draw<TextObject>(form, form.toolText);
                 var box = (UIFontComboBox)form.cboRFontName.Control;
                 string family = txt.FontFamily;
-                typeof(Control).GetMethod("OnClick", Any).Invoke(box, new object[] { EventArgs.Empty });
+                Raise(box, "OnClick", EventArgs.Empty);
                 var selector = Application.OpenForms.OfType<frmFontSelector>().Single();
                 // A click on the second row of the list picks its font.
-                Mouse(selector, "OnMouseClick", 20, 45);
+                Raise(selector, "OnMouseClick", new MouseEventArgs(MouseButtons.Left, 1, 20, 45, 0));
                 Assert.Equal(1, box.SelectedIndex);
                 Assert.Equal(box.GetSelectedFont().FamilyName, txt.FontFamily);
                 Assert.NotEqual(family, txt.FontFamily);
 
                 form.cboRFontSize.Control.Text = "48";
-                Choose(form.cboFontWeight, GraphicsFontWeight.Bold.ToString());
+                Pick(form.cboFontWeight, GraphicsFontWeight.Bold.ToString());
                 Assert.Equal(48f, txt.FontSize);
                 Assert.Equal(GraphicsFontWeight.Bold, txt.FontWeight);
 
-                var saved = SaveAndReopen<TextObject>(form, txt.Name);
-                Assert.Equal(txt.FontFamily, saved.FontFamily);
-                Assert.Equal(48f, saved.FontSize);
-                Assert.Equal(GraphicsFontWeight.Bold, saved.FontWeight);
+                Reopen(form, r =>
+                {
+                    var saved = (TextObject)r.FindObject(txt.Name);
+                    Assert.Equal(txt.FontFamily, saved.FontFamily);
+                    Assert.Equal(48f, saved.FontSize);
+                    Assert.Equal(GraphicsFontWeight.Bold, saved.FontWeight);
+                });
                 Undo(form);
                 Undo(form);
                 Undo(form);
@@ -375,10 +322,10 @@ namespace TitleEditor.Tests
                     if ((GraphicsAutoSize)b.Tag == GraphicsAutoSize.WidthAndHeight)
                         Click(b);
                 var lineHeight = Get<UITrackTextBar>(Editor.Field<UITextManager>(form, "m_Text"), "m_LineHeightValue");
-                Mouse(lineHeight.tbValue, "OnMouseDown", 5, 5);
+                Raise(lineHeight.tbValue, "OnMouseDown", new MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0));
                 lineHeight.tbValue.Value = 150;
 
-                foreach (TextObject t in new[] { txt, SaveAndReopen<TextObject>(form, txt.Name) })
+                Action<TextObject> check = t =>
                 {
                     Assert.Equal(GraphicsFontStyle.Italic, t.FontStyle);
                     Assert.Equal(new[] { GraphicsTextDecorationLocation.Underline, GraphicsTextDecorationLocation.StrikeThrough }, Enumerable.Range(0, t.TextDecorations.Count).Select(i => ((GraphicsTextDecoration)t.TextDecorations[i]).Location).ToArray());
@@ -389,7 +336,9 @@ namespace TitleEditor.Tests
                     Assert.NotEqual(wrap, t.WordWrapping);
                     Assert.Equal(GraphicsAutoSize.WidthAndHeight, t.AutoSize);
                     Assert.Equal(1.5f, t.LineSpacing);
-                }
+                };
+                check(txt);
+                Reopen(form, r => check((TextObject)r.FindObject(txt.Name)));
                 // Every change can be undone.
                 for (int i = 0; i < 10; i++)
                     Undo(form);

@@ -75,7 +75,7 @@ namespace TitleEditor.Tests
         }
 
         // The file dialogs and the name prompt: the text goes into the box that has the focus.
-        private static Action<Form> Type(string text, string button)
+        private static Action<Form> TypeAndPress(string text, string button)
         {
             return f =>
             {
@@ -84,18 +84,13 @@ namespace TitleEditor.Tests
             };
         }
 
-        private static Action<Form> Choose(GraphicsFormat format)
+        private static Action<Form> ChooseFormat(GraphicsFormat format)
         {
             return f =>
             {
                 ((frmNewDocument)f).cboFormat.SelectedItem = Lang.GetText(format.ToString());
                 Press(Lang.GetText("OK"))(f);
             };
-        }
-
-        private static void Click(RibbonItem item)
-        {
-            Editor.Shown(item).PerformClick();
         }
 
         private static void Key(frmmain form, Keys keys)
@@ -119,11 +114,6 @@ namespace TitleEditor.Tests
             undo.Begin("Add");
             Layer(form).Composition.Add(new RectangleObject(Layer(form).Composition) { Name = name }, false);
             undo.Commit(true);
-        }
-
-        private static string[] Names(frmmain form)
-        {
-            return Layer(form).Composition.Objects.Select(o => o.Name).ToArray();
         }
 
         private static void AssertShows(frmmain form, string file, GraphicsFormat format)
@@ -150,14 +140,14 @@ namespace TitleEditor.Tests
         {
             Editor.Run(form =>
             {
-                Answering(() => Key(form, Keys.Control | Keys.N), Choose(GraphicsFormat.PORTRAIT_HD1280));
+                Answering(() => Key(form, Keys.Control | Keys.N), ChooseFormat(GraphicsFormat.PORTRAIT_HD1280));
                 Assert.Equal(new GraphicsSize(720, 1280), Instance(form).Document.Size);
                 AssertShows(form, Lang.GetText("Untitled"), GraphicsFormat.PORTRAIT_HD1280);
 
                 AddBox(form, "Box");
-                Answering(() => Click(form.cmdResize), Press("No"), Choose(GraphicsFormat.LANDSCAPE_HD720));
+                Answering(() => Editor.Click(form.cmdResize), Press("No"), ChooseFormat(GraphicsFormat.LANDSCAPE_HD720));
                 Assert.Equal(new GraphicsSize(1280, 720), Instance(form).Document.Size);
-                Assert.Equal(new[] { "Box" }, Names(form));
+                Assert.Equal(new[] { "Box" }, Editor.Names(Instance(form).Composition));
                 AssertShows(form, Lang.GetText("Untitled"), GraphicsFormat.LANDSCAPE_HD720);
             });
         }
@@ -167,18 +157,18 @@ namespace TitleEditor.Tests
             string[] made = MakeDocuments();
             Editor.Run(form =>
             {
-                Answering(() => Key(form, Keys.Control | Keys.O), Type(made[0], "Open"));
-                Assert.Equal(new[] { "Box" }, Names(form));
+                Answering(() => Key(form, Keys.Control | Keys.O), TypeAndPress(made[0], "Open"));
+                Assert.Equal(new[] { "Box" }, Editor.Names(Instance(form).Composition));
                 AssertShows(form, "Made.gtxml", GraphicsFormat.LANDSCAPE_HD720);
-                Answering(() => Click(form.cmdOpen), Type(made[1], "Open"));
+                Answering(() => Editor.Click(form.cmdOpen), TypeAndPress(made[1], "Open"));
                 AssertShows(form, "Made.gtzip", GraphicsFormat.LANDSCAPE_HD720);
 
                 // Newest first, kept in the settings; the menu's entry opens its file.
                 Assert.Equal(Enumerable.Reverse(made), new Settings().GetRecent().Take(2));
                 Assert.Equal(made[1], form.rAppMenu.RightPaneItems[0].Tag);
-                Answering(() => Click(form.rAppMenu.RightPaneItems[1]));
+                Answering(() => Editor.Click(form.rAppMenu.RightPaneItems[1]));
                 AssertShows(form, "Made.gtxml", GraphicsFormat.LANDSCAPE_HD720);
-                Assert.Equal(new[] { "Box" }, Names(form));
+                Assert.Equal(new[] { "Box" }, Editor.Names(Instance(form).Composition));
             });
 
             // The program's argument: a started editor opens it and lists it as recent in its own settings.
@@ -208,13 +198,13 @@ namespace TitleEditor.Tests
             Editor.Run(form =>
             {
                 AddBox(form, "Box");
-                Answering(() => Key(form, Keys.Control | Keys.S), Type(xml, "Save"));
+                Answering(() => Key(form, Keys.Control | Keys.S), TypeAndPress(xml, "Save"));
                 AssertShows(form, "saved.gtxml", GraphicsFormat.LANDSCAPE_HD1080);
                 Assert.Equal(0, Instance(form).Composition.Undo.CheckpointCount);
 
                 AddBox(form, "Second");
                 Key(form, Keys.Control | Keys.S); // to the same file, no dialog
-                Answering(() => Click(form.cmdSaveAs), Type(zip, "Save"));
+                Answering(() => Editor.Click(form.cmdSaveAs), TypeAndPress(zip, "Save"));
                 AssertShows(form, "saved.gtzip", GraphicsFormat.LANDSCAPE_HD1080);
             });
             using (var factory = new DummyFactory())
@@ -237,15 +227,15 @@ namespace TitleEditor.Tests
                 Editor.Run(form =>
                 {
                     AddBox(form, "Box");
-                    Answering(() => Click(form.cmdSavedCast), Type("Named", "OK"));
+                    Answering(() => Editor.Click(form.cmdSavedCast), TypeAndPress("Named", "OK"));
                     Assert.True(File.Exists(saved));
                     Assert.False(Directory.Exists(Path.Combine(titles, "xMix"))); // only folders that exist
                     AssertShows(form, Lang.GetText("Untitled"), GraphicsFormat.LANDSCAPE_HD1080);
 
                     File.WriteAllText(saved, "");
-                    Answering(() => Click(form.cmdSavedCast), Type("Named", "OK"), Press("No"));
+                    Answering(() => Editor.Click(form.cmdSavedCast), TypeAndPress("Named", "OK"), Press("No"));
                     Assert.Equal(0, new FileInfo(saved).Length);
-                    Answering(() => Click(form.cmdSavedCast), Type("Named", "OK"), Press("Yes"));
+                    Answering(() => Editor.Click(form.cmdSavedCast), TypeAndPress("Named", "OK"), Press("Yes"));
                     Assert.NotEqual(0, new FileInfo(saved).Length);
                 });
             }
@@ -261,18 +251,18 @@ namespace TitleEditor.Tests
             string file = Path.Combine(m_Dir, "kept.gtxml");
             Editor.Run(form =>
             {
-                Answering(() => Click(form.cmdSaveAs), Type(file, "Save"));
+                Answering(() => Editor.Click(form.cmdSaveAs), TypeAndPress(file, "Save"));
                 AddBox(form, "Box");
 
                 // Closing the window: Cancel keeps it open with the change.
                 Answering(() => form.Close(), Press("Cancel"));
                 Assert.True(form.Visible);
                 // Replacing it by a new document: Yes saves it first, then the new document comes.
-                Answering(() => Click(form.cmdNew), Press("Yes"), Choose(GraphicsFormat.LANDSCAPE_HD720));
+                Answering(() => Editor.Click(form.cmdNew), Press("Yes"), ChooseFormat(GraphicsFormat.LANDSCAPE_HD720));
                 Assert.Equal(new GraphicsSize(1280, 720), Instance(form).Document.Size);
                 Assert.Contains("Box", File.ReadAllText(file));
                 // An unchanged document is replaced without a question.
-                Answering(() => Click(form.cmdNew), Choose(GraphicsFormat.LANDSCAPE_HD1080));
+                Answering(() => Editor.Click(form.cmdNew), ChooseFormat(GraphicsFormat.LANDSCAPE_HD1080));
             });
         }
 
@@ -282,8 +272,8 @@ namespace TitleEditor.Tests
             string png = Path.Combine(m_Dir, "frame.png");
             Editor.Run(form =>
             {
-                Answering(() => Key(form, Keys.Control | Keys.N), Choose(GraphicsFormat.PORTRAIT_HD1280));
-                Answering(() => Click(form.cmdExportPNG), Type(png, "Save"));
+                Answering(() => Key(form, Keys.Control | Keys.N), ChooseFormat(GraphicsFormat.PORTRAIT_HD1280));
+                Answering(() => Editor.Click(form.cmdExportPNG), TypeAndPress(png, "Save"));
             });
             using (var image = new System.Drawing.Bitmap(png))
                 Assert.Equal(new System.Drawing.Size(720, 1280), image.Size);
@@ -327,7 +317,7 @@ namespace TitleEditor.Tests
                 Assert.Equal(480f, instance.PanZoom.X, 3);
 
                 // Fit to window: whole frame, in the format's proportions, also in a narrow window.
-                Answering(() => Click(form.cmdFitWindow));
+                Answering(() => Editor.Click(form.cmdFitWindow));
                 Assert.Equal(new GraphicsVector(0, 0, 1), instance.PanZoom);
                 Assert.False(form.ContentHScroll.Visible);
                 int width = form.Width;
@@ -336,9 +326,9 @@ namespace TitleEditor.Tests
                 form.Width = width;
 
                 Assert.True(instance.SafeAreasVisible); // shown from the start
-                Answering(() => Click(form.cmdSafeAreas));
+                Answering(() => Editor.Click(form.cmdSafeAreas));
                 Assert.False(instance.SafeAreasVisible);
-                Answering(() => Click(form.cmdSafeAreas));
+                Answering(() => Editor.Click(form.cmdSafeAreas));
                 Assert.True(instance.SafeAreasVisible);
 
                 // The status bar: format, frame rate, position of the mouse in the frame.
@@ -366,7 +356,7 @@ namespace TitleEditor.Tests
                 var env = new Dictionary<string, string> { { "MONO_LOG_LEVEL", "info" }, { "MONO_LOG_MASK", "asm" }, { "MONO_LOG_DEST", log } };
                 foreach (var v in env)
                     Environment.SetEnvironmentVariable(v.Key, v.Value);
-                try { Click(english); }
+                try { Editor.Click(english); }
                 finally
                 {
                     foreach (var v in env)
@@ -404,7 +394,7 @@ namespace TitleEditor.Tests
                     Marshal.FreeHGlobal(text);
                 }
                 AssertShows(form, "Made.gtzip", GraphicsFormat.LANDSCAPE_HD720);
-                Assert.Equal(new[] { "Box" }, Names(form));
+                Assert.Equal(new[] { "Box" }, Editor.Names(Instance(form).Composition));
             });
         }
     }

@@ -5,6 +5,7 @@ using System.Reflection;
 using System.Windows.Forms;
 using C1.Win.C1Ribbon;
 using GraphicsEngine;
+using Xunit;
 
 namespace TitleEditor.Tests
 {
@@ -48,15 +49,22 @@ namespace TitleEditor.Tests
         }
 
         /// <summary>
-        /// Opens, through the editor's own open path, a saved 1920x1080 document that build fills.
+        /// Opens, through the editor's own open path, a saved 1920x1080 document whose layer holds a
+        /// rectangle "Box", an ellipse "Dot", a ticker "Ticker" and an image "Picture"; more adds to it.
         /// </summary>
-        internal static GraphicsComposition Open(frmmain form, Action<GraphicsComposition> build)
+        internal static GraphicsComposition Open(frmmain form, Action<GraphicsComposition> more = null)
         {
             string file = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() + ".gtxml");
             using (var factory = new DummyFactory())
             {
                 var c = new GraphicsComposition(factory.Device, new GraphicsSize(1920, 1080));
-                build(c);
+                GraphicsCompositionLayer layer = c.AddLayer().Composition;
+                Add(layer, new RectangleObject(layer), "Box", 100, 100);
+                Add(layer, new EllipseObject(layer), "Dot", 500, 300);
+                Add(layer, new TickerObject(layer), "Ticker", 0, 900);
+                Add(layer, new ImageObject(layer), "Picture", 1200, 200);
+                if (more != null)
+                    more(c);
                 c.ToDocument().Save(file);
             }
             string settings = File.Exists(SettingsFile) ? File.ReadAllText(SettingsFile) : null;
@@ -74,6 +82,20 @@ namespace TitleEditor.Tests
                 File.Delete(file);
             }
             return Field<GraphicsInstance>(form, "m_Instance").Composition;
+        }
+
+        private static void Add(GraphicsCompositionLayer layer, GraphicsObject o, string name, float x, float y)
+        {
+            o.Name = name;
+            o.Location = new GraphicsVector(x, y, 0);
+            o.Dimensions = new GraphicsVector(200, 100, 0);
+            layer.Add(o, false);
+        }
+
+        // The names of the first layer's objects, back to front.
+        internal static string[] Names(GraphicsComposition c)
+        {
+            return ((LayerObject)c.Objects[0]).Composition.Objects.OrderBy(o => o.ZIndex).Select(o => o.Name).ToArray();
         }
 
         /// <summary>
@@ -143,12 +165,14 @@ namespace TitleEditor.Tests
             return tab;
         }
 
+        // A choice from a ribbon combo's list, as a person makes it: the index changes, then the choice is committed.
         internal static void Pick(RibbonComboBox combo, string text)
         {
             int i = 0;
             while (combo.Items[i].Text != text)
                 i++;
             combo.SelectedIndex = i;
+            Raise(Field<ComboBox>(combo, "combo"), "OnSelectionChangeCommitted", EventArgs.Empty);
             Application.DoEvents();
         }
 
@@ -173,9 +197,73 @@ namespace TitleEditor.Tests
             var shown = Shown(item);
             if (shown is ToolStripSplitButton)
                 ((ToolStripSplitButton)shown).PerformButtonClick();
-            else
+            else if (shown != null)
                 shown.PerformClick();
+            else // an item of a menu not opened yet
+                Invoke(item, "OnItemClick");
             Application.DoEvents();
+        }
+
+        /// <summary>
+        /// Clicks a gallery item where it is shown: in the ribbon or in the gallery's opened drop-down.
+        /// </summary>
+        internal static void ClickGalleryItem(RibbonGallery gallery, string text)
+        {
+            int i = 0;
+            while (gallery.Items[i].Text != text)
+                i++;
+            var dropDown = Shown(gallery) as ToolStripDropDownItem;
+            if (dropDown != null)
+                dropDown.ShowDropDown();
+            Application.DoEvents();
+            var view = Field<Control>(gallery, dropDown != null ? "full" : "inline");
+            Assert.NotNull(view.Parent);
+            var cell = (System.Drawing.Rectangle)view.GetType().GetMethod("Cell", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(view, new object[] { i });
+            Raise(view, "OnMouseClick", new MouseEventArgs(MouseButtons.Left, 1, cell.X + cell.Width / 2, cell.Y + cell.Height / 2, 0));
+            Application.DoEvents();
+        }
+
+        /// <summary>
+        /// Types a number into a Format tab box as a person does: the box takes the focus first.
+        /// </summary>
+        internal static void Type(frmmain form, string box, string text)
+        {
+            var input = Field<TextBox>(Control<RibbonControlHost>(form, box).Control, "txtValue");
+            input.Focus();
+            Application.DoEvents();
+            input.Text = text;
+            form.ActiveControl = null;
+            Application.DoEvents();
+        }
+
+        // Runs act on the first shown form of type F (a modal dialog) from a timer on the UI thread.
+        internal static void WhenShown<F>(Func<F, bool> match, Action<F> act) where F : Form
+        {
+            var timer = new Timer { Interval = 50 };
+            timer.Tick += (s, e) =>
+            {
+                foreach (Form f in Application.OpenForms.Cast<Form>().ToArray())
+                    if (f is F dialog && f.Visible && match(dialog))
+                    {
+                        timer.Dispose();
+                        act(dialog);
+                        return;
+                    }
+            };
+            timer.Start();
+        }
+
+        internal static T Find<T>(Control root, Func<T, bool> match) where T : Control
+        {
+            foreach (Control c in root.Controls)
+            {
+                if (c is T t && match(t))
+                    return t;
+                T inner = Find(c, match);
+                if (inner != null)
+                    return inner;
+            }
+            return null;
         }
     }
 }

@@ -24,7 +24,7 @@ namespace TitleEditor.Tests
             return new MouseEventArgs(MouseButtons.Left, clicks, p.X, p.Y, 0);
         }
 
-        static void Click(Control c, Point p)
+        static void ClickAt(Control c, Point p)
         {
             Editor.Raise(c, "OnMouseDown", At(p));
             Editor.Raise(c, "OnMouseUp", At(p));
@@ -49,7 +49,7 @@ namespace TitleEditor.Tests
         }
 
         // A typed character (Ctrl+X arrives as '\x18' and so on).
-        static void Type(Control c, string chars)
+        static void TypeCharacters(Control c, string chars)
         {
             foreach (char ch in chars)
                 Send(c, 0x102, ch);
@@ -194,7 +194,7 @@ namespace TitleEditor.Tests
 
                 var text = Draw(form, form.toolText, 0.5, 0.5);
                 Editor.Raise(form.pctPreview, "OnMouseDoubleClick", At(Center(form, 0.5, 0.5), 2));
-                Type(form.pctPreview, "On air");
+                TypeCharacters(form.pctPreview, "On air");
                 Assert.Contains("On air", Convert.ToString(text.GetProperty("Text").Value));
             });
         }
@@ -208,9 +208,9 @@ namespace TitleEditor.Tests
                 var a = Draw(form, form.toolRectangle, 0.2, 0.2);
                 var b = Draw(form, form.toolEllipse, 0.6, 0.6);
 
-                Click(form.pctPreview, Center(form, 0.2, 0.2));
+                ClickAt(form.pctPreview, Center(form, 0.2, 0.2));
                 Assert.Equal(new[] { a }, list.SelectedObjects);
-                Click(list, Mid(Row(list, b)));
+                ClickAt(list, Mid(Row(list, b)));
                 Assert.Equal(new[] { b }, list.SelectedObjects);
 
                 GraphicsVector la = a.Location;
@@ -223,14 +223,14 @@ namespace TitleEditor.Tests
                 Assert.Equal(la.X + 1, a.Location.X);
                 Assert.Equal(la.Y + 1, a.Location.Y);
 
-                Click(list, Mid(Row(list, b)));
+                ClickAt(list, Mid(Row(list, b)));
                 GraphicsVector lb = b.Location;
                 Key(list, Keys.Left);
                 Assert.Equal(lb.X - 1, b.Location.X);
                 Key(list, Keys.Delete);
                 Assert.Equal(new[] { a }, Layer(form).Composition.Objects);
 
-                Click(form.pctPreview, Center(form, 0.3, 0.25));
+                ClickAt(form.pctPreview, Center(form, 0.3, 0.25));
                 Key(form.pctPreview, Keys.Delete);
                 Assert.Empty(Layer(form).Composition.Objects);
             });
@@ -266,7 +266,7 @@ namespace TitleEditor.Tests
                 Assert.Equal("Logo", a.Name);
 
                 // Drop the bottom object on the top one's row: it moves to the top one's place.
-                Click(list, Mid(Row(list, a)));
+                ClickAt(list, Mid(Row(list, a)));
                 var dragged = Editor.Field<IList>(list, "m_DraggedItems");
                 foreach (object item in (IEnumerable)Editor.Field<object>(list, "m_Items"))
                     if (item.GetType().GetField("Element").GetValue(item) == a)
@@ -275,15 +275,15 @@ namespace TitleEditor.Tests
                 Editor.Raise(list, "OnDragDrop", new DragEventArgs(new DataObject("Object"), 0, drop.X, drop.Y, DragDropEffects.Move, DragDropEffects.Move));
                 Assert.Equal(new[] { b, a }, first.Composition.Objects);
 
-                Click(list, Mid(Row(list, a, "EyeRectangle")));
+                ClickAt(list, Mid(Row(list, a, "EyeRectangle")));
                 Assert.False(a.Visible);
-                Click(list, Mid(Row(list, a, "EyeRectangle")));
+                ClickAt(list, Mid(Row(list, a, "EyeRectangle")));
                 Assert.True(a.Visible);
-                Click(list, Mid(Row(list, a, "LockRectangle")));
+                ClickAt(list, Mid(Row(list, a, "LockRectangle")));
                 Assert.True(a.Locked);
-                Click(list, Mid(Row(list, first, "LockRectangle")));
+                ClickAt(list, Mid(Row(list, first, "LockRectangle")));
                 Assert.False(first.Locked); // a layer starts locked
-                Click(list, Mid(Row(list, a, "LockRectangle")));
+                ClickAt(list, Mid(Row(list, a, "LockRectangle")));
                 Assert.False(a.Locked);
             });
         }
@@ -308,16 +308,16 @@ namespace TitleEditor.Tests
                 Assert.Equal(3, first.Composition.Objects.Length);
                 Editor.Field<ToolStripItem>(m, "_m_CutMenu").PerformClick();
                 Assert.Equal(2, first.Composition.Objects.Length);
-                Click(form.pctPreview, Center(form, 0.2, 0.2));
+                ClickAt(form.pctPreview, Center(form, 0.2, 0.2));
                 Editor.Field<ToolStripItem>(m, "_m_CopyMenu").PerformClick();
                 Editor.Shown(form.cmdCut).PerformClick();
                 Assert.Single(first.Composition.Objects);
 
-                Type(form.pctPreview, "\x16");
+                TypeCharacters(form.pctPreview, "\x16");
                 Assert.Equal(2, first.Composition.Objects.Length);
-                Type(form.pctPreview, "\x18");
+                TypeCharacters(form.pctPreview, "\x18");
                 Assert.Single(first.Composition.Objects);
-                Type(form.pctPreview, "\x16\x03");
+                TypeCharacters(form.pctPreview, "\x16\x03");
                 Assert.Equal(2, first.Composition.Objects.Length);
 
                 form.cmdAddObject.PerformClick();
@@ -343,11 +343,11 @@ namespace TitleEditor.Tests
 
                 ((ToolStripSplitButton)Editor.Shown(form.cmdUndoBig)).PerformButtonClick();
                 Assert.Equal(x + 1, a.Location.X);
-                Type(form.pctPreview, "\x1a");
+                TypeCharacters(form.pctPreview, "\x1a");
                 Assert.Equal(x, a.Location.X);
                 ((ToolStripSplitButton)Editor.Shown(form.cmdRedoSmall)).PerformButtonClick();
                 Assert.Equal(x + 1, a.Location.X);
-                Type(form.pctPreview, "\x19");
+                TypeCharacters(form.pctPreview, "\x19");
                 Assert.Equal(x + 2, a.Location.X);
                 ((ToolStripSplitButton)Editor.Shown(form.cmdUndoSmall)).PerformButtonClick();
                 ((ToolStripSplitButton)Editor.Shown(form.cmdRedoBig)).PerformButtonClick();

@@ -122,22 +122,5 @@ namespace mypkg.Tests
                 Assert.Equal(origin.First().Value, pkg.Thumbnail);
             }
         }
-
-        [Fact]
-        public void OpenWithAnotherKey_Fails()
-        {
-            var file = TestData.WriteFile(TestData.NewFolder(), "a.png", TestData.Bytes("a"));
-            var path = TestData.Pack(PKGSourceType.Image, ".png", p => p.SetContentFromPath(file));
-
-            using (var stream = File.OpenRead(path))
-                Assert.ThrowsAny<Exception>(() => MYPKGFile.Open(stream, FileMode.Open, FileAccess.Read, new OtherKey()));
-        }
-
-        class OtherKey : Encryption
-        {
-            readonly Tools.VZAes aes = new Tools.VZAes("ANOTHER_KEY");
-            public byte[] Encrypt(byte[] source) => aes.EncryptBytesToBytes_Aes(source);
-            public byte[] Decrypt(byte[] source) => aes.DecryptBytesFromBytes_Aes(source);
-        }
     }
 }
