@@ -75,18 +75,17 @@ Public Class GraphicsStoryboard
                 ' count now holds the number of builders left for this object.
                 count -= 1
             End If
-            ' Insert positions 0 and 1 refer to the whole Animations list, not to this object's
-            ' builders.
+            ' Index 0 goes to the head of the whole Animations list; index 1 right after the
+            ' object's first builder, wherever other objects' builders put it.
             If index = 0 Then
                 Me.Animations.Insert(0, newt)
             ElseIf index = 1 Then
-                'insert the new builder at the 2nd array position
                 If count = 0 Then
                     ' With no builder left for the object, a None placeholder takes index 0 so
                     ' that newt lands at index 1.
                     Me.Animations.Insert(0, Create(NONE_BUILDER, newt.Object))
                 End If
-                Me.Animations.Insert(1, newt)
+                Me.Animations.Insert(Array.IndexOf(Of GraphicsProperties)(Me.Animations.ToArray(Of GraphicsProperties)(), Me.GetAnimationBuildersForObject(newt.Object)(0)) + 1, newt)
 
             Else
                 ' Pads to two builders: count 0 adds two placeholders and count 1 adds one. newt
