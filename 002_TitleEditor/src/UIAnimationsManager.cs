@@ -641,8 +641,8 @@ namespace TitleEditor
             GraphicsEventItem evt = (GraphicsEventItem)((RibbonButton)sender).Tag;
             GraphicsObject o = GetFirstObject();
             // Copying an event onto itself is skipped, because it would remove the builders before
-            // reading them back.
-            if (o != null && m_CurrentEvent != evt)
+            // reading them back. The items come from separate GetEventItems calls: compared by text.
+            if (o != null && m_CurrentEvent.ToString() != evt.ToString())
             {
                
                 GraphicsEditorUndo u = (GraphicsEditorUndo)GetEditorUndo();
@@ -1374,7 +1374,7 @@ namespace TitleEditor
             {
                 if (i.EventType != GraphicsEventType.None)
                 {
-                    m_EventType.Items.Add(Lang.GetText(i.ToString(), "")).Tag = i;
+                    m_EventType.Items.Add(Lang.GetText(i.ToString())).Tag = i;
                     if (i.ToString() == selected.ToString())
                     {
                         m_EventType.SelectedIndex = m_EventType.Items.Count - 1;
