@@ -1019,15 +1019,15 @@ namespace TitleEditor
             if (m_Text != null && m_Text.Visible)
             {
                 ObjectItem objectItem = (ObjectItem)m_Text.Tag;
+                // Hidden first: hiding the box, or the handler's error box, may move focus and fire
+                // LostFocus again. The Visible check at the top makes that second call do nothing.
+                m_Text.Visible = false;
                 // Ordinal text comparison: only a real change raises ObjectNameChanged. The name
                 // is not set here, so the handler must apply it.
                 if (objectItem != null && Operators.CompareString(objectItem.Element.Name, m_Text.Text, false) != 0)
                 {
                     OnObjectNameChanged(objectItem.Element, m_Text.Text);
                 }
-                // Hiding the box may move focus and fire LostFocus again. The Visible check at the
-                // top makes that second call do nothing.
-                m_Text.Visible = false;
             }
         }
 
