@@ -109,8 +109,8 @@ namespace GraphicsUI
             p.Size = new Size(224, y + 27);
             ThemeManager.SetupControls(p.Controls);
             dd.Items.Add(new ToolStripControlHost(p));
-            // Disposed after the click that closed it has run.
-            dd.Closed += (s, ev) => BeginInvoke(new MethodInvoker(dd.Dispose));
+            // Disposed with the picker: the modal loop of the dialog it sits on still holds it once closed.
+            Disposed += (s, ev) => dd.Dispose();
             dd.Show(this, new Point(0, Height));
         }
 
