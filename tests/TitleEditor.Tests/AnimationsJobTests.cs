@@ -79,6 +79,37 @@ namespace TitleEditor.Tests
             });
         }
 
+        [Fact]
+        public void Animations_SecondSlotOfALaterObject_CopyOntoTheShownEvent_EventNames()
+        {
+            Editor.Run(form =>
+            {
+                Editor.Open(form, c =>
+                {
+                    GraphicsCompositionLayer layer = c.AddLayer().Composition;
+                    layer.Add(new TextObject(layer) { Name = "Title" }, false);
+                    layer.Add(new RectangleObject(layer) { Name = "Box" }, false);
+                    GraphicsStoryboard sb = c.GetStoryboard(GraphicsEventType.TransitionIn, "");
+                    foreach (string a in new[] { "Title Fade", "Title Fly", "Box Fly", "Box Fade", "Box Reveal" })
+                    {
+                        GraphicsAnimationBuilder b = sb.Create(a.Split(' ')[1]);
+                        b.Object = a.Split(' ')[0];
+                        sb.Animations.Add(b);
+                    }
+                });
+                Editor.Select(form, "Box");
+                Editor.ShowTab(form, "rStoryboards");
+                var evt = Editor.Control<RibbonComboBox>(form, "cboTransition");
+                Assert.DoesNotContain("", evt.Items.Cast<RibbonItem>().Select(i => i.Text));
+                Editor.Pick(evt, "Transition in");
+                Editor.Click(Editor.Control<RibbonToggleButton>(form, "tbTransition2"));
+                var gallery = Editor.Control<RibbonGallery>(form, "glTransitions");
+                Editor.Invoke(gallery, "ItemClicked", Enumerable.Range(0, gallery.Items.Count).First(i => gallery.Items[i].Text == "Bounce"));
+                Editor.ClickMenuItem(Editor.Control<RibbonMenu>(form, "mnuStoryboardCopyTo"), "Transition in", Editor.Control<RibbonMenu>(form, "mnuStoryboardTools"));
+                Editor.Reopen(form, r => Assert.Equal(new[] { "Fly", "Bounce", "Reveal" }, r.GetStoryboard(GraphicsEventType.TransitionIn, "").GetAnimationBuildersForObject("Box").Select(b => b.XMLAttribute.TypeName)));
+            });
+        }
+
         /// <summary>
         /// The value the last change gave is undone to the one before and redone.
         /// </summary>

@@ -289,6 +289,44 @@ namespace TitleEditor.Tests
         }
 
         [Fact]
+        public void Rename_ToATakenName_IsRefusedWithOneBox()
+        {
+            Editor.Run(form =>
+            {
+                GraphicsComposition doc = Editor.Open(form, c =>
+                {
+                    GraphicsCompositionLayer layer = c.AddLayer().Composition;
+                    foreach (string name in new[] { "Box", "Logo" })
+                        layer.Add(new RectangleObject(layer) { Name = name }, false);
+                });
+                Editor.Select(form, "Box");
+                var list = form.oObjects;
+                object row = ((IEnumerable)Editor.Field<object>(list, "m_Items")).Cast<object>().First(i => Editor.Field<GraphicsObject>(i, "Element").Name == "Box");
+                Rectangle label = Editor.Field<Rectangle>(row, "LabelRectangle");
+                Editor.Raise(list, "OnMouseDoubleClick", new MouseEventArgs(MouseButtons.Left, 2, label.X + 5, label.Y + 5, 0));
+                list.m_Text.Text = "Logo";
+                // Each error box is counted and closed, as a person presses its OK.
+                var boxes = new System.Collections.Generic.HashSet<Form>();
+                using (var timer = new Timer { Interval = 50 })
+                {
+                    timer.Tick += (s, e) =>
+                    {
+                        Form box = Application.OpenForms.Cast<Form>().LastOrDefault(f => !(f is frmmain) && f.Visible);
+                        if (box != null)
+                        {
+                            boxes.Add(box);
+                            box.Close();
+                        }
+                    };
+                    timer.Start();
+                    Editor.Raise(list.m_Text, "OnKeyDown", new KeyEventArgs(Keys.Return));
+                }
+                Assert.Single(boxes);
+                Assert.NotNull(doc.FindObject("Box"));
+            });
+        }
+
+        [Fact]
         public void Clipboard_CutCopyPaste_RibbonQuickAccessContextMenuKeys_AcrossLayers()
         {
             Editor.Run(form =>
