@@ -84,11 +84,10 @@ namespace TitleEditor.Tests
         {
             Editor.Run(form =>
             {
-                Editor.Open(form, c =>
+                Open(form, c =>
                 {
-                    GraphicsCompositionLayer layer = c.AddLayer().Composition;
+                    GraphicsCompositionLayer layer = ((LayerObject)c.Objects[0]).Composition;
                     layer.Add(new TextObject(layer) { Name = "Title" }, false);
-                    layer.Add(new RectangleObject(layer) { Name = "Box" }, false);
                     GraphicsStoryboard sb = c.GetStoryboard(GraphicsEventType.TransitionIn, "");
                     foreach (string a in new[] { "Title Fade", "Title Fly", "Box Fly", "Box Fade", "Box Reveal" })
                     {
@@ -97,16 +96,16 @@ namespace TitleEditor.Tests
                         sb.Animations.Add(b);
                     }
                 });
-                Editor.Select(form, "Box");
-                Editor.ShowTab(form, "rStoryboards");
-                var evt = Editor.Control<RibbonComboBox>(form, "cboTransition");
+                Select(form, "Box");
+                ShowTab(form, "rStoryboards");
+                var evt = Control<RibbonComboBox>(form, "cboTransition");
                 Assert.DoesNotContain("", evt.Items.Cast<RibbonItem>().Select(i => i.Text));
-                Editor.Pick(evt, "Transition in");
-                Editor.Click(Editor.Control<RibbonToggleButton>(form, "tbTransition2"));
-                var gallery = Editor.Control<RibbonGallery>(form, "glTransitions");
-                Editor.Invoke(gallery, "ItemClicked", Enumerable.Range(0, gallery.Items.Count).First(i => gallery.Items[i].Text == "Bounce"));
-                Editor.ClickMenuItem(Editor.Control<RibbonMenu>(form, "mnuStoryboardCopyTo"), "Transition in", Editor.Control<RibbonMenu>(form, "mnuStoryboardTools"));
-                Editor.Reopen(form, r => Assert.Equal(new[] { "Fly", "Bounce", "Reveal" }, r.GetStoryboard(GraphicsEventType.TransitionIn, "").GetAnimationBuildersForObject("Box").Select(b => b.XMLAttribute.TypeName)));
+                Pick(evt, "Transition in");
+                Click(Control<RibbonToggleButton>(form, "tbTransition2"));
+                var gallery = Control<RibbonGallery>(form, "glTransitions");
+                ClickGalleryItem(gallery, "Bounce");
+                ClickMenuItem(Control<RibbonMenu>(form, "mnuStoryboardCopyTo"), "Transition in", Control<RibbonMenu>(form, "mnuStoryboardTools"));
+                Reopen(form, r => Assert.Equal(new[] { "Fly", "Bounce", "Reveal" }, r.GetStoryboard(GraphicsEventType.TransitionIn, "").GetAnimationBuildersForObject("Box").Select(b => b.XMLAttribute.TypeName)));
             });
         }
 

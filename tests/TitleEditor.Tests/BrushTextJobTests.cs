@@ -176,36 +176,26 @@ namespace TitleEditor.Tests
         {
             Editor.Run(form =>
             {
-                Editor.Open(form, c =>
-                {
-                    GraphicsCompositionLayer layer = c.AddLayer().Composition;
-                    layer.Add(new RectangleObject(layer) { Name = "Box" }, false);
-                });
-                Editor.Select(form, "Box");
+                Open(form);
+                Select(form, "Box");
                 // The swatch in column 6 of row 2 (18 px cells).
                 Color picked = GraphicsUI.Paint.UIColorTable.StandardColors[30];
-                var timer = new Timer { Interval = 50 };
-                timer.Tick += (s, e) =>
+                WhenShown<frmGradient>(f => true, f =>
                 {
-                    var f = Application.OpenForms.OfType<frmGradient>().FirstOrDefault(x => x.Visible);
-                    if (f == null)
-                        return;
-                    timer.Dispose();
                     // The picker drops down its colours; the first stop takes the one clicked there.
-                    Editor.Raise(f.cColor, "OnClick", EventArgs.Empty);
+                    Raise(f.cColor, "OnClick", EventArgs.Empty);
                     // Mono lists every tool strip in ToolStripManager; the picker's drop-down is the plain one shown.
                     var shown = (System.Collections.Generic.List<WeakReference>)typeof(ToolStripManager).GetField("toolstrips", BindingFlags.NonPublic | BindingFlags.Static).GetValue(null);
                     var dd = shown.Select(w => w.Target).OfType<ToolStripDropDown>().Last(d => d.GetType() == typeof(ToolStripDropDown) && d.Visible);
                     var grid = ((ToolStripControlHost)dd.Items[0]).Control.Controls.OfType<GraphicsUI.UIColorGrid>().First();
-                    Editor.Raise(grid, "OnMouseClick", new MouseEventArgs(MouseButtons.Left, 1, 6 * 18 + 5, 2 * 18 + 5, 0));
+                    Raise(grid, "OnMouseClick", new MouseEventArgs(MouseButtons.Left, 1, 6 * 18 + 5, 2 * 18 + 5, 0));
                     // OK is pressed with the mouse: its messages go through the dialog's modal loop.
                     var post = typeof(Control).Assembly.GetType("System.Windows.Forms.XplatUI").GetMethods(BindingFlags.NonPublic | BindingFlags.Static).First(m => m.Name == "PostMessage" && m.GetParameters().Length == 4);
                     foreach (int msg in new[] { 0x201, 0x202 })
                         post.Invoke(null, new object[] { f.cmdOK.Handle, msg, (IntPtr)(msg == 0x201 ? 1 : 0), (IntPtr)(5 << 16 | 5) });
-                };
-                timer.Start();
-                Editor.Click(Editor.Field<UIBrushManager>(form, "m_FillBrush").m_Gradient);
-                Editor.Reopen(form, r => Assert.Equal(new ColorF(picked.R / 255f, picked.G / 255f, picked.B / 255f, 1f), ((GraphicsGradientStop)((RectangleObject)r.FindObject("Box")).Fill.Stops[0]).Color));
+                });
+                Click(Field<UIBrushManager>(form, "m_FillBrush").m_Gradient);
+                Reopen(form, r => Assert.Equal(new ColorF(picked.R / 255f, picked.G / 255f, picked.B / 255f, 1f), ((GraphicsGradientStop)((RectangleObject)r.FindObject("Box")).Fill.Stops[0]).Color));
             });
         }
 

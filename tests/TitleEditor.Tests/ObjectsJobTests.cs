@@ -293,18 +293,13 @@ namespace TitleEditor.Tests
         {
             Editor.Run(form =>
             {
-                GraphicsComposition doc = Editor.Open(form, c =>
-                {
-                    GraphicsCompositionLayer layer = c.AddLayer().Composition;
-                    foreach (string name in new[] { "Box", "Logo" })
-                        layer.Add(new RectangleObject(layer) { Name = name }, false);
-                });
+                GraphicsComposition doc = Editor.Open(form);
                 Editor.Select(form, "Box");
                 var list = form.oObjects;
                 object row = ((IEnumerable)Editor.Field<object>(list, "m_Items")).Cast<object>().First(i => Editor.Field<GraphicsObject>(i, "Element").Name == "Box");
                 Rectangle label = Editor.Field<Rectangle>(row, "LabelRectangle");
                 Editor.Raise(list, "OnMouseDoubleClick", new MouseEventArgs(MouseButtons.Left, 2, label.X + 5, label.Y + 5, 0));
-                list.m_Text.Text = "Logo";
+                list.m_Text.Text = "Dot";
                 // Each error box is counted and closed, as a person presses its OK.
                 var boxes = new System.Collections.Generic.HashSet<Form>();
                 using (var timer = new Timer { Interval = 50 })
