@@ -46,6 +46,15 @@ namespace TitleEditor
             if (disposing && components is not null)
             {
                 components.Dispose();
+                // Mono's ContextMenuStrip does not add itself to the container it is given, and its items leave
+                // their submenus undisposed.
+                foreach (ToolStripItem i in ctxRightClick.Items)
+                    if (i is ToolStripMenuItem m)
+                        m.DropDown.Dispose();
+                ctxRightClick.Dispose();
+                // Nor does it dispose the message boxes shown over this form, which stay owned by it.
+                foreach (Form f in OwnedForms)
+                    f.Dispose();
             }
 
             // Runs whether or not components was null, so the form's own cleanup always takes

@@ -107,6 +107,19 @@ namespace C1.Win.C1Ribbon
 
         internal void Select(RibbonTab t) { tabs.SelectedTab = t.Page; }
 
+        // The application menu and the quick-access commands sit in no group, so the groups' disposal misses them.
+        protected override void Dispose(bool disposing)
+        {
+            if (disposing && appMenu != null)
+            {
+                foreach (RibbonItem i in appMenu.LeftPaneItems) i.Dispose();
+                appMenu.Button.DropDown.Dispose();
+            }
+            if (disposing && config != null)
+                foreach (RibbonItem i in config.Items) i.Dispose();
+            base.Dispose(disposing);
+        }
+
         // The height is the ribbon's own: rows, tab headers and one group.
         protected override void SetBoundsCore(int x, int y, int width, int height, BoundsSpecified specified)
         {
@@ -352,6 +365,13 @@ namespace C1.Win.C1Ribbon
         public RibbonItemCollection Items { get; }
 
         public RibbonToolBar() { Items = new RibbonItemCollection(this); }
+
+        protected override void Dispose(bool disposing)
+        {
+            if (disposing)
+                foreach (RibbonItem i in Items) i.Dispose();
+            base.Dispose(disposing);
+        }
 
         void IItemOwner.Changed(bool structure) { if (Collection != null) Collection.Owner.Changed(structure); }
         C1Ribbon IItemOwner.Ribbon { get { return Ribbon; } }

@@ -280,6 +280,8 @@ namespace C1.Win.C1Ribbon
             {
                 inlineHost.Dispose();
                 fullHost.Dispose();
+                inlinePanel.Dispose();
+                full.Dispose();
                 menu.Dispose();
             }
             base.Dispose(disposing);

@@ -124,6 +124,12 @@ namespace C1.Win.C1Ribbon
             if (disposing && Item != null)
             {
                 if (Item.Owner != null) Item.Owner.Items.Remove(Item);
+                // Mono's items leave undisposed a hosted control whose handle is gone and a drop-down list, which
+                // then fail when finalized after its X11 driver has shut down.
+                var h = Item as ToolStripControlHost;
+                if (h != null) h.Control.Dispose();
+                var d = Item as ToolStripDropDownItem;
+                if (d != null) d.DropDown.Dispose();
                 Item.Dispose();
                 Item = null;
             }
