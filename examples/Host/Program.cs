@@ -60,11 +60,12 @@ namespace Host
             return 0;
         }
 
-        // As a COM host does: the plug-in is reached through its interface only.
+        // As a COM host does: the plug-in is reached through its interface only, and is given the folder as a full
+        // path (it builds its paths with backslashes, as a Windows host's absolute paths expect).
         static int Import(string[] args)
         {
             if (args.Length != 3) return Usage();
-            string package = args[1], folder = args[2];
+            string package = args[1], folder = Path.GetFullPath(args[2]);
             IImport import = new ImportClass();
             bool ok = import.Convert(package, folder);
             Console.WriteLine(ok);
