@@ -15,6 +15,10 @@ namespace TitleEditor
         public static void Startup()
         {
             Factory = new D2DEngine.D2DFactory(25, 1);
+            // The selection's rotate handle shows "resource:rotate32"; the bitmap cache looks the name up in lower case.
+            var rotate = new System.IO.MemoryStream();
+            My.Resources.Resources.rotate32.Save(rotate, System.Drawing.Imaging.ImageFormat.Png);
+            Factory.Device.BitmapCache.AddResource("rotate32", rotate);
             UIDevice = Factory.CreateDevice();
             Preview = new GraphicsPreview(Factory.Device);
         }
