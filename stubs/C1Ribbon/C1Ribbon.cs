@@ -320,8 +320,13 @@ namespace C1.Win.C1Ribbon
             {
                 if (!i.Available) continue;
                 var host = i as ToolStripControlHost;
-                // A hosted check box is shown in the strip's font.
-                if (host != null && host.Control is CheckBox) host.Control.Font = row.Font;
+                // A hosted check box is shown in the strip's font, as wide as its whole text (under Mono it does not
+                // size itself).
+                if (host != null && host.Control is CheckBox)
+                {
+                    host.Control.Font = row.Font;
+                    host.Control.Size = host.Control.PreferredSize;
+                }
                 Size s = i.GetPreferredSize(Size.Empty);
                 // A hosted control keeps its height; its width is what the host asks for at least (a check box
                 // measures its text only here).

@@ -121,6 +121,8 @@ namespace C1.Win.C1Ribbon
             combo.KeyDown += (s, e) => { if (e.KeyCode == Keys.Enter) Commit(); };
             combo.Leave += (s, e) => Commit();
             combo.DrawItem += DrawItem;
+            // The box takes the strip's font once it is shown there.
+            combo.FontChanged += (s, e) => FitList();
             Arrange();
         }
 
@@ -133,7 +135,12 @@ namespace C1.Win.C1Ribbon
 
         public string Label { get { return label.Text; } set { label.Text = value; Arrange(); } }
         public int LabelWidth { get { return labelWidth; } set { labelWidth = value; Arrange(); } }
-        public int TextAreaWidth { get { return combo.Width; } set { combo.Width = value; Arrange(); } }
+        // The text area leaves out the drop-down button beside it.
+        public int TextAreaWidth
+        {
+            get { return combo.Width - SystemInformation.VerticalScrollBarWidth; }
+            set { combo.Width = value + SystemInformation.VerticalScrollBarWidth; Arrange(); }
+        }
 
         public RibbonComboBoxStyle DropDownStyle
         {
@@ -173,7 +180,20 @@ namespace C1.Win.C1Ribbon
             combo.Location = new Point(x, 0);
             panel.Size = new Size(x + combo.Width, combo.Height);
             host.Size = panel.Size;
+            FitList();
             Sync();
+        }
+
+        // The list opens as wide as its longest entry (with its picture), never narrower than the box.
+        void FitList()
+        {
+            int w = combo.Width;
+            foreach (RibbonItem i in Items)
+            {
+                int img = i.SmallImage == null && i.LargeImage == null ? 0 : 19;
+                w = Math.Max(w, TextRenderer.MeasureText(i.Text ?? "", combo.Font).Width + img + SystemInformation.VerticalScrollBarWidth + 8);
+            }
+            combo.DropDownWidth = w;
         }
 
         void DrawItem(object sender, DrawItemEventArgs e)
@@ -208,12 +228,14 @@ namespace C1.Win.C1Ribbon
             foreach (RibbonItem i in Items) combo.Items.Add(i.Text ?? "");
             combo.EndUpdate();
             if (sel >= 0 && sel < combo.Items.Count && Items.Count > 0) combo.SelectedIndex = sel;
+            FitList();
         }
 
         internal override void ItemChanged()
         {
             for (int n = 0; n < Items.Count && n < combo.Items.Count; n++)
                 if ((string)combo.Items[n] != (Items[n].Text ?? "")) combo.Items[n] = Items[n].Text ?? "";
+            FitList();
             combo.Invalidate();
         }
     }
