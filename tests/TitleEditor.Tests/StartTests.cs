@@ -62,6 +62,9 @@ namespace TitleEditor.Tests
 
                 form.Close();
                 Assert.Null(GTMain.Factory);
+                // Controls left undisposed are finalized after Mono's X11 driver has shut down, and fail there.
+                Assert.True(form.cboRFontName.Control.IsDisposed);
+                Assert.True(form.ctxRightClick.IsDisposed);
             });
         }
     }
