@@ -46,13 +46,13 @@ namespace TitleEditor
             if (disposing && components is not null)
             {
                 components.Dispose();
-                // Mono's ContextMenuStrip does not add itself to the container it is given, and its items leave
-                // their submenus undisposed.
+                // Mono's ContextMenuStrip does not add itself to the container it is given, and its
+                // items leave their submenus undisposed.
                 foreach (ToolStripItem i in ctxRightClick.Items)
                     if (i is ToolStripMenuItem m)
                         m.DropDown.Dispose();
                 ctxRightClick.Dispose();
-                // Nor does it dispose the message boxes shown over this form, which stay owned by it.
+                // Mono's message boxes are not disposed either: they stay owned by this form.
                 foreach (Form f in OwnedForms)
                     f.Dispose();
             }
