@@ -17,53 +17,21 @@ namespace TitleEditor.Tests
     /// </summary>
     public class BrushTextJobTests
     {
-        private const BindingFlags Any = BindingFlags.NonPublic | BindingFlags.Public | BindingFlags.Instance;
-
         // Arms a tool and drags it over the preview, as a person draws an object; returns the object.
         private static T Draw<T>(frmmain form, ToolStripButton tool) where T : GraphicsObject
         {
             tool.PerformClick();
             Control preview = form.pctPreview;
-            Raise(preview, "OnMouseDown", new MouseEventArgs(MouseButtons.Left, 1, preview.Width / 2 - 60, preview.Height / 2 - 30, 0));
-            Raise(preview, "OnMouseMove", new MouseEventArgs(MouseButtons.Left, 1, preview.Width / 2, preview.Height / 2, 0));
-            Raise(preview, "OnMouseMove", new MouseEventArgs(MouseButtons.Left, 1, preview.Width / 2 + 60, preview.Height / 2 + 30, 0));
-            Raise(preview, "OnMouseUp", new MouseEventArgs(MouseButtons.Left, 1, preview.Width / 2 + 60, preview.Height / 2 + 30, 0));
+            foreach (var m in new[] { Tuple.Create("OnMouseDown", -60, -30), Tuple.Create("OnMouseMove", 0, 0), Tuple.Create("OnMouseMove", 60, 30), Tuple.Create("OnMouseUp", 60, 30) })
+                Raise(preview, m.Item1, new MouseEventArgs(MouseButtons.Left, 1, preview.Width / 2 + m.Item2, preview.Height / 2 + m.Item3, 0));
             Application.DoEvents();
             return (T)form.m_Objects.GetFirstSelectedObject();
-        }
-
-        // A manager's control or field, also one its base class declares.
-        private static T Get<T>(object owner, string name)
-        {
-            for (Type t = owner.GetType(); t != null; t = t.BaseType)
-            {
-                PropertyInfo p = t.GetProperty(name, Any | BindingFlags.DeclaredOnly);
-                if (p != null)
-                    return (T)p.GetValue(owner);
-                FieldInfo f = t.GetField(name, Any | BindingFlags.DeclaredOnly);
-                if (f != null)
-                    return (T)f.GetValue(owner);
-            }
-            throw new MissingMemberException(owner.GetType().Name, name);
         }
 
         private static void Undo(frmmain form)
         {
             Click(form.cmdUndoBig);
             Application.DoEvents();
-        }
-
-        private class ColorComparer : System.Collections.Generic.IEqualityComparer<ColorF>
-        {
-            public bool Equals(ColorF x, ColorF y)
-            {
-                return Math.Abs(x.R - y.R) < 0.01 && Math.Abs(x.G - y.G) < 0.01 && Math.Abs(x.B - y.B) < 0.01 && Math.Abs(x.A - y.A) < 0.01;
-            }
-
-            public int GetHashCode(ColorF c)
-            {
-                return 0;
-            }
         }
 
         private static ColorF Rgb(Color c, float a = 1f)
@@ -80,19 +48,19 @@ namespace TitleEditor.Tests
                 Editor.Run(form =>
                 {
                     var rect = Draw<RectangleObject>(form, form.toolRectangle);
-                    var fill = Editor.Field<UIBrushManager>(form, "m_FillBrush");
-                    Invoke(Get<RibbonColorPickerItem>(fill, "m_ColorPicker"), "Pick", Color.Red);
+                    var fill = Field<UIBrushManager>(form, "m_FillBrush");
+                    Invoke(Field<RibbonColorPickerItem>(fill, "m_ColorPicker"), "Pick", Color.Red);
                     Assert.Equal(GraphicsBrushType.Color, rect.Fill.Type);
                     Assert.Equal(Rgb(Color.Red), rect.Fill.Color);
 
-                    var alpha = Get<UITrackTextBar>(fill, "m_ColorPickerAlpha");
+                    var alpha = Field<UITrackTextBar>(fill, "m_ColorPickerAlpha");
                     Raise(alpha.tbValue, "OnMouseDown", new MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0));
                     alpha.tbValue.Value = 40;
                     Assert.Equal(Rgb(Color.Red, 0.4f), rect.Fill.Color);
                     Undo(form);
                     Assert.Equal(Rgb(Color.Red), rect.Fill.Color);
 
-                    Click(Get<RibbonButton>(fill, "m_Transparent"));
+                    Click(Field<RibbonButton>(fill, "m_Transparent"));
                     Assert.Equal(GraphicsBrushType.None, rect.Fill.Type);
                     Reopen(form, r => Assert.Equal(GraphicsBrushType.None, ((RectangleObject)r.FindObject(rect.Name)).Fill.Type));
                     Undo(form);
@@ -118,17 +86,18 @@ namespace TitleEditor.Tests
                 Editor.Run(form =>
                 {
                     var rect = Draw<RectangleObject>(form, form.toolRectangle);
-                    var stroke = Editor.Field<UIBrushManager>(form, "m_StrokeBrush");
+                    var stroke = Field<UIBrushManager>(form, "m_StrokeBrush");
                     WhenShown<GraphicsUI.frmColorDialog>(f => true, f =>
                     {
                         f.SelectedColor = Color.FromArgb(128, Color.Blue);
                         Find<Button>(f, b => b.Text == Lang.GetText("OK", "")).PerformClick();
                     });
-                    Click(Get<RibbonButton>(stroke, "m_ColorPickerMore"));
-                    Assert.Equal(Rgb(Color.Blue, 128 / 255f), rect.StrokeBrush.Color, new ColorComparer());
-                    Reopen(form, r => Assert.Equal(Rgb(Color.Blue, 128 / 255f), ((RectangleObject)r.FindObject(rect.Name)).StrokeBrush.Color, new ColorComparer()));
+                    Click(Field<RibbonButton>(stroke, "m_ColorPickerMore"));
+                    // Compared as the engine writes colours (#AARRGGBB).
+                    Assert.Equal("#800000FF", rect.StrokeBrush.Color.ToString());
+                    Reopen(form, r => Assert.Equal("#800000FF", ((RectangleObject)r.FindObject(rect.Name)).StrokeBrush.Color.ToString()));
                     Undo(form);
-                    Assert.NotEqual(Rgb(Color.Blue, 128 / 255f), rect.StrokeBrush.Color, new ColorComparer());
+                    Assert.NotEqual("#800000FF", rect.StrokeBrush.Color.ToString());
                 });
             }
             finally
@@ -139,50 +108,20 @@ namespace TitleEditor.Tests
         }
 
         [Fact]
-        public void Gradient_StopsAngleRadial()
+        public void Gradient_StopsAngleRadialColourFromTheDropDown()
         {
             Editor.Run(form =>
             {
                 var rect = Draw<RectangleObject>(form, form.toolRectangle);
-                var fill = Editor.Field<UIBrushManager>(form, "m_FillBrush");
+                var fill = Field<UIBrushManager>(form, "m_FillBrush");
+                // The swatch in column 6 of row 2 (18 px cells).
+                Color picked = GraphicsUI.Paint.UIColorTable.StandardColors[30];
                 WhenShown<frmGradient>(f => true, f =>
                 {
                     f.cboGradientType.SelectedIndex = 1; // Radial
                     f.tAngle.txtValue.Text = "45";
                     f.cmdAddStop.PerformClick();
-                    Invoke(f.cColor, "Pick", Color.Lime);
-                    f.cmdOK.PerformClick();
-                });
-                Click(Get<RibbonButton>(fill, "m_Gradient"));
-                Assert.Equal(GraphicsBrushType.RadialGradient, rect.Fill.Type);
-                Assert.Equal(45f, rect.Fill.GradientAngle);
-                Assert.Equal(3, rect.Fill.Stops.Count);
-                Assert.Equal(Rgb(Color.Lime), ((GraphicsGradientStop)rect.Fill.Stops[1]).Color);
-
-                Reopen(form, r =>
-                {
-                    GraphicsBrush saved = ((RectangleObject)r.FindObject(rect.Name)).Fill;
-                    Assert.Equal(GraphicsBrushType.RadialGradient, saved.Type);
-                    Assert.Equal(45f, saved.GradientAngle);
-                    Assert.Equal(3, saved.Stops.Count);
-                });
-                Undo(form);
-                Assert.Equal(GraphicsBrushType.Color, rect.Fill.Type);
-            });
-        }
-
-        [Fact]
-        public void Gradient_StopColourPickedFromTheDropDown_AppliedAndSaved()
-        {
-            Editor.Run(form =>
-            {
-                Open(form);
-                Select(form, "Box");
-                // The swatch in column 6 of row 2 (18 px cells).
-                Color picked = GraphicsUI.Paint.UIColorTable.StandardColors[30];
-                WhenShown<frmGradient>(f => true, f =>
-                {
-                    // The picker drops down its colours; the first stop takes the one clicked there.
+                    // The picker drops down its colours; the added stop takes the one clicked there.
                     Raise(f.cColor, "OnClick", EventArgs.Empty);
                     // Mono lists every tool strip in ToolStripManager; the picker's drop-down is the plain one shown.
                     var shown = (System.Collections.Generic.List<WeakReference>)typeof(ToolStripManager).GetField("toolstrips", BindingFlags.NonPublic | BindingFlags.Static).GetValue(null);
@@ -194,8 +133,22 @@ namespace TitleEditor.Tests
                     foreach (int msg in new[] { 0x201, 0x202 })
                         post.Invoke(null, new object[] { f.cmdOK.Handle, msg, (IntPtr)(msg == 0x201 ? 1 : 0), (IntPtr)(5 << 16 | 5) });
                 });
-                Click(Field<UIBrushManager>(form, "m_FillBrush").m_Gradient);
-                Reopen(form, r => Assert.Equal(new ColorF(picked.R / 255f, picked.G / 255f, picked.B / 255f, 1f), ((GraphicsGradientStop)((RectangleObject)r.FindObject("Box")).Fill.Stops[0]).Color));
+                Click(Field<RibbonButton>(fill, "m_Gradient"));
+                Assert.Equal(GraphicsBrushType.RadialGradient, rect.Fill.Type);
+                Assert.Equal(45f, rect.Fill.GradientAngle);
+                Assert.Equal(3, rect.Fill.Stops.Count);
+                Assert.Equal(Rgb(picked), ((GraphicsGradientStop)rect.Fill.Stops[1]).Color);
+
+                Reopen(form, r =>
+                {
+                    GraphicsBrush saved = ((RectangleObject)r.FindObject(rect.Name)).Fill;
+                    Assert.Equal(GraphicsBrushType.RadialGradient, saved.Type);
+                    Assert.Equal(45f, saved.GradientAngle);
+                    Assert.Equal(3, saved.Stops.Count);
+                    Assert.Equal(Rgb(picked), ((GraphicsGradientStop)saved.Stops[1]).Color);
+                });
+                Undo(form);
+                Assert.Equal(GraphicsBrushType.Color, rect.Fill.Type);
             });
         }
 
@@ -215,7 +168,7 @@ namespace TitleEditor.Tests
                 Editor.Run(form =>
                 {
                     var rect = Draw<RectangleObject>(form, form.toolRectangle);
-                    var fill = Editor.Field<UIBrushManager>(form, "m_FillBrush");
+                    var fill = Field<UIBrushManager>(form, "m_FillBrush");
                     string texture = null;
                     WhenShown<frmBitmap>(f => true, f =>
                     {
@@ -237,7 +190,7 @@ namespace TitleEditor.Tests
                         f.txtScaleY.Text = "0.5";
                         f.cmdOK.PerformClick();
                     });
-                    Click(Get<RibbonButton>(fill, "m_Bitmap"));
+                    Click(Field<RibbonButton>(fill, "m_Bitmap"));
                     Assert.True(File.Exists(texture));
                     Assert.Equal(GraphicsBrushType.Bitmap, rect.Fill.Type);
                     Assert.Equal(picture, ((GraphicsBitmapSource)rect.Fill.Bitmap).Source);
@@ -349,7 +302,7 @@ namespace TitleEditor.Tests
                 foreach (RibbonToggleButton b in form.mnuTextAutoSize.Items)
                     if ((GraphicsAutoSize)b.Tag == GraphicsAutoSize.WidthAndHeight)
                         Click(b);
-                var lineHeight = Get<UITrackTextBar>(Editor.Field<UITextManager>(form, "m_Text"), "m_LineHeightValue");
+                var lineHeight = Field<UITrackTextBar>(Field<UITextManager>(form, "m_Text"), "m_LineHeightValue");
                 Raise(lineHeight.tbValue, "OnMouseDown", new MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0));
                 lineHeight.tbValue.Value = 150;
 

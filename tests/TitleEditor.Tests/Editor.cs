@@ -43,9 +43,20 @@ namespace TitleEditor.Tests
             });
         }
 
+        // A control or field of an object, also one its base class declares.
         internal static T Field<T>(object owner, string name)
         {
-            return (T)owner.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Public | BindingFlags.Instance).GetValue(owner);
+            const BindingFlags any = BindingFlags.NonPublic | BindingFlags.Public | BindingFlags.Instance | BindingFlags.DeclaredOnly;
+            for (Type t = owner.GetType(); t != null; t = t.BaseType)
+            {
+                PropertyInfo p = t.GetProperty(name, any);
+                if (p != null)
+                    return (T)p.GetValue(owner);
+                FieldInfo f = t.GetField(name, any);
+                if (f != null)
+                    return (T)f.GetValue(owner);
+            }
+            throw new MissingMemberException(owner.GetType().Name, name);
         }
 
         /// <summary>

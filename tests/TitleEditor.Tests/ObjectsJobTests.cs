@@ -296,9 +296,7 @@ namespace TitleEditor.Tests
                 GraphicsComposition doc = Editor.Open(form);
                 Editor.Select(form, "Box");
                 var list = form.oObjects;
-                object row = ((IEnumerable)Editor.Field<object>(list, "m_Items")).Cast<object>().First(i => Editor.Field<GraphicsObject>(i, "Element").Name == "Box");
-                Rectangle label = Editor.Field<Rectangle>(row, "LabelRectangle");
-                Editor.Raise(list, "OnMouseDoubleClick", new MouseEventArgs(MouseButtons.Left, 2, label.X + 5, label.Y + 5, 0));
+                Editor.Raise(list, "OnMouseDoubleClick", At(Mid(Row(list, doc.FindObject("Box"), "LabelRectangle")), 2));
                 list.m_Text.Text = "Dot";
                 // Each error box is counted and closed, as a person presses its OK.
                 var boxes = new System.Collections.Generic.HashSet<Form>();
