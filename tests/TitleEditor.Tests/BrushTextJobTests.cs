@@ -261,9 +261,11 @@ namespace TitleEditor.Tests
                 string family = txt.FontFamily;
                 Raise(box, "OnClick", EventArgs.Empty);
                 var selector = Application.OpenForms.OfType<frmFontSelector>().Single();
-                // A click on the second row of the list picks its font.
-                Raise(selector, "OnMouseClick", new MouseEventArgs(MouseButtons.Left, 1, 20, 45, 0));
-                Assert.Equal(1, box.SelectedIndex);
+                // A click on the first row (30 pixels each) that shows another font than the box and its selected item picks it.
+                int top = Field<ScrollBar>(selector, "_vertScroll").Value, row = 0;
+                while ((string)box.Items[top + row] == box.Text || (string)box.Items[top + row] == (string)box.SelectedItem) row++;
+                Raise(selector, "OnMouseClick", new MouseEventArgs(MouseButtons.Left, 1, 20, row * 30 + 15, 0));
+                Assert.Equal(top + row, box.SelectedIndex);
                 Assert.Equal(box.GetSelectedFont().FamilyName, txt.FontFamily);
                 Assert.NotEqual(family, txt.FontFamily);
 
