@@ -778,6 +778,8 @@ namespace TitleEditor
 				this.m_SendBackwardCMenu,
 				this.m_SendBackwardCMenu2,
 				this.m_SendToBackCMenu,
+				this.m_AlignCMenu,
+				this.m_DockCMenu,
 				this.m_GroupMenu
 			};
 		}
