@@ -1021,9 +1021,9 @@ namespace TitleEditor
         private GraphicsVector GetVectorDegrees(GraphicsVector current, UIDragNumberBox txtX, UIDragNumberBox txtY, UIDragNumberBox txtZ)
         {
             var ret = GetVector(current, txtX, txtY, txtZ);
-            ret.X = GraphicsHelper.DegreesToRadians(ret.X);
-            ret.Y = GraphicsHelper.DegreesToRadians(ret.Y);
-            ret.Z = GraphicsHelper.DegreesToRadians(ret.Z);
+            if (txtX.IsValueValid) ret.X = GraphicsHelper.DegreesToRadians(ret.X);
+            if (txtY.IsValueValid) ret.Y = GraphicsHelper.DegreesToRadians(ret.Y);
+            if (txtZ.IsValueValid) ret.Z = GraphicsHelper.DegreesToRadians(ret.Z);
             return ret;
         }
 

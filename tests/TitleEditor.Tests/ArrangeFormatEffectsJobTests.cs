@@ -182,6 +182,11 @@ namespace TitleEditor.Tests
                     c.Undo.Redo();
                 check(c);
                 Reopen(form, check);
+
+                // A rotation box left half-typed keeps its angle while another one changes.
+                Type(form, "txtRotateZ", "-");
+                Type(form, "txtRotateX", "10");
+                Assert.Equal(90f, GraphicsHelper.RadiansToDegrees(c.FindObject("Box").Transform.Rotate.Z), 3);
             });
         }
 
