@@ -102,6 +102,11 @@ namespace TitleEditor
             if (IsFirstOrLast(i) == false)
             {
                 m_Ranges.Remove(i);
+                if (m_Selected == i)
+                {
+                    m_Selected = m_Ranges[0];
+                    OnSelectedItemChanged();
+                }
                 Invalidate();
             }
         }
