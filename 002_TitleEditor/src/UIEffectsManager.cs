@@ -593,8 +593,10 @@ namespace TitleEditor
                     SetShadow(rectangleObject, tag == null ? default(GraphicsEffectProperties) : ((GraphicsEffectProperties)tag));
                     using (Stream stream = m_Preview.GetThumbnail(rectangleObject))
                     {
-                        Image largeImage = Image.FromStream(stream);
-                        ribbonGalleryItem.LargeImage = largeImage;
+                        using (Image image = Image.FromStream(stream))
+                        {
+                            ribbonGalleryItem.LargeImage = new Bitmap(image);
+                        }
                     }
                 }
             }
@@ -622,8 +624,10 @@ namespace TitleEditor
                     SetReflection(rectangleObject3, tag == null ? default(GraphicsEffectProperties) : ((GraphicsEffectProperties)tag));
                     using (Stream stream = m_Preview.GetThumbnail(rectangleObject3))
                     {
-                        Image largeImage = Image.FromStream(stream);
-                        ribbonGalleryItem.LargeImage = largeImage;
+                        using (Image image = Image.FromStream(stream))
+                        {
+                            ribbonGalleryItem.LargeImage = new Bitmap(image);
+                        }
                     }
                 }
             }

@@ -230,7 +230,10 @@ namespace TitleEditor
                             {
                                 StyleTemplate newT = new StyleTemplate();
                                 newT.Name = tempObj.Name;
-                                newT.Preview = System.Drawing.Image.FromStream(s);
+                                using (System.Drawing.Image img = System.Drawing.Image.FromStream(s))
+                                {
+                                    newT.Preview = new System.Drawing.Bitmap(img);
+                                }
                                 newT.TypeName = tempObj.XMLAttribute.TypeName;
 
                                 //Get XML
