@@ -71,8 +71,7 @@ namespace TitleEditor
                 // Row j covers y from j*30 up to j*30+30, so the first row whose bottom edge lies
                 // below the cursor is the one under it. Anything past the last whole row returns
                 // -1.
-                // A row past the last font (fewer fonts than rows) holds none.
-                if ((int)Math.Round((double)((double)j * 30 + 30)) > e.Y && i + j < m_FontRenderer.Count)
+                if ((int)Math.Round((double)((double)j * 30 + 30)) > e.Y)
                 {
                     result = (int)((int)i + j);
                     return result;
@@ -104,15 +103,14 @@ namespace TitleEditor
 
             bitmapSize = new System.Drawing.Size(this.Width, this.Height);
 			// Rows are a fixed 30 pixels tall, and a partial row at the bottom is dropped.
-			// Example: a 600-pixel form holds 20 rows.
-			this.m_FontsPerPage = (int)(bitmapSize.Height / 30L);
+			// Example: a 600-pixel form holds 20 rows. With fewer fonts than rows, a page holds just those.
+			this.m_FontsPerPage = (int)Math.Min(bitmapSize.Height / 30L, this.m_FontRenderer.Count);
 
             this.m_Bitmap = new System.Drawing.Bitmap(bitmapSize.Width, bitmapSize.Height);
 			// Maximum is the first index of the last full page, so at the bottom the last page
 			// still fills every row; LargeChange is 1, so the top row can reach this value.
 			// Example: 50 fonts at 20 per page give a maximum of 30.
-			// With fewer fonts than rows there is nothing to scroll.
-			this._vertScroll.Maximum = Math.Max(0, this.m_FontRenderer.Count - this.m_FontsPerPage);
+			this._vertScroll.Maximum = (int)(this.m_FontRenderer.Count - this.m_FontsPerPage);
 
 			// The selection is clamped to the largest valid scroll value, so an index near the end
 			// still shows a full page.
@@ -147,7 +145,7 @@ namespace TitleEditor
             {
                 //update the image
                 first = this._vertScroll.Value;
-                last = Math.Min(first + this.m_FontsPerPage, this.m_FontRenderer.Count) - 1;
+                last = (int)(first + this.m_FontsPerPage - 1);
 
                 int loopTo = last;
                 for (i = first; i <= loopTo; i += 1)
