@@ -144,8 +144,8 @@ namespace Tools
                             if (type != null)
                             {
                                 PropertyInfo tProperty = type?.GetProperty("ReflectedType");
-                                // The getter is invoked on args[0], not args[index].
-                                Type reflectedType = (tProperty != null ? tProperty.GetMethod.Invoke(args[0], new object[] { }) : null) as Type;
+                                // The getter is invoked on args[index].
+                                Type reflectedType = (tProperty != null ? tProperty.GetMethod.Invoke(args[index], new object[] { }) : null) as Type;
                                 if (reflectedType != null)
                                 {
                                     type = reflectedType;
@@ -335,8 +335,8 @@ namespace Tools
                 PropertyInfo tPropertyInfo = obj?.GetType()?.GetProperty(propertyName);
                 if (tPropertyInfo != null)
                 {
-                    // The false is passed as a constructor argument, not as a flag.
-                    propVal = CreateInstance(tPropertyInfo.PropertyType, false);
+                    // No constructor arguments are passed.
+                    propVal = CreateInstance(tPropertyInfo.PropertyType);
                 }
                 ReflectionUtil.SetPropertyValue(obj, propertyName, propVal);
             }
@@ -463,7 +463,7 @@ namespace Tools
                     new TypeFilter(
                             (Type typeObj, object criteriaObj) => typeObj.ToString() == criteriaObj.ToString()
                         )
-                    , aFindType.FullName)
+                    , aFindType.ToString())
                     .Length != 0)
                 {
                     index++;
@@ -522,8 +522,8 @@ namespace Tools
 
         public static MethodBase GetPreviousMethod()
         {
-            // Returns GetPreviousMethod itself, since its own frame is the one skipped.
-            return ReflectionUtil.GetStackFrameMethod(1);
+            // Skips its own frame, so the method that called it is returned.
+            return ReflectionUtil.GetStackFrameMethod(2);
         }
 
         public static string GetDllNameFromAssemblyName(string assemblyName) {
