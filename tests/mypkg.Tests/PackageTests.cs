@@ -41,6 +41,21 @@ namespace mypkg.Tests
         }
 
         [Fact]
+        public void Save_PackageOpenedToReadAndWrite_ReplacesTheOldFile()
+        {
+            var folder = TestData.NewFolder();
+            var path = TestData.Pack(PKGSourceType.Video, ".mp4", p => p.SetContentFromPath(TestData.WriteFile(folder, "a.mp4", TestData.Bytes("a"))));
+            var second = TestData.WriteFile(folder, "b.mp4", TestData.Bytes("b"));
+            using (var pkg = MYPKGFile.Open(path, FileMode.Open, FileAccess.ReadWrite))
+            {
+                pkg.SetContentFromPath(second);
+                pkg.Save();
+            }
+            using (var pkg = TestData.Reopen(path, PKGSourceType.Video, ".mp4"))
+                Assert.Equal(File.ReadAllBytes(second), TestData.Origin(pkg)["T001.mp4"]);
+        }
+
+        [Fact]
         public void XamlTitle_PackedWithResources_ExtractsEveryFile()
         {
             var folder = TestData.NewFolder();

@@ -383,6 +383,11 @@ namespace mypkg
                 {
                     throw new ArgumentNullException("content stream is null");
                 }
+                if (this.fileStream.CanSeek)
+                {
+                    this.fileStream.Position = 0;
+                    this.fileStream.SetLength(0);
+                }
                 //写入3字节的pkg格式检查码
                 this.fileStream.Write(NORTARIX_TITLE_FILE_FORMAT_SUFFIX, 0, NORTARIX_TITLE_FILE_FORMAT_SUFFIX.Length);
                 //写入课件类型 4个字节
@@ -433,6 +438,11 @@ namespace mypkg
                 if (this.Content == null)
                 {
                     throw new ArgumentNullException("content stream is null");
+                }
+                if (this.fileStream.CanSeek)
+                {
+                    this.fileStream.Position = 0;
+                    this.fileStream.SetLength(0);
                 }
                 //写入3字节的pkg格式检查码
                 this.fileStream.Write(NORTARIX_TITLE_FILE_FORMAT_SUFFIX, 0, NORTARIX_TITLE_FILE_FORMAT_SUFFIX.Length);
@@ -512,7 +522,12 @@ namespace mypkg
         {
             if (this.HeadInfo == null)
                 throw new ArgumentNullException("head is null");
+            var rootFolder = Path.GetFullPath(folder).TrimEnd(Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar) + Path.DirectorySeparatorChar;
             folder = Path.Combine(folder, this.HeadInfo.no);
+            if (!(Path.GetFullPath(folder).TrimEnd(Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar) + Path.DirectorySeparatorChar).StartsWith(rootFolder, StringComparison.OrdinalIgnoreCase))
+            {
+                throw new InvalidDataException(string.Format("Invalid head number: {0}", this.HeadInfo.no));
+            }
             if (!Directory.Exists(folder))
             {
                 Directory.CreateDirectory(folder);
