@@ -92,7 +92,8 @@ namespace mypkg.Tests
                 Assert.Equal(3, origin.Count);
                 foreach (var file in files)
                     Assert.Equal(File.ReadAllBytes(file), origin.Single(kv => kv.Key.StartsWith("/T001/") && kv.Key.EndsWith("/pages/" + Path.GetFileName(file))).Value);
-                Assert.Empty(pkg.Thumbnail);
+                // The thumbnail is the page numbered half the page count: 3 / 2 = 1.
+                Assert.Equal(File.ReadAllBytes(files[0]), pkg.Thumbnail);
             }
         }
 

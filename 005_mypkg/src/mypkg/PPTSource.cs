@@ -85,7 +85,7 @@ namespace mypkg
                 {
                     var memoryStream = item.Value as MemoryStream;
                     var data = memoryStream.ToArray();
-                    break;
+                    return data;
                 }
             }
 
