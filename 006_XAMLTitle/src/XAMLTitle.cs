@@ -350,7 +350,7 @@ namespace XAMLTitle
 
             try
             {
-                m_element = LoadXAML(m_sFilename, "", "");
+                m_element = LoadXAML(m_sFilename, String.IsNullOrEmpty(m_sFilename) ? DecodeBase64("utf-8", m_sXamlBase64String) : "", m_sXamlBaseUri);
                 int nWidth = (int)m_element.Width;
                 int nHeight = (int)m_element.Height;
 
@@ -466,6 +466,8 @@ namespace XAMLTitle
             {
                 m_storyboard.Stop(m_element);
                 m_storyboard = null;
+                m_sbState = StoryBoardState.Stoped;
+                m_notify.PostMessage((int)m_sbState);
                 return true;
             }
             return false;
@@ -513,6 +515,8 @@ namespace XAMLTitle
             {
                 m_storyboard.Stop(m_element);
                 m_storyboard = null;
+                m_sbState = StoryBoardState.Stoped;
+                m_notify.PostMessage((int)m_sbState);
                 return true;
             }
             return false;
