@@ -26,7 +26,7 @@ namespace TitleEditor
         private const string GT_FILTER = "GT Documents (*.gtxml;*.gtzip)|*.gtxml;*.gtzip|GT Zip (*.gtzip)|*.gtzip|GT XML (*.gtxml)|*.gtxml";
         private GraphicsVector m_PanZoom;
         private string m_Filename;
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         /// <summary>
         /// Container whose components are disposed together in Dispose.
         /// </summary>
@@ -83,7 +83,7 @@ namespace TitleEditor
         /// </summary>
         private System.Windows.Forms.Timer _timTick;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         /// <summary>
         /// Unlike the control wrappers, this property attaches no handlers. It only reads and
         /// writes _m_Objects, so replacing the manager needs no unhooking here.
@@ -134,7 +134,7 @@ namespace TitleEditor
 
         private System.Windows.Forms.Panel _pContent;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         /// <summary>
         /// Each of the nine handlers attached below has a matching removal above. Keep the two
         /// lists identical when adding or dropping an event. A handler left out of the removal list
@@ -183,7 +183,7 @@ namespace TitleEditor
 
         private System.Windows.Forms.Panel _pLayers;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal System.Windows.Forms.Panel pLayers
         {
             get
@@ -216,7 +216,7 @@ namespace TitleEditor
 
         private UIObjectList _oObjects;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal UIObjectList oObjects
         {
             get
@@ -243,7 +243,7 @@ namespace TitleEditor
 
         private System.Windows.Forms.Panel _pLayersToolbar;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal System.Windows.Forms.Panel pLayersToolbar
         {
             get
@@ -270,7 +270,7 @@ namespace TitleEditor
 
         private GraphicsUI.UIButton _cmdAddObject;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal GraphicsUI.UIButton cmdAddObject
         {
             get
@@ -295,7 +295,7 @@ namespace TitleEditor
 
         private GraphicsUI.UIButton _cmdDeleteObject;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal GraphicsUI.UIButton cmdDeleteObject
         {
             get
@@ -320,7 +320,7 @@ namespace TitleEditor
 
         private UIObjectPanel _pObjectsHolder;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal UIObjectPanel pObjectsHolder
         {
             get
@@ -345,7 +345,7 @@ namespace TitleEditor
 
         private System.Windows.Forms.Panel _pTools;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal System.Windows.Forms.Panel pTools
         {
             get
@@ -372,7 +372,7 @@ namespace TitleEditor
 
         private System.Windows.Forms.ToolStrip _tControls;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         /// <summary>
         /// ToolStrip.ItemClicked fires for a click on any item of the strip. A tool button placed
         /// on tControls that also has its own Click handler runs both handlers for a single click.
@@ -401,7 +401,7 @@ namespace TitleEditor
 
         private System.Windows.Forms.ToolStripButton _toolCursor;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal System.Windows.Forms.ToolStripButton toolCursor
         {
             get
@@ -426,7 +426,7 @@ namespace TitleEditor
 
         private System.Windows.Forms.ToolStripButton _toolText;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal System.Windows.Forms.ToolStripButton toolText
         {
             get
@@ -451,7 +451,7 @@ namespace TitleEditor
 
         private System.Windows.Forms.ToolStripButton _toolRectangle;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal System.Windows.Forms.ToolStripButton toolRectangle
         {
             get
@@ -476,7 +476,7 @@ namespace TitleEditor
 
         private System.Windows.Forms.ToolStripButton _toolEllipse;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal System.Windows.Forms.ToolStripButton toolEllipse
         {
             get
@@ -501,7 +501,7 @@ namespace TitleEditor
 
         private System.Windows.Forms.ToolStripButton _toolImage;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal System.Windows.Forms.ToolStripButton toolImage
         {
             get
@@ -526,7 +526,7 @@ namespace TitleEditor
 
         private UIRenderTarget _pctPreview;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         /// <summary>
         /// The three rendering events are removed from the old render target before the new one is
         /// stored. Two targets therefore never drive the same handlers at once, and the removal
@@ -560,7 +560,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.C1Ribbon _rMenu;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.C1Ribbon rMenu
         {
             get
@@ -585,7 +585,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonApplicationMenu _rAppMenu;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonApplicationMenu rAppMenu
         {
             get
@@ -619,7 +619,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonTab _rHome;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonTab rHome
         {
             get
@@ -646,7 +646,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonTab _rFormat;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonTab rFormat
         {
             get
@@ -684,7 +684,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonToggleButton _cmdItalic;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonToggleButton cmdItalic
         {
             get
@@ -709,7 +709,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonToggleButton _cmdStrikethrough;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonToggleButton cmdStrikethrough
         {
             get
@@ -734,7 +734,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonTab _rStoryboards;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonTab rStoryboards
         {
             get
@@ -761,7 +761,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdTransitionsPlayStop;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdTransitionsPlayStop
         {
             get
@@ -790,7 +790,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdNew;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdNew
         {
             get
@@ -817,7 +817,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdSave;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdSave
         {
             get
@@ -842,7 +842,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdSaveAs;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdSaveAs
         {
             get
@@ -867,7 +867,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdSavedCast;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdSavedCast
         {
             get
@@ -896,7 +896,7 @@ namespace TitleEditor
         private global::C1.Win.C1Ribbon.RibbonToolBar _tblTextHAlign;
         private global::C1.Win.C1Ribbon.RibbonToggleButton _cmdTextLeft;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonToggleButton cmdTextLeft
         {
             get
@@ -921,7 +921,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonToggleButton _cmdTextCenter;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonToggleButton cmdTextCenter
         {
             get
@@ -946,7 +946,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonToggleButton _cmdTextRight;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonToggleButton cmdTextRight
         {
             get
@@ -971,7 +971,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonToggleButton _cmdTextJustify;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonToggleButton cmdTextJustify
         {
             get
@@ -996,7 +996,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonToggleButton _cmdUnderline;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonToggleButton cmdUnderline
         {
             get
@@ -1022,7 +1022,7 @@ namespace TitleEditor
         private global::C1.Win.C1Ribbon.RibbonToolBar _tblTextValign;
         private global::C1.Win.C1Ribbon.RibbonToggleButton _cmdTextVAlignTop;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonToggleButton cmdTextVAlignTop
         {
             get
@@ -1047,7 +1047,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonToggleButton _cmdTextVAlignMiddle;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonToggleButton cmdTextVAlignMiddle
         {
             get
@@ -1072,7 +1072,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonToggleButton _cmdTextVAlignBottom;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonToggleButton cmdTextVAlignBottom
         {
             get
@@ -1110,7 +1110,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _RibbonButton1;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton RibbonButton1
         {
             get
@@ -1145,7 +1145,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _RibbonButton11;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton RibbonButton11
         {
             get
@@ -1174,7 +1174,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonComboBox _cboStrokeStyle;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonComboBox cboStrokeStyle
         {
             get
@@ -1204,7 +1204,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonSplitButton _cmdBringForward;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         /// <summary>
         /// Two events are wired here. ButtonClick goes to cmdBringForward_ButtonClick.
         /// cmdBringForward_Click, despite its name, is attached to MenuButtonClick and not to
@@ -1238,7 +1238,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonSplitButton _cmdSendBackward;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         /// <summary>
         /// Same split as cmdBringForward. ButtonClick is wired to cmdSendBackward_ButtonClick, and
         /// MenuButtonClick is wired to the handler named cmdSendBackward_Click.
@@ -1269,7 +1269,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdAlignLeft;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdAlignLeft
         {
             get
@@ -1294,7 +1294,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdAlignCenter;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdAlignCenter
         {
             get
@@ -1319,7 +1319,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdAlignRight;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdAlignRight
         {
             get
@@ -1346,7 +1346,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdAlignTop;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdAlignTop
         {
             get
@@ -1371,7 +1371,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdAlignMiddle;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdAlignMiddle
         {
             get
@@ -1396,7 +1396,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdAlignBottom;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdAlignBottom
         {
             get
@@ -1433,7 +1433,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonCheckBox _chkVertical;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonCheckBox chkVertical
         {
             get
@@ -1460,7 +1460,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonCheckBox _chkHorizontal;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonCheckBox chkHorizontal
         {
             get
@@ -1484,7 +1484,7 @@ namespace TitleEditor
 #endif
 
         private global::C1.Win.C1Ribbon.RibbonSeparator _RibbonSeparator1;
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         private global::C1.Win.C1Ribbon.RibbonButton _cmdImportPSD;
 
         internal global::C1.Win.C1Ribbon.RibbonButton cmdImportPSD
@@ -1510,7 +1510,7 @@ namespace TitleEditor
 #endif
 
         private global::C1.Win.C1Ribbon.RibbonLabel _lblFPS;
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         private global::C1.Win.C1Ribbon.RibbonButton _cmdExportPNG;
 
         internal global::C1.Win.C1Ribbon.RibbonButton cmdExportPNG
@@ -1542,7 +1542,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdDockTop;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdDockTop
         {
             get
@@ -1567,7 +1567,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdDockFill;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdDockFill
         {
             get
@@ -1592,7 +1592,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdDockLeft;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdDockLeft
         {
             get
@@ -1617,7 +1617,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdDockRight;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdDockRight
         {
             get
@@ -1642,7 +1642,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdDockBottom;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdDockBottom
         {
             get
@@ -1675,7 +1675,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdPlayInOut;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdPlayInOut
         {
             get
@@ -1704,7 +1704,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdTest;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdTest
         {
             get
@@ -1754,7 +1754,7 @@ namespace TitleEditor
         private global::C1.Win.C1Ribbon.RibbonMenu _mnuMask;
 
         private global::C1.Win.C1Ribbon.RibbonToggleButton _cmdWordWrapping;
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         private System.Windows.Forms.ToolStripButton _toolTicker;
 
         internal System.Windows.Forms.ToolStripButton toolTicker
@@ -1789,7 +1789,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdClockPlay;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdClockPlay
         {
             get
@@ -1814,7 +1814,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdClockPause;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdClockPause
         {
             get
@@ -1843,7 +1843,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonToggleButton _cmdUppercase;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonToggleButton cmdUppercase
         {
             get
@@ -1878,7 +1878,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonToggleButton _tbTransition1;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonToggleButton tbTransition1
         {
             get
@@ -1903,7 +1903,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonToggleButton _tbTransition2;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonToggleButton tbTransition2
         {
             get
@@ -1928,7 +1928,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonToggleButton _tbTransition3;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonToggleButton tbTransition3
         {
             get
@@ -1973,7 +1973,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonSplitButton _cmdUndoSmall;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         /// <summary>
         /// The small and big undo split buttons route MenuButtonClick to the same
         /// cmdUndo_MenuButtonClick, while each has its own ButtonClick handler. Unhooking here
@@ -2006,7 +2006,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonSplitButton _cmdRedoSmall;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         /// <summary>
         /// Same sharing as undo. cmdRedo_MenuButtonClick is attached to the menu part of both redo
         /// split buttons, and each main part has its own ButtonClick handler.
@@ -2049,7 +2049,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonCheckBox _chkDataHidden;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonCheckBox chkDataHidden
         {
             get
@@ -2074,7 +2074,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonCheckBox _chkDataNoEvents;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonCheckBox chkDataNoEvents
         {
             get
@@ -2119,7 +2119,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdImageBrowse;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdImageBrowse
         {
             get
@@ -2145,7 +2145,7 @@ namespace TitleEditor
         private global::C1.Win.C1Ribbon.RibbonComboBox _cboImageSize;
         private global::C1.Win.C1Ribbon.RibbonButton _cmdGroup;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdGroup
         {
             get
@@ -2170,7 +2170,7 @@ namespace TitleEditor
 
         private System.Windows.Forms.ToolTip _ToolTip1;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         /// <summary>
         /// ToolTip.Popup is raised before each tip is shown. Its PopupEventArgs lets ToolTip1_Popup
         /// change the tip's size or set Cancel to suppress it.
@@ -2199,7 +2199,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdCutSmall;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdCutSmall
         {
             get
@@ -2224,7 +2224,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdCopySmall;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdCopySmall
         {
             get
@@ -2249,7 +2249,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdPasteSmall;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdPasteSmall
         {
             get
@@ -2283,7 +2283,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonListItem _lstRecent;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         /// <summary>
         /// The recent-files list item has a single Click handler, moved from the old item to the
         /// new one like the other wrappers.
@@ -2316,7 +2316,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdTest2;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdTest2
         {
             get
@@ -2396,7 +2396,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdCut;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdCut
         {
             get
@@ -2421,7 +2421,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdCopy;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdCopy
         {
             get
@@ -2446,7 +2446,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdPaste;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         internal global::C1.Win.C1Ribbon.RibbonButton cmdPaste
         {
             get
@@ -2471,7 +2471,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonSplitButton _cmdUndoBig;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         /// <summary>
         /// Shares cmdUndo_MenuButtonClick with cmdUndoSmall. Its ButtonClick goes to
         /// cmdUndoBig_ButtonClick, kept separate from the small button's handler.
@@ -2502,7 +2502,7 @@ namespace TitleEditor
 
         private global::C1.Win.C1Ribbon.RibbonSplitButton _cmdRedoBig;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         /// <summary>
         /// Shares cmdRedo_MenuButtonClick with cmdRedoSmall. Its ButtonClick goes to its own
         /// cmdRedoBig_ButtonClick.
@@ -2535,7 +2535,7 @@ namespace TitleEditor
         private global::C1.Win.C1Ribbon.RibbonButton _cmdCropReset;
         private global::C1.Win.C1Ribbon.RibbonButton _cmdRadiusReset;
 
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         private global::C1.Win.C1Ribbon.RibbonToggleButton _cmdSafeAreas;
 #endif
 
@@ -2546,7 +2546,7 @@ namespace TitleEditor
         private global::C1.Win.C1Ribbon.RibbonGroup _gTransitionExtra;
 
         private global::C1.Win.C1Ribbon.RibbonComboBox _cboAxis;
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         private System.Windows.Forms.HScrollBar _ContentHScroll;
 
         /// <summary>
@@ -2606,7 +2606,7 @@ namespace TitleEditor
 #endif
         private global::C1.Win.C1Ribbon.RibbonToggleButton _cmdRTL;
         private global::C1.Win.C1Ribbon.RibbonComboBox _cboFontWeight;
-#if FRMMAIN_F1 // never defined: repeats frmmain.2/.3.cs or the designer files, or hooks handlers that exist nowhere
+#if FRMMAIN_F1 // never defined: repeats frmmain.SetupAndFiles.cs, frmmain.ViewAndControls.cs or the designer files, or hooks handlers that exist nowhere
         private global::C1.Win.C1Ribbon.RibbonToggleButton _cmdAlignLock;
 
         private global::C1.Win.C1Ribbon.RibbonButton _cmdAnimationReport;
