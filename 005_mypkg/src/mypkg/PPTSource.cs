@@ -84,8 +84,7 @@ namespace mypkg
                 if (RegexUtil.TryGetDigit(Path.GetFileNameWithoutExtension(item.Key), out int pageIndex) && pageIndex == centerPage)
                 {
                     var memoryStream = item.Value as MemoryStream;
-                    var data = memoryStream.ToArray();
-                    return data;
+                    return memoryStream.ToArray();
                 }
             }
 
