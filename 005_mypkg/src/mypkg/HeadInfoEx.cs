@@ -12,11 +12,11 @@ namespace mypkg
         /// <summary>
         /// 头文件转字节
         /// </summary>
-        /// <param name="titleEncryption"></param>
+        /// <param name="headInfo"></param>
         /// <returns></returns>
-        public static byte[] ToBytes(this HeadInfo titleEncryption)
+        public static byte[] ToBytes(this HeadInfo headInfo)
         {
-            string jsonHead = JsonConvert.SerializeObject(titleEncryption);
+            string jsonHead = JsonConvert.SerializeObject(headInfo);
             return Encoding.UTF8.GetBytes(jsonHead);
         }
 
