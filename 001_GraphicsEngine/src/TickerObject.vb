@@ -176,7 +176,7 @@ Imports System.IO
                     Dim i As ImageObject = CType(t, ImageObject)
                     Dim src As GraphicsBitmapSource = CType(i.Bitmap, GraphicsBitmapSource)
                     ' Images whose bitmap is Nothing are left as they are.
-                    If CType(src, GraphicsProperties) IsNot Nothing Then
+                    If src IsNot Nothing Then
                         For Each itm As IGraphicsDataItem In data
                             If itm.Name = Name & "." & i.Name & ".Source" Then
                                 src.Source = itm.Value
@@ -250,19 +250,19 @@ Imports System.IO
         If m_Template IsNot Nothing Then
             If TypeOf m_Template Is TextObject Then
                 Dim t As TextObject = CType(m_Template, TextObject)
-                Dim record As GraphicsDataItemImpl = CType(m_Data.Add(TEXT_PROPERTY, GraphicsDataType.Text, Me, Nothing, CType(t, TextObject).Text), GraphicsDataItemImpl)
+                Dim record As GraphicsDataItemImpl = CType(m_Data.Add(TEXT_PROPERTY, GraphicsDataType.Text, Me, Nothing, t.Text), GraphicsDataItemImpl)
                 record.AddInterface(Me)
             ElseIf TypeOf m_Template Is LayerObject Then
                 For Each o As GraphicsObject In CType(m_Template, LayerObject).Composition.Objects
                     If TypeOf o Is TextObject Then
                         Dim t As TextObject = CType(o, TextObject)
-                        Dim record As GraphicsDataItemImpl = CType(m_Data.Add(t.Name & ".Text", GraphicsDataType.Text, t, Nothing, CType(t, TextObject).Text), GraphicsDataItemImpl)
+                        Dim record As GraphicsDataItemImpl = CType(m_Data.Add(t.Name & ".Text", GraphicsDataType.Text, t, Nothing, t.Text), GraphicsDataItemImpl)
                         record.AddInterface(Me)
                     ElseIf TypeOf o Is ImageObject Then
                         Dim i As ImageObject = CType(o, ImageObject)
                         Dim src As GraphicsBitmapSource = CType(i.Bitmap, GraphicsBitmapSource)
-                        If CType(src, GraphicsProperties) IsNot Nothing Then
-                            Dim record As GraphicsDataItemImpl = CType(m_Data.Add(i.Name & ".Source", GraphicsDataType.Image, Nothing, Nothing, CType(src, GraphicsBitmapSource).Source), GraphicsDataItemImpl)
+                        If src IsNot Nothing Then
+                            Dim record As GraphicsDataItemImpl = CType(m_Data.Add(i.Name & ".Source", GraphicsDataType.Image, Nothing, Nothing, src.Source), GraphicsDataItemImpl)
                             record.AddInterface(Me)
                         End If
                     End If
@@ -272,7 +272,7 @@ Imports System.IO
     End Sub
 
     Private Sub UpdateTextPropertyFromTemplate()
-        If CType(m_Template, GraphicsProperties) IsNot Nothing AndAlso TypeOf (m_Template) Is TextObject Then
+        If m_Template IsNot Nothing AndAlso TypeOf (m_Template) Is TextObject Then
             Dim c As TextObject = CType(m_Template, TextObject)
             Dim p As GraphicsProperty = GetProperty(TEXT_PROPERTY)
             p.SetValue(c.Text, Nothing, True)
@@ -283,7 +283,7 @@ Imports System.IO
     ''' Only text templates follow the text property; layer templates ignore it.
     ''' </summary>
     Private Sub UpdateTemplateFromTextProperty()
-        If CType(m_Template, GraphicsProperties) IsNot Nothing AndAlso TypeOf (m_Template) Is TextObject Then
+        If m_Template IsNot Nothing AndAlso TypeOf (m_Template) Is TextObject Then
             Dim c As TextObject = CType(m_Template, TextObject)
             Dim p As GraphicsProperty = GetProperty(TEXT_PROPERTY)
             c.Text = CType(p.Value, String)
@@ -291,7 +291,7 @@ Imports System.IO
         End If
     End Sub
     Private Sub UpdateTemplateFromCurrentData()
-        If CType(m_Template, GraphicsProperties) IsNot Nothing Then
+        If m_Template IsNot Nothing Then
             If TypeOf m_Template Is TextObject Then
                 CType(m_Template, TextObject).Text = GetTextData(m_Data.GetItems)
             Else
@@ -466,10 +466,9 @@ Imports System.IO
     ''' Trailing edge of the last object in the layer; 0 when the layer is empty.
     ''' </summary>
     Private Function GetLastPosition() As Single
-        Dim td As GraphicsTickerDirection = TickerDirection
         Dim objs() As GraphicsObject = m_CompositionRender.Objects
         If objs IsNot Nothing AndAlso objs.Length <> 0 Then
-            Return GetObjectLastPosition(CType(objs(objs.Length - 1), GraphicsObject))
+            Return GetObjectLastPosition(objs(objs.Length - 1))
         Else
             Return 0
         End If
@@ -628,7 +627,7 @@ Imports System.IO
                     g = m_Queue.Dequeue
                 End If
             End SyncLock
-            If CType(g, GraphicsProperties) Is Nothing Then
+            If g Is Nothing Then
                 Exit While
             End If
             lenRendering += GetObjectLength(g)
@@ -769,7 +768,7 @@ Imports System.IO
         ElseIf p.Name = TEMPLATE_PROPERTY Then
             ' Compared by reference, so assigning the current template again does not reset
             ' the ticker.
-            If p.Value IsNot CType(m_Template, GraphicsObject) Then
+            If p.Value IsNot m_Template Then
                 m_Template = CType(p.Value, GraphicsObject)
                 UpdateTextPropertyFromTemplate()
                 UpdateDataItems()
