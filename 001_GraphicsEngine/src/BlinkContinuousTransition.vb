@@ -17,7 +17,7 @@ Public Class BlinkContinuousTransition
 
         x = CreateAnimation()
         x.Property = "Visible"
-        x.StopPosition = 1000
+        x.StopPosition = GraphicsAnimation.INFINITE_DURATION
         ' The speed is the change added on every step; one whole unit of accumulated change is one
         ' shown-then-hidden cycle.
         Dim spd As Single = GetSpeed()

@@ -298,7 +298,7 @@ Public Class GraphicsTimeline
                 anim.Render(Me, Me.m_ClockTime)
                 ' A StopPosition of exactly 1000 keeps the timeline running whatever the clock
                 ' time.
-                If anim.StopPosition > Me.m_ClockTime Or anim.StopPosition = 1000 Then
+                If anim.StopPosition > Me.m_ClockTime Or anim.StopPosition = GraphicsAnimation.INFINITE_DURATION Then
                     s = GraphicsTimelineState.Running
                 Else
                     If anim.IsActive Then

@@ -42,7 +42,7 @@ Public Class ImageSequenceLoopTransition
                 ' bitmap source.
                 animation.Property = "Bitmap." & p.Name
                 animation.StartPosition = 0
-                animation.StopPosition = 1000
+                animation.StopPosition = GraphicsAnimation.INFINITE_DURATION
                 m_Animation = animation
 
                 ConfigureAnimation()

@@ -50,7 +50,7 @@ Public MustInherit Class OffsetTransition
 
             a.Change = v2
             a.StartPosition = 0
-            a.StopPosition = 1000
+            a.StopPosition = GraphicsAnimation.INFINITE_DURATION
             t.Animations.Add(a)
         End If
     End Sub

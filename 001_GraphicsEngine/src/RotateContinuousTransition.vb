@@ -13,13 +13,13 @@ Public Class RotateContinuousTransition
 	Protected Overrides Sub BuildInternal(ByVal t As GraphicsTimeline, ByVal e As GraphicsEventType, ByVal o As GraphicsObject)
 		Dim animX As GraphicsAnimation = CreateAnimation()
 		animX.Property = "Transform.Rotate.X"
-		animX.StopPosition = 1000
+		animX.StopPosition = GraphicsAnimation.INFINITE_DURATION
 		Dim animY As GraphicsAnimation = CreateAnimation()
 		animY.Property = "Transform.Rotate.Y"
-		animY.StopPosition = 1000
+		animY.StopPosition = GraphicsAnimation.INFINITE_DURATION
 		Dim animZ As GraphicsAnimation = CreateAnimation()
 		animZ.Property = "Transform.Rotate.Z"
-		animZ.StopPosition = 1000
+		animZ.StopPosition = GraphicsAnimation.INFINITE_DURATION
 		Dim scale As Single = Me.GetSpeed * GraphicsHelper.DegreesToRadians(360)
 		' Diagonal directions add both a Y and an X animation. Top and Bottom rotate about Y, and
 		' Center about Z.
