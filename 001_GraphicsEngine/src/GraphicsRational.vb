@@ -24,7 +24,7 @@ Public Structure GraphicsRational
         ' This is the frame duration in 100-nanosecond ticks. Example: 30/1 gives 333333.
         ' Numerator must not be zero, because the division then gives Infinity and CInt
         ' throws.
-        Return CInt(CSng(Denominator / Numerator) * 10000000.0F)
+        Return CInt(CSng(Denominator / Numerator) * TimeSpan.TicksPerSecond)
     End Function
     Public Function ToFPS() As Single
         ' Example: 30000/1001 gives about 29.97.

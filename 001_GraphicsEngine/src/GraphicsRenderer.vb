@@ -75,7 +75,7 @@ Public Class GraphicsRenderer
                 ' the stopwatch in the same units. At 30/1, each frame waits until another
                 ' 33.3 ms have passed since start.
                 ticks += (m_Interval)
-                While ticks > (sw.ElapsedMilliseconds * 10000L)
+                While ticks > (sw.ElapsedMilliseconds * TimeSpan.TicksPerMillisecond)
                     ' The target is never reset, so after a slow frame the next frames run
                     ' back to back until they catch up.
                     System.Threading.Thread.Sleep(1)

@@ -284,7 +284,7 @@ Public Class GraphicsTimeline
     Public Sub Tick()
         ' Converts seconds to 100 ns units, taken before this tick advances. For example, 1.5 s
         ' gives 15,000,000.
-        Me.m_Timestamp = CLng(Me.m_ClockTime * 10000000)
+        Me.m_Timestamp = CLng(Me.m_ClockTime * TimeSpan.TicksPerSecond)
         ' Does nothing while None or Stopped (or any state ordered below None).
         If Me.m_State <> GraphicsTimelineState.Stopped And Me.m_State > GraphicsTimelineState.None Then
             Dim props As GraphicsPropertiesList = Me.Animations
