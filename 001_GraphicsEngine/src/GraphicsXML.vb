@@ -103,30 +103,30 @@ Public Class GraphicsXML
             Case "Boolean"
                 Return CBool(value)
             Case "GraphicsVector"
-                Dim v1 As GraphicsVector = New GraphicsVector()
-                v1.FromString(value)
-                Return v1
+                Dim vector As GraphicsVector = New GraphicsVector()
+                vector.FromString(value)
+                Return vector
             Case "GraphicsVector2"
-                Dim v2 As GraphicsVector2 = New GraphicsVector2()
-                v2.FromString(value)
-                Return v2
+                Dim vector2 As GraphicsVector2 = New GraphicsVector2()
+                vector2.FromString(value)
+                Return vector2
             Case "GraphicsRange"
-                Dim v3 As GraphicsRange = New GraphicsRange()
-                v3.FromString(value)
-                Return v3
+                Dim range As GraphicsRange = New GraphicsRange()
+                range.FromString(value)
+                Return range
             Case "GraphicsRational"
-                Dim v4 As GraphicsRational = New GraphicsRational()
-                v4.FromString(value)
-                Return v4
+                Dim rational As GraphicsRational = New GraphicsRational()
+                rational.FromString(value)
+                Return rational
             Case "ColorF"
-                Dim v5 As ColorF = New ColorF()
-                v5.FromString(value)
-                Return v5
+                Dim color As ColorF = New ColorF()
+                color.FromString(value)
+                Return color
             ' Untyped values are tried as a vector first, then as a Single, then kept as text. So
             ' "1.5" comes back as a Single, not a String.
             Case "Object"
-                Dim v6 As GraphicsVector = New GraphicsVector()
-                If GraphicsVector.TryParse(value, v6) Then Return v6
+                Dim vector As GraphicsVector = New GraphicsVector()
+                If GraphicsVector.TryParse(value, vector) Then Return vector
                 Dim f As Single = 0
                 If SingleTryParse(value, f) Then Return f
                 Return value
