@@ -8,10 +8,10 @@ Public Class Vector2AnimatorAttribute
     Public Overrides Function Animate(ByVal position As Single, ByVal fromValue As Object, ByVal toValue As Object) As Object
         Dim v1 As GraphicsVector2 = CType(fromValue, GraphicsVector2)
         Dim v2 As GraphicsVector2 = CType(toValue, GraphicsVector2)
-        Dim new1 As New GraphicsVector2
-        new1.X = v1.X + ((v2.X - v1.X) * position)
-        new1.Y = v1.Y + ((v2.Y - v1.Y) * position)
-        Return new1
+        Dim result As New GraphicsVector2
+        result.X = v1.X + ((v2.X - v1.X) * position)
+        result.Y = v1.Y + ((v2.Y - v1.Y) * position)
+        Return result
     End Function
 #End Region
 End Class

@@ -8,11 +8,11 @@ Public Class VectorAnimatorAttribute
     Public Overrides Function Animate(ByVal position As Single, ByVal fromValue As Object, ByVal toValue As Object) As Object
         Dim v1 As GraphicsVector = CType(fromValue, GraphicsVector)
         Dim v2 As GraphicsVector = CType(toValue, GraphicsVector)
-        Dim new1 As New GraphicsVector
-        new1.X = v1.X + ((v2.X - v1.X) * position)
-        new1.Y = v1.Y + ((v2.Y - v1.Y) * position)
-        new1.Z = v1.Z + ((v2.Z - v1.Z) * position)
-        Return new1
+        Dim result As New GraphicsVector
+        result.X = v1.X + ((v2.X - v1.X) * position)
+        result.Y = v1.Y + ((v2.Y - v1.Y) * position)
+        result.Z = v1.Z + ((v2.Z - v1.Z) * position)
+        Return result
     End Function
 #End Region
 End Class
