@@ -76,7 +76,7 @@ Public Class GraphicsDocumentZip
                 Dim f As XmlNode = n.Attributes.GetNamedItem("filename")
 
                 If f IsNot Nothing Then
-                    Dim s2 As String = f.InnerText
+                    Dim szResourceFile As String = f.InnerText
                     Dim bmps As New List(Of GraphicsBitmapResource)
 
 
@@ -84,10 +84,10 @@ Public Class GraphicsDocumentZip
                     ' without one is skipped.
                     For Each s As XmlNode In n.SelectNodes("source")
 
-                        Dim n2 As XmlNode = s.Attributes.GetNamedItem("guid")
+                        Dim guidAttr As XmlNode = s.Attributes.GetNamedItem("guid")
 
-                        If n2 IsNot Nothing Then
-                            Using strm As Stream = ReadStream(z, "/" + n2.InnerText)
+                        If guidAttr IsNot Nothing Then
+                            Using strm As Stream = ReadStream(z, "/" + guidAttr.InnerText)
                                 Dim bmp As GraphicsBitmapResource = Nothing
 
                                 ' bmp is used right after this call, so the dispatcher work must
@@ -112,11 +112,11 @@ Public Class GraphicsDocumentZip
                     Next
 
                     ' Log the event
-                    GraphicsLogging.WriteInfo(s2, "DocumentBitmapAdd")
+                    GraphicsLogging.WriteInfo(szResourceFile, "DocumentBitmapAdd")
                     ' Filenames are recorded here so that DisposeInternal can release exactly the
                     ' cache entries this document added.
-                    m_Cache.AddFromDocument(s2, bmps.ToArray)
-                    m_CacheFilenames.Add(s2)
+                    m_Cache.AddFromDocument(szResourceFile, bmps.ToArray)
+                    m_CacheFilenames.Add(szResourceFile)
                 End If
             Next
 
@@ -192,18 +192,18 @@ Public Class GraphicsDocumentZip
                 ' g is created once per URL, so all sources of one resource share one folder
                 ' prefix. For example, "C:\img\a.png" becomes "<g>\a.png".
                 Dim g As Guid = Guid.NewGuid
-                Dim szFilename2 As String = URL
+                Dim szResourceFile As String = URL
 
                 If m_Generalize = True Then
                     ' Replace all instances of the id in the composition node with the new guid value
-                    szFilename2 = g.ToString & "\" & Path.GetFileName(URL)
+                    szResourceFile = g.ToString & "\" & Path.GetFileName(URL)
                     For Each n As XmlNode In collection
-                        Dim n2 As XmlNode = n.Attributes.GetNamedItem("Source")
+                        Dim sourceAttr As XmlNode = n.Attributes.GetNamedItem("Source")
 
                         ' The comparison is exact and case-sensitive, so a Source that differs
                         ' only in case is not rewritten.
-                        If n2 IsNot Nothing AndAlso n2.InnerText = URL Then
-                            n2.InnerText = szFilename2
+                        If sourceAttr IsNot Nothing AndAlso sourceAttr.InnerText = URL Then
+                            sourceAttr.InnerText = szResourceFile
                         End If
                     Next
                 End If
@@ -211,7 +211,7 @@ Public Class GraphicsDocumentZip
                 Dim res As XmlNode = xml.CreateElement("resource")
                 Dim a As XmlAttribute = xml.CreateAttribute("filename")
 
-                a.InnerText = szFilename2
+                a.InnerText = szResourceFile
                 res.Attributes.Append(a)
 
                 For Each r As GraphicsBitmapResource In m_Cache.GetResources(URL)
@@ -219,22 +219,22 @@ Public Class GraphicsDocumentZip
                     ' is still written even if it ends up with no sources.
                     If r.SourceData IsNot Nothing OrElse File.Exists(r.Source) Then
                         Dim n As XmlNode = xml.CreateElement("source")
-                        ' g2 names the binary part. The loader finds the part again through this
+                        ' partGuid names the binary part. The loader finds the part again through this
                         ' guid attribute.
-                        Dim g2 As Guid = Guid.NewGuid
-                        Dim a2 As XmlAttribute = xml.CreateAttribute("guid")
+                        Dim partGuid As Guid = Guid.NewGuid
+                        Dim guidAttr As XmlAttribute = xml.CreateAttribute("guid")
 
-                        a2.InnerText = g2.ToString
+                        guidAttr.InnerText = partGuid.ToString
 
-                        n.Attributes.Append(a2)
+                        n.Attributes.Append(guidAttr)
 
-                        Dim szFilename3 As String = r.Source
+                        Dim szSourceFile As String = r.Source
 
                         If (m_Generalize = True) Then
-                            szFilename3 = g.ToString & "\" & Path.GetFileName(r.Source)
+                            szSourceFile = g.ToString & "\" & Path.GetFileName(r.Source)
                         End If
 
-                        n.InnerText = szFilename3
+                        n.InnerText = szSourceFile
 
                         ' Write the actual data
                         Dim b() As Byte = r.SourceData
@@ -243,7 +243,7 @@ Public Class GraphicsDocumentZip
                             b = File.ReadAllBytes(r.Source)
                         End If
 
-                        WriteBinary(z, "/" & g2.ToString, b, "application/octet-stream")
+                        WriteBinary(z, "/" & partGuid.ToString, b, "application/octet-stream")
 
                         res.AppendChild(n)
                     End If
