@@ -89,13 +89,13 @@ Public Structure GraphicsCubeF
     ''' </summary>
     Public Sub PanZoom(z As GraphicsVector)
         ' Snapshot of the size before scaling, needed for the centring offset below.
-        Dim p1 As GraphicsCubeF = Me
+        Dim before As GraphicsCubeF = Me
 
         Width *= z.Z
         Height *= z.Z
 
-        X += (p1.Width - Width) / 2
-        Y += (p1.Height - Height) / 2
+        X += (before.Width - Width) / 2
+        Y += (before.Height - Height) / 2
     End Sub
 
     ''' <summary>
