@@ -116,8 +116,7 @@ Public Class GraphicsCompositionRenderBase
     Public Sub New(c As GraphicsCompositionBase)
         Me.New(c.Device)
         If TypeOf c Is GraphicsCompositionRenderBase Then
-            Dim c1 As GraphicsCompositionRenderBase = c
-            MyBase.m_Parent = c1
+            MyBase.m_Parent = c
         End If
     End Sub
 
