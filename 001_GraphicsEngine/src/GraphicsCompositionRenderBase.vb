@@ -650,7 +650,6 @@ Public Class GraphicsCompositionRenderBase
     ''' Sized to this composition, always with premultiplied alpha.
     ''' </summary>
     Public Function CreateRenderTarget(fmt As GraphicsPixelFormat) As GraphicsRenderTarget
-        Const ALPHATYPE As GraphicsAlphaType = GraphicsAlphaType.Premultiplied
         Dim p As New GraphicsRenderTargetProperties
         p.Size = m_Size
         p.Quality = m_Device.Quality
