@@ -116,8 +116,7 @@ Public Class GraphicsCompositionRenderBase
     Public Sub New(c As GraphicsCompositionBase)
         Me.New(c.Device)
         If TypeOf c Is GraphicsCompositionRenderBase Then
-            Dim c1 As GraphicsCompositionRenderBase = c
-            MyBase.m_Parent = c1
+            MyBase.m_Parent = c
         End If
     End Sub
 
@@ -651,7 +650,6 @@ Public Class GraphicsCompositionRenderBase
     ''' Sized to this composition, always with premultiplied alpha.
     ''' </summary>
     Public Function CreateRenderTarget(fmt As GraphicsPixelFormat) As GraphicsRenderTarget
-        Const ALPHATYPE As GraphicsAlphaType = GraphicsAlphaType.Premultiplied
         Dim p As New GraphicsRenderTargetProperties
         p.Size = m_Size
         p.Quality = m_Device.Quality

@@ -284,7 +284,7 @@ Public Class GraphicsTimeline
     Public Sub Tick()
         ' Converts seconds to 100 ns units, taken before this tick advances. For example, 1.5 s
         ' gives 15,000,000.
-        Me.m_Timestamp = CLng(Me.m_ClockTime * 10000000)
+        Me.m_Timestamp = CLng(Me.m_ClockTime * TimeSpan.TicksPerSecond)
         ' Does nothing while None or Stopped (or any state ordered below None).
         If Me.m_State <> GraphicsTimelineState.Stopped And Me.m_State > GraphicsTimelineState.None Then
             Dim props As GraphicsPropertiesList = Me.Animations
@@ -298,7 +298,7 @@ Public Class GraphicsTimeline
                 anim.Render(Me, Me.m_ClockTime)
                 ' A StopPosition of exactly 1000 keeps the timeline running whatever the clock
                 ' time.
-                If anim.StopPosition > Me.m_ClockTime Or anim.StopPosition = 1000 Then
+                If anim.StopPosition > Me.m_ClockTime Or anim.StopPosition = GraphicsAnimation.INFINITE_DURATION Then
                     s = GraphicsTimelineState.Running
                 Else
                     If anim.IsActive Then
