@@ -814,7 +814,7 @@ namespace TitleEditor
 		{
 			// Keys.Left through Keys.Down are 37 to 40, so this marks the arrow keys as input
 			// keys. Without it, Windows Forms uses them to move focus and KeyDown never sees them.
-			if ((uint)((int)e.KeyCode - 37) <= 3u)
+			if (e.KeyCode >= Keys.Left && e.KeyCode <= Keys.Down)
 			{
 				e.IsInputKey = true;
 			}
