@@ -60,21 +60,17 @@ namespace TitleEditor
         {
             int i;
             int j;
-            int loopTo;
-            int result;
             i = this._vertScroll.Value;
             // Only rows on the current page are tested, so the result is always between the scroll
             // value and the scroll value plus rows per page minus one.
-            loopTo = (int)((int)this.m_FontsPerPage - 1);
-            for (j = 0; j <= loopTo; ++j)
+            for (j = 0; j < this.m_FontsPerPage; ++j)
             {
                 // Row j covers y from j*30 up to j*30+30, so the first row whose bottom edge lies
                 // below the cursor is the one under it. Anything past the last whole row returns
                 // -1.
-                if ((int)Math.Round((double)((double)j * 30 + 30)) > e.Y)
+                if (j * 30 + 30 > e.Y)
                 {
-                    result = (int)((int)i + j);
-                    return result;
+                    return i + j;
                 }
             }
             return -1;
@@ -104,13 +100,13 @@ namespace TitleEditor
             bitmapSize = new System.Drawing.Size(this.Width, this.Height);
 			// Rows are a fixed 30 pixels tall, and a partial row at the bottom is dropped.
 			// Example: a 600-pixel form holds 20 rows. With fewer fonts than rows, a page holds just those.
-			this.m_FontsPerPage = (int)Math.Min(bitmapSize.Height / 30L, this.m_FontRenderer.Count);
+			this.m_FontsPerPage = Math.Min(bitmapSize.Height / 30, this.m_FontRenderer.Count);
 
             this.m_Bitmap = new System.Drawing.Bitmap(bitmapSize.Width, bitmapSize.Height);
 			// Maximum is the first index of the last full page, so at the bottom the last page
 			// still fills every row; LargeChange is 1, so the top row can reach this value.
 			// Example: 50 fonts at 20 per page give a maximum of 30.
-			this._vertScroll.Maximum = (int)(this.m_FontRenderer.Count - this.m_FontsPerPage);
+			this._vertScroll.Maximum = this.m_FontRenderer.Count - this.m_FontsPerPage;
 
 			// The selection is clamped to the largest valid scroll value, so an index near the end
 			// still shows a full page.
@@ -145,14 +141,13 @@ namespace TitleEditor
             {
                 //update the image
                 first = this._vertScroll.Value;
-                last = (int)(first + this.m_FontsPerPage - 1);
+                last = first + this.m_FontsPerPage - 1;
 
-                int loopTo = last;
-                for (i = first; i <= loopTo; i += 1)
+                for (i = first; i <= last; i++)
                 {
 					// The hovered row and the selected row both use the inverted surface, so the
 					// current selection stays marked while the mouse moves elsewhere.
-					if (i == highlight | i == this.m_SelectedIndex)
+					if (i == highlight || i == this.m_SelectedIndex)
 					{
 						surface = this.m_FontRenderer.GetSurfaceInverted(i);
 					}
@@ -162,7 +157,7 @@ namespace TitleEditor
 					}
 					// Rows are drawn relative to the first visible index, so the top row always
 					// lands at y = 0 whatever the scroll value is.
-					location = new Point(0, (int)Math.Round((double)((i - first) * 30)));
+					location = new Point(0, (i - first) * 30);
 					try
 					{
 						GDIHelper.ToBitmap(surface, this.m_Bitmap, location);
@@ -224,15 +219,15 @@ namespace TitleEditor
 			[System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.Synchronized)]
 			set
 			{
-				System.Windows.Forms.ScrollEventHandler handler = new System.Windows.Forms.ScrollEventHandler(vScroll_Scroll);
-				System.EventHandler handler2 = new System.EventHandler(vScroll_ValueChanged);
+				System.Windows.Forms.ScrollEventHandler scrollHandler = new System.Windows.Forms.ScrollEventHandler(vScroll_Scroll);
+				System.EventHandler valueChangedHandler = new System.EventHandler(vScroll_ValueChanged);
 
 				UIVScrollBar vScrollTemp = _vertScroll;
 
 				if (vScrollTemp != null)
 				{
-					vScrollTemp.Scroll -= handler;
-					vScrollTemp.ValueChanged -= handler2;
+					vScrollTemp.Scroll -= scrollHandler;
+					vScrollTemp.ValueChanged -= valueChangedHandler;
 				}
 
 				_vertScroll = value;
@@ -241,8 +236,8 @@ namespace TitleEditor
 
 				if (vScrollTemp != null)
 				{
-					vScrollTemp.Scroll += handler;
-					vScrollTemp.ValueChanged += handler2;
+					vScrollTemp.Scroll += scrollHandler;
+					vScrollTemp.ValueChanged += valueChangedHandler;
 				}
 			}
         }
