@@ -78,21 +78,21 @@ namespace TitleEditor
                 // Detach from the old control before attaching to the new one. Reassigning the
                 // property then never leaves a stale control firing, and never adds the handler
                 // twice to the same control.
-                UITrackTextBar.ValueChangedEventHandler obj = m_SkewX_ValueChanged;
-                UITrackTextBar.BeginChangeEventHandler obj2 = m_SkewX_BeginChange;
+                UITrackTextBar.ValueChangedEventHandler valueChangedHandler = m_SkewX_ValueChanged;
+                UITrackTextBar.BeginChangeEventHandler beginChangeHandler = m_SkewX_BeginChange;
                 UITrackTextBar uITrackTextBar = _m_SkewX;
                 if (uITrackTextBar != null)
                 {
-                    uITrackTextBar.ValueChanged -= obj;
-                    uITrackTextBar.BeginChange -= obj2;
+                    uITrackTextBar.ValueChanged -= valueChangedHandler;
+                    uITrackTextBar.BeginChange -= beginChangeHandler;
                 }
 
                 _m_SkewX = value;
                 uITrackTextBar = _m_SkewX;
                 if (uITrackTextBar != null)
                 {
-                    uITrackTextBar.ValueChanged += obj;
-                    uITrackTextBar.BeginChange += obj2;
+                    uITrackTextBar.ValueChanged += valueChangedHandler;
+                    uITrackTextBar.BeginChange += beginChangeHandler;
                 }
             }
         }
@@ -109,21 +109,21 @@ namespace TitleEditor
                 // The Y slider shares the X handlers on purpose. m_SkewX_ValueChanged always reads
                 // both sliders and writes one Rotate effect, so either slider rebuilds the full
                 // angle.
-                UITrackTextBar.ValueChangedEventHandler obj = m_SkewX_ValueChanged;
-                UITrackTextBar.BeginChangeEventHandler obj2 = m_SkewX_BeginChange;
+                UITrackTextBar.ValueChangedEventHandler valueChangedHandler = m_SkewX_ValueChanged;
+                UITrackTextBar.BeginChangeEventHandler beginChangeHandler = m_SkewX_BeginChange;
                 UITrackTextBar uITrackTextBar = _m_SkewY;
                 if (uITrackTextBar != null)
                 {
-                    uITrackTextBar.ValueChanged -= obj;
-                    uITrackTextBar.BeginChange -= obj2;
+                    uITrackTextBar.ValueChanged -= valueChangedHandler;
+                    uITrackTextBar.BeginChange -= beginChangeHandler;
                 }
 
                 _m_SkewY = value;
                 uITrackTextBar = _m_SkewY;
                 if (uITrackTextBar != null)
                 {
-                    uITrackTextBar.ValueChanged += obj;
-                    uITrackTextBar.BeginChange += obj2;
+                    uITrackTextBar.ValueChanged += valueChangedHandler;
+                    uITrackTextBar.BeginChange += beginChangeHandler;
                 }
             }
         }
@@ -162,21 +162,21 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = m_ShadowGallery_SelectedIndexChanged;
-                EventHandler value3 = m_ShadowGallery_DropDown;
+                EventHandler selectedIndexChangedHandler = m_ShadowGallery_SelectedIndexChanged;
+                EventHandler dropDownHandler = m_ShadowGallery_DropDown;
                 RibbonGallery ribbonGallery = _m_ShadowGallery;
                 if (ribbonGallery != null)
                 {
-                    ribbonGallery.SelectedIndexChanged -= value2;
-                    ribbonGallery.DropDown -= value3;
+                    ribbonGallery.SelectedIndexChanged -= selectedIndexChangedHandler;
+                    ribbonGallery.DropDown -= dropDownHandler;
                 }
 
                 _m_ShadowGallery = value;
                 ribbonGallery = _m_ShadowGallery;
                 if (ribbonGallery != null)
                 {
-                    ribbonGallery.SelectedIndexChanged += value2;
-                    ribbonGallery.DropDown += value3;
+                    ribbonGallery.SelectedIndexChanged += selectedIndexChangedHandler;
+                    ribbonGallery.DropDown += dropDownHandler;
                 }
             }
         }
@@ -267,21 +267,21 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                UITrackTextBar.ValueChangedEventHandler obj = m_Opacity_ValueChanged;
-                UITrackTextBar.BeginChangeEventHandler obj2 = m_Opacity_BeginChange;
+                UITrackTextBar.ValueChangedEventHandler valueChangedHandler = m_Opacity_ValueChanged;
+                UITrackTextBar.BeginChangeEventHandler beginChangeHandler = m_Opacity_BeginChange;
                 UITrackTextBar uITrackTextBar = _m_Opacity;
                 if (uITrackTextBar != null)
                 {
-                    uITrackTextBar.ValueChanged -= obj;
-                    uITrackTextBar.BeginChange -= obj2;
+                    uITrackTextBar.ValueChanged -= valueChangedHandler;
+                    uITrackTextBar.BeginChange -= beginChangeHandler;
                 }
 
                 _m_Opacity = value;
                 uITrackTextBar = _m_Opacity;
                 if (uITrackTextBar != null)
                 {
-                    uITrackTextBar.ValueChanged += obj;
-                    uITrackTextBar.BeginChange += obj2;
+                    uITrackTextBar.ValueChanged += valueChangedHandler;
+                    uITrackTextBar.BeginChange += beginChangeHandler;
                 }
             }
         }
@@ -298,21 +298,21 @@ namespace TitleEditor
                 // All four crop edges and the feather slider share the X0 handlers.
                 // m_CropX0_ValueChanged tells them apart by reference to the sender. Any slider
                 // that is not one of the four edges is treated as feather.
-                UITrackTextBar.ValueChangedEventHandler obj = m_CropX0_ValueChanged;
-                UITrackTextBar.BeginChangeEventHandler obj2 = m_CropX0_BeginChange;
+                UITrackTextBar.ValueChangedEventHandler valueChangedHandler = m_CropX0_ValueChanged;
+                UITrackTextBar.BeginChangeEventHandler beginChangeHandler = m_CropX0_BeginChange;
                 UITrackTextBar uITrackTextBar = _m_CropX1;
                 if (uITrackTextBar != null)
                 {
-                    uITrackTextBar.ValueChanged -= obj;
-                    uITrackTextBar.BeginChange -= obj2;
+                    uITrackTextBar.ValueChanged -= valueChangedHandler;
+                    uITrackTextBar.BeginChange -= beginChangeHandler;
                 }
 
                 _m_CropX1 = value;
                 uITrackTextBar = _m_CropX1;
                 if (uITrackTextBar != null)
                 {
-                    uITrackTextBar.ValueChanged += obj;
-                    uITrackTextBar.BeginChange += obj2;
+                    uITrackTextBar.ValueChanged += valueChangedHandler;
+                    uITrackTextBar.BeginChange += beginChangeHandler;
                 }
             }
         }
@@ -326,21 +326,21 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                UITrackTextBar.ValueChangedEventHandler obj = m_CropX0_ValueChanged;
-                UITrackTextBar.BeginChangeEventHandler obj2 = m_CropX0_BeginChange;
+                UITrackTextBar.ValueChangedEventHandler valueChangedHandler = m_CropX0_ValueChanged;
+                UITrackTextBar.BeginChangeEventHandler beginChangeHandler = m_CropX0_BeginChange;
                 UITrackTextBar uITrackTextBar = _m_CropX0;
                 if (uITrackTextBar != null)
                 {
-                    uITrackTextBar.ValueChanged -= obj;
-                    uITrackTextBar.BeginChange -= obj2;
+                    uITrackTextBar.ValueChanged -= valueChangedHandler;
+                    uITrackTextBar.BeginChange -= beginChangeHandler;
                 }
 
                 _m_CropX0 = value;
                 uITrackTextBar = _m_CropX0;
                 if (uITrackTextBar != null)
                 {
-                    uITrackTextBar.ValueChanged += obj;
-                    uITrackTextBar.BeginChange += obj2;
+                    uITrackTextBar.ValueChanged += valueChangedHandler;
+                    uITrackTextBar.BeginChange += beginChangeHandler;
                 }
             }
         }
@@ -354,21 +354,21 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                UITrackTextBar.ValueChangedEventHandler obj = m_CropX0_ValueChanged;
-                UITrackTextBar.BeginChangeEventHandler obj2 = m_CropX0_BeginChange;
+                UITrackTextBar.ValueChangedEventHandler valueChangedHandler = m_CropX0_ValueChanged;
+                UITrackTextBar.BeginChangeEventHandler beginChangeHandler = m_CropX0_BeginChange;
                 UITrackTextBar uITrackTextBar = _m_CropY0;
                 if (uITrackTextBar != null)
                 {
-                    uITrackTextBar.ValueChanged -= obj;
-                    uITrackTextBar.BeginChange -= obj2;
+                    uITrackTextBar.ValueChanged -= valueChangedHandler;
+                    uITrackTextBar.BeginChange -= beginChangeHandler;
                 }
 
                 _m_CropY0 = value;
                 uITrackTextBar = _m_CropY0;
                 if (uITrackTextBar != null)
                 {
-                    uITrackTextBar.ValueChanged += obj;
-                    uITrackTextBar.BeginChange += obj2;
+                    uITrackTextBar.ValueChanged += valueChangedHandler;
+                    uITrackTextBar.BeginChange += beginChangeHandler;
                 }
             }
         }
@@ -382,21 +382,21 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                UITrackTextBar.ValueChangedEventHandler obj = m_CropX0_ValueChanged;
-                UITrackTextBar.BeginChangeEventHandler obj2 = m_CropX0_BeginChange;
+                UITrackTextBar.ValueChangedEventHandler valueChangedHandler = m_CropX0_ValueChanged;
+                UITrackTextBar.BeginChangeEventHandler beginChangeHandler = m_CropX0_BeginChange;
                 UITrackTextBar uITrackTextBar = _m_CropY1;
                 if (uITrackTextBar != null)
                 {
-                    uITrackTextBar.ValueChanged -= obj;
-                    uITrackTextBar.BeginChange -= obj2;
+                    uITrackTextBar.ValueChanged -= valueChangedHandler;
+                    uITrackTextBar.BeginChange -= beginChangeHandler;
                 }
 
                 _m_CropY1 = value;
                 uITrackTextBar = _m_CropY1;
                 if (uITrackTextBar != null)
                 {
-                    uITrackTextBar.ValueChanged += obj;
-                    uITrackTextBar.BeginChange += obj2;
+                    uITrackTextBar.ValueChanged += valueChangedHandler;
+                    uITrackTextBar.BeginChange += beginChangeHandler;
                 }
             }
         }
@@ -412,21 +412,21 @@ namespace TitleEditor
             {
                 // Feather is the fallback branch of m_CropX0_ValueChanged, so it needs no handler
                 // of its own. It must just not be assigned to any of the four edge properties.
-                UITrackTextBar.ValueChangedEventHandler obj = m_CropX0_ValueChanged;
-                UITrackTextBar.BeginChangeEventHandler obj2 = m_CropX0_BeginChange;
+                UITrackTextBar.ValueChangedEventHandler valueChangedHandler = m_CropX0_ValueChanged;
+                UITrackTextBar.BeginChangeEventHandler beginChangeHandler = m_CropX0_BeginChange;
                 UITrackTextBar uITrackTextBar = _m_CropFeather;
                 if (uITrackTextBar != null)
                 {
-                    uITrackTextBar.ValueChanged -= obj;
-                    uITrackTextBar.BeginChange -= obj2;
+                    uITrackTextBar.ValueChanged -= valueChangedHandler;
+                    uITrackTextBar.BeginChange -= beginChangeHandler;
                 }
 
                 _m_CropFeather = value;
                 uITrackTextBar = _m_CropFeather;
                 if (uITrackTextBar != null)
                 {
-                    uITrackTextBar.ValueChanged += obj;
-                    uITrackTextBar.BeginChange += obj2;
+                    uITrackTextBar.ValueChanged += valueChangedHandler;
+                    uITrackTextBar.BeginChange += beginChangeHandler;
                 }
             }
         }

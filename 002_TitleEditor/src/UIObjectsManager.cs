@@ -60,35 +60,35 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				KeyEventHandler val = new KeyEventHandler(m_RenderTarget_KeyDown);
-				PreviewKeyDownEventHandler val2 = new PreviewKeyDownEventHandler(m_RenderTarget_PreviewKeyDown);
-				MouseEventHandler val3 = new MouseEventHandler(m_RenderTarget_MouseDown);
-				MouseEventHandler val4 = new MouseEventHandler(m_RenderTarget_MouseMove);
-				MouseEventHandler val5 = new MouseEventHandler(m_RenderTarget_MouseUp);
-				KeyPressEventHandler val6 = new KeyPressEventHandler(m_RenderTarget_KeyPress);
-				MouseEventHandler val7 = new MouseEventHandler(m_RenderTarget_MouseDoubleClick);
+				KeyEventHandler keyDownHandler = new KeyEventHandler(m_RenderTarget_KeyDown);
+				PreviewKeyDownEventHandler previewKeyDownHandler = new PreviewKeyDownEventHandler(m_RenderTarget_PreviewKeyDown);
+				MouseEventHandler mouseDownHandler = new MouseEventHandler(m_RenderTarget_MouseDown);
+				MouseEventHandler mouseMoveHandler = new MouseEventHandler(m_RenderTarget_MouseMove);
+				MouseEventHandler mouseUpHandler = new MouseEventHandler(m_RenderTarget_MouseUp);
+				KeyPressEventHandler keyPressHandler = new KeyPressEventHandler(m_RenderTarget_KeyPress);
+				MouseEventHandler mouseDoubleClickHandler = new MouseEventHandler(m_RenderTarget_MouseDoubleClick);
 				UIRenderTarget uIRenderTarget = _m_RenderTarget;
 				if (uIRenderTarget != null)
 				{
-					uIRenderTarget.KeyDown -= val;
-					uIRenderTarget.PreviewKeyDown -= val2;
-					uIRenderTarget.MouseDown -= val3;
-					uIRenderTarget.MouseMove -= val4;
-					uIRenderTarget.MouseUp -= val5;
-					uIRenderTarget.KeyPress -= val6;
-					uIRenderTarget.MouseDoubleClick -= val7;
+					uIRenderTarget.KeyDown -= keyDownHandler;
+					uIRenderTarget.PreviewKeyDown -= previewKeyDownHandler;
+					uIRenderTarget.MouseDown -= mouseDownHandler;
+					uIRenderTarget.MouseMove -= mouseMoveHandler;
+					uIRenderTarget.MouseUp -= mouseUpHandler;
+					uIRenderTarget.KeyPress -= keyPressHandler;
+					uIRenderTarget.MouseDoubleClick -= mouseDoubleClickHandler;
 				}
 				_m_RenderTarget = value;
 				uIRenderTarget = _m_RenderTarget;
 				if (uIRenderTarget != null)
 				{
-					uIRenderTarget.KeyDown += val;
-					uIRenderTarget.PreviewKeyDown += val2;
-					uIRenderTarget.MouseDown += val3;
-					uIRenderTarget.MouseMove += val4;
-					uIRenderTarget.MouseUp += val5;
-					uIRenderTarget.KeyPress += val6;
-					uIRenderTarget.MouseDoubleClick += val7;
+					uIRenderTarget.KeyDown += keyDownHandler;
+					uIRenderTarget.PreviewKeyDown += previewKeyDownHandler;
+					uIRenderTarget.MouseDown += mouseDownHandler;
+					uIRenderTarget.MouseMove += mouseMoveHandler;
+					uIRenderTarget.MouseUp += mouseUpHandler;
+					uIRenderTarget.KeyPress += keyPressHandler;
+					uIRenderTarget.MouseDoubleClick += mouseDoubleClickHandler;
 				}
 			}
 		}
@@ -102,44 +102,44 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				KeyEventHandler val = new KeyEventHandler(m_RenderTarget_KeyDown);
-				KeyPressEventHandler val2 = new KeyPressEventHandler(m_RenderTarget_KeyPress);
-				UIObjectList.VisibilityChangedEventHandler val3 = new UIObjectList.VisibilityChangedEventHandler(m_Objects_VisibilityChanged);
-				UIObjectList.ObjectClickEventHandler val4 = new UIObjectList.ObjectClickEventHandler(m_Objects_ObjectClick);
-				UIObjectList.ObjectClickUpEventHandler val5 = new UIObjectList.ObjectClickUpEventHandler(m_ObjectsList_ObjectClickUp);
-				UIObjectList.ObjectDraggedEventHandler val6 = new UIObjectList.ObjectDraggedEventHandler(m_ObjectsList_ObjectDragged);
-				UIObjectList.ObjectNameChangedEventHandler val7 = new UIObjectList.ObjectNameChangedEventHandler(m_ObjectsList_ObjectNameChanged);
-				UIObjectList.MenuClickEventHandler val8 = new UIObjectList.MenuClickEventHandler(m_ObjectsList_MenuClick);
-				EventHandler val9 = new EventHandler(m_ObjectsList_SizeChanged);
-				PreviewKeyDownEventHandler val10 = new PreviewKeyDownEventHandler(m_RenderTarget_PreviewKeyDown);
+				KeyEventHandler keyDownHandler = new KeyEventHandler(m_RenderTarget_KeyDown);
+				KeyPressEventHandler keyPressHandler = new KeyPressEventHandler(m_RenderTarget_KeyPress);
+				UIObjectList.VisibilityChangedEventHandler visibilityChangedHandler = new UIObjectList.VisibilityChangedEventHandler(m_Objects_VisibilityChanged);
+				UIObjectList.ObjectClickEventHandler objectClickHandler = new UIObjectList.ObjectClickEventHandler(m_Objects_ObjectClick);
+				UIObjectList.ObjectClickUpEventHandler objectClickUpHandler = new UIObjectList.ObjectClickUpEventHandler(m_ObjectsList_ObjectClickUp);
+				UIObjectList.ObjectDraggedEventHandler objectDraggedHandler = new UIObjectList.ObjectDraggedEventHandler(m_ObjectsList_ObjectDragged);
+				UIObjectList.ObjectNameChangedEventHandler objectNameChangedHandler = new UIObjectList.ObjectNameChangedEventHandler(m_ObjectsList_ObjectNameChanged);
+				UIObjectList.MenuClickEventHandler menuClickHandler = new UIObjectList.MenuClickEventHandler(m_ObjectsList_MenuClick);
+				EventHandler sizeChangedHandler = new EventHandler(m_ObjectsList_SizeChanged);
+				PreviewKeyDownEventHandler previewKeyDownHandler = new PreviewKeyDownEventHandler(m_RenderTarget_PreviewKeyDown);
 				UIObjectList uIObjectList = _m_ObjectsList;
 				if (uIObjectList != null)
 				{
-					uIObjectList.PreviewKeyDown -= val10;
-					uIObjectList.KeyDown -= val;
-					uIObjectList.KeyPress -= val2;
-					uIObjectList.VisibilityChanged -= val3;
-					uIObjectList.ObjectClick -= val4;
-					uIObjectList.ObjectClickUp -= val5;
-					uIObjectList.ObjectDragged -= val6;
-					uIObjectList.ObjectNameChanged -= val7;
-					uIObjectList.MenuClick -= val8;
-					uIObjectList.SizeChanged -= val9;
+					uIObjectList.PreviewKeyDown -= previewKeyDownHandler;
+					uIObjectList.KeyDown -= keyDownHandler;
+					uIObjectList.KeyPress -= keyPressHandler;
+					uIObjectList.VisibilityChanged -= visibilityChangedHandler;
+					uIObjectList.ObjectClick -= objectClickHandler;
+					uIObjectList.ObjectClickUp -= objectClickUpHandler;
+					uIObjectList.ObjectDragged -= objectDraggedHandler;
+					uIObjectList.ObjectNameChanged -= objectNameChangedHandler;
+					uIObjectList.MenuClick -= menuClickHandler;
+					uIObjectList.SizeChanged -= sizeChangedHandler;
 				}
 				_m_ObjectsList = value;
 				uIObjectList = _m_ObjectsList;
 				if (uIObjectList != null)
 				{
-					uIObjectList.PreviewKeyDown += val10;
-					uIObjectList.KeyDown += val;
-					uIObjectList.KeyPress += val2;
-					uIObjectList.VisibilityChanged += val3;
-					uIObjectList.ObjectClick += val4;
-					uIObjectList.ObjectClickUp += val5;
-					uIObjectList.ObjectDragged += val6;
-					uIObjectList.ObjectNameChanged += val7;
-					uIObjectList.MenuClick += val8;
-					uIObjectList.SizeChanged += val9;
+					uIObjectList.PreviewKeyDown += previewKeyDownHandler;
+					uIObjectList.KeyDown += keyDownHandler;
+					uIObjectList.KeyPress += keyPressHandler;
+					uIObjectList.VisibilityChanged += visibilityChangedHandler;
+					uIObjectList.ObjectClick += objectClickHandler;
+					uIObjectList.ObjectClickUp += objectClickUpHandler;
+					uIObjectList.ObjectDragged += objectDraggedHandler;
+					uIObjectList.ObjectNameChanged += objectNameChangedHandler;
+					uIObjectList.MenuClick += menuClickHandler;
+					uIObjectList.SizeChanged += sizeChangedHandler;
 				}
 			}
 		}
@@ -302,32 +302,32 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				GraphicsUserInterface.UndoUpdatedEventHandler val = new GraphicsUserInterface.UndoUpdatedEventHandler(m_UI_UndoUpdated);
-				GraphicsUserInterface.UndoAppliedEventHandler val2 = new GraphicsUserInterface.UndoAppliedEventHandler(m_UI_UndoApplied);
-				GraphicsUserInterface.ObjectsChangedEventHandler val3 = new GraphicsUserInterface.ObjectsChangedEventHandler(m_UI_ObjectsChanged);
-				GraphicsUserInterface.ShowConfirmationEventHandler val4 = new GraphicsUserInterface.ShowConfirmationEventHandler(m_UI_ShowConfirmation);
-				GraphicsUserInterface.ShowErrorEventHandler val5 = new GraphicsUserInterface.ShowErrorEventHandler(m_UI_ShowError);
-				GraphicsUserInterface.ObjectsEditedEventHandler val6 = new GraphicsUserInterface.ObjectsEditedEventHandler(m_UI_ObjectsEdited);
+				GraphicsUserInterface.UndoUpdatedEventHandler undoUpdatedHandler = new GraphicsUserInterface.UndoUpdatedEventHandler(m_UI_UndoUpdated);
+				GraphicsUserInterface.UndoAppliedEventHandler undoAppliedHandler = new GraphicsUserInterface.UndoAppliedEventHandler(m_UI_UndoApplied);
+				GraphicsUserInterface.ObjectsChangedEventHandler objectsChangedHandler = new GraphicsUserInterface.ObjectsChangedEventHandler(m_UI_ObjectsChanged);
+				GraphicsUserInterface.ShowConfirmationEventHandler showConfirmationHandler = new GraphicsUserInterface.ShowConfirmationEventHandler(m_UI_ShowConfirmation);
+				GraphicsUserInterface.ShowErrorEventHandler showErrorHandler = new GraphicsUserInterface.ShowErrorEventHandler(m_UI_ShowError);
+				GraphicsUserInterface.ObjectsEditedEventHandler objectsEditedHandler = new GraphicsUserInterface.ObjectsEditedEventHandler(m_UI_ObjectsEdited);
 				GraphicsUserInterface uI = _m_UI;
 				if (uI != null)
 				{
-					uI.UndoUpdated -= val;
-					uI.UndoApplied -= val2;
-					uI.ObjectsChanged -= val3;
-					uI.ShowConfirmation -= val4;
-					uI.ShowError -= val5;
-					uI.ObjectsEdited -= val6;
+					uI.UndoUpdated -= undoUpdatedHandler;
+					uI.UndoApplied -= undoAppliedHandler;
+					uI.ObjectsChanged -= objectsChangedHandler;
+					uI.ShowConfirmation -= showConfirmationHandler;
+					uI.ShowError -= showErrorHandler;
+					uI.ObjectsEdited -= objectsEditedHandler;
 				}
 				_m_UI = value;
 				uI = _m_UI;
 				if (uI != null)
 				{
-					uI.UndoUpdated += val;
-					uI.UndoApplied += val2;
-					uI.ObjectsChanged += val3;
-					uI.ShowConfirmation += val4;
-					uI.ShowError += val5;
-					uI.ObjectsEdited += val6;
+					uI.UndoUpdated += undoUpdatedHandler;
+					uI.UndoApplied += undoAppliedHandler;
+					uI.ObjectsChanged += objectsChangedHandler;
+					uI.ShowConfirmation += showConfirmationHandler;
+					uI.ShowError += showErrorHandler;
+					uI.ObjectsEdited += objectsEditedHandler;
 				}
 			}
 		}
@@ -341,20 +341,20 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler value2 = new EventHandler(m_Undo_DropDown);
-				EventHandler value3 = new EventHandler(m_Undo_Click);
+				EventHandler dropDownHandler = new EventHandler(m_Undo_DropDown);
+				EventHandler clickHandler = new EventHandler(m_Undo_Click);
 				RibbonSplitButton ribbonSplitButton = _m_Undo;
 				if (ribbonSplitButton != null)
 				{
-					((RibbonDropDownBase)ribbonSplitButton).DropDown -= value2;
-					ribbonSplitButton.Click -= value3;
+					((RibbonDropDownBase)ribbonSplitButton).DropDown -= dropDownHandler;
+					ribbonSplitButton.Click -= clickHandler;
 				}
 				_m_Undo = value;
 				ribbonSplitButton = _m_Undo;
 				if (ribbonSplitButton != null)
 				{
-					((RibbonDropDownBase)ribbonSplitButton).DropDown += value2;
-					ribbonSplitButton.Click += value3;
+					((RibbonDropDownBase)ribbonSplitButton).DropDown += dropDownHandler;
+					ribbonSplitButton.Click += clickHandler;
 				}
 			}
 		}
@@ -370,20 +370,20 @@ namespace TitleEditor
 			{
 				// Redo buttons use the same dropdown handler as undo. ConfigureUndoDropdown
 				// decides by button instance.
-				EventHandler val = new EventHandler(m_Undo_DropDown);
-				EventHandler val2 = new EventHandler(m_Redo_Click);
+				EventHandler dropDownHandler = new EventHandler(m_Undo_DropDown);
+				EventHandler clickHandler = new EventHandler(m_Redo_Click);
 				RibbonSplitButton ribbonSplitButton = _m_Redo;
 				if (ribbonSplitButton != null)
 				{
-					((RibbonDropDownBase)ribbonSplitButton).DropDown -= val;
-					ribbonSplitButton.Click -= val2;
+					((RibbonDropDownBase)ribbonSplitButton).DropDown -= dropDownHandler;
+					ribbonSplitButton.Click -= clickHandler;
 				}
 				_m_Redo = value;
 				ribbonSplitButton = _m_Redo;
 				if (ribbonSplitButton != null)
 				{
-					((RibbonDropDownBase)ribbonSplitButton).DropDown += val;
-					ribbonSplitButton.Click += val2;
+					((RibbonDropDownBase)ribbonSplitButton).DropDown += dropDownHandler;
+					ribbonSplitButton.Click += clickHandler;
 				}
 			}
 		}
@@ -471,20 +471,20 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val = new EventHandler(m_Undo_DropDown);
-				EventHandler val2 = new EventHandler(m_Undo_Click);
+				EventHandler dropDownHandler = new EventHandler(m_Undo_DropDown);
+				EventHandler clickHandler = new EventHandler(m_Undo_Click);
 				RibbonSplitButton ribbonSplitButton = _m_UndoBig;
 				if (ribbonSplitButton != null)
 				{
-					((RibbonDropDownBase)ribbonSplitButton).DropDown -= val;
-					ribbonSplitButton.Click -= val2;
+					((RibbonDropDownBase)ribbonSplitButton).DropDown -= dropDownHandler;
+					ribbonSplitButton.Click -= clickHandler;
 				}
 				_m_UndoBig = value;
 				ribbonSplitButton = _m_UndoBig;
 				if (ribbonSplitButton != null)
 				{
-					((RibbonDropDownBase)ribbonSplitButton).DropDown += val;
-					ribbonSplitButton.Click += val2;
+					((RibbonDropDownBase)ribbonSplitButton).DropDown += dropDownHandler;
+					ribbonSplitButton.Click += clickHandler;
 				}
 			}
 		}
@@ -498,20 +498,20 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val = new EventHandler(m_Undo_DropDown);
-				EventHandler val2 = new EventHandler(m_Redo_Click);
+				EventHandler dropDownHandler = new EventHandler(m_Undo_DropDown);
+				EventHandler clickHandler = new EventHandler(m_Redo_Click);
 				RibbonSplitButton ribbonSplitButton = _m_RedoBig;
 				if (ribbonSplitButton != null)
 				{
-					((RibbonDropDownBase)ribbonSplitButton).DropDown -= val;
-					ribbonSplitButton.Click -= val2;
+					((RibbonDropDownBase)ribbonSplitButton).DropDown -= dropDownHandler;
+					ribbonSplitButton.Click -= clickHandler;
 				}
 				_m_RedoBig = value;
 				ribbonSplitButton = _m_RedoBig;
 				if (ribbonSplitButton != null)
 				{
-					((RibbonDropDownBase)ribbonSplitButton).DropDown += val;
-					ribbonSplitButton.Click += val2;
+					((RibbonDropDownBase)ribbonSplitButton).DropDown += dropDownHandler;
+					ribbonSplitButton.Click += clickHandler;
 				}
 			}
 		}

@@ -343,18 +343,18 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				UIGradientSlider.ItemChangedEventHandler obj = new UIGradientSlider.ItemChangedEventHandler(gStops_ItemChanged);
-				UIGradientSlider.SelectedItemChangedEventHandler obj2 = new UIGradientSlider.SelectedItemChangedEventHandler(gStops_SelectedItemChanged);
+				UIGradientSlider.ItemChangedEventHandler itemChangedHandler = new UIGradientSlider.ItemChangedEventHandler(gStops_ItemChanged);
+				UIGradientSlider.SelectedItemChangedEventHandler selectedItemChangedHandler = new UIGradientSlider.SelectedItemChangedEventHandler(gStops_SelectedItemChanged);
 				if (_gStops != null)
 				{
-					_gStops.ItemChanged -= obj;
-					_gStops.SelectedItemChanged -= obj2;
+					_gStops.ItemChanged -= itemChangedHandler;
+					_gStops.SelectedItemChanged -= selectedItemChangedHandler;
 				}
 				_gStops = value;
 				if (_gStops != null)
 				{
-					_gStops.ItemChanged += obj;
-					_gStops.SelectedItemChanged += obj2;
+					_gStops.ItemChanged += itemChangedHandler;
+					_gStops.SelectedItemChanged += selectedItemChangedHandler;
 				}
 
 			}
