@@ -749,7 +749,7 @@ namespace TitleEditor
 					RibbonButton ribbonButton = (RibbonButton)ribbonItem;
 					ToolStripMenuItem toolStripMenuItem = (ToolStripMenuItem)this.m_AlignCMenu.DropDownItems.Add(ribbonButton.Text);
 					toolStripMenuItem.Image = ribbonButton.SmallImage;
-					toolStripMenuItem.Tag = RuntimeHelpers.GetObjectValue(ribbonButton.Tag);
+					toolStripMenuItem.Tag = ribbonButton.Tag;
 				}
 			}
 
@@ -757,13 +757,13 @@ namespace TitleEditor
 			enumerator = this.m_DockMenu.Items.GetEnumerator();
 			while (enumerator.MoveNext())
 			{
-				RibbonItem ribbonItem2 = (RibbonItem)enumerator.Current;
-				if (ribbonItem2 is RibbonButton)
+				RibbonItem ribbonItem = (RibbonItem)enumerator.Current;
+				if (ribbonItem is RibbonButton)
 				{
-					RibbonButton ribbonButton2 = (RibbonButton)ribbonItem2;
-					ToolStripMenuItem toolStripMenuItem2 = (ToolStripMenuItem)this.m_DockCMenu.DropDownItems.Add(ribbonButton2.Text);
-					toolStripMenuItem2.Image = ribbonButton2.SmallImage;
-					toolStripMenuItem2.Tag = RuntimeHelpers.GetObjectValue(ribbonButton2.Tag);
+					RibbonButton ribbonButton = (RibbonButton)ribbonItem;
+					ToolStripMenuItem toolStripMenuItem = (ToolStripMenuItem)this.m_DockCMenu.DropDownItems.Add(ribbonButton.Text);
+					toolStripMenuItem.Image = ribbonButton.SmallImage;
+					toolStripMenuItem.Tag = ribbonButton.Tag;
 				}
 			}
 			ctx.Items.Add("-");
@@ -858,11 +858,9 @@ namespace TitleEditor
 		protected void UpdateEnabled(bool enabled)
 		{
 			this.SetGroups(enabled);
-			ToolStripItem[] array = this.m_Menus;
-			// Uses checked arithmetic, so an index overflow throws instead of wrapping.
-			for (int i = 0; i < array.Length; i = checked(i + 1))
+			foreach (ToolStripItem menuItem in this.m_Menus)
 			{
-				array[i].Enabled = enabled;
+				menuItem.Enabled = enabled;
 			}
 		}
 
@@ -872,8 +870,8 @@ namespace TitleEditor
 		/// </summary>
 		private void m_Left_Click(object sender, EventArgs e)
 		{
-            RibbonButton ribbonButton1 = (RibbonButton)sender;
-			this.DoAlign((GraphicsAlign)Conversions.ToInteger(ribbonButton1.Tag));
+            RibbonButton button = (RibbonButton)sender;
+			this.DoAlign((GraphicsAlign)Conversions.ToInteger(button.Tag));
 		}
 
 		private void m_BringForward_Click(object sender, EventArgs e)
@@ -938,10 +936,9 @@ namespace TitleEditor
 				"Location",
 				"Dimensions"
 			}, false);
-			GraphicsObject[] array = this.m_Objects;
-			for (int i = 0; i < array.Length; i = checked(i + 1))
+			foreach (GraphicsObject graphicsObject in this.m_Objects)
 			{
-				array[i].Dock(t);
+				graphicsObject.Dock(t);
 			}
 			this.m_ObjectsManager.DoSelectedObjectsChanged();
 		}
@@ -954,10 +951,9 @@ namespace TitleEditor
 		{
 			// If any selected object is locked, the whole alignment is abandoned before an undo
 			// entry is created. No object moves in that case.
-			GraphicsObject[] array = this.m_Objects;
-			for (int i = 0; i < array.Length; i = checked(i + 1))
+			foreach (GraphicsObject graphicsObject in this.m_Objects)
 			{
-				if (array[i].Locked)
+				if (graphicsObject.Locked)
 				{
 					return;
 				}
@@ -968,25 +964,20 @@ namespace TitleEditor
 			// composition, and each object then shifts by the same offset, so their spacing is
 			// kept. For example, if the extent starts at X=120 and aligns to X=0, every object
 			// moves by -120.
-			GraphicsRectangleF graphicsRectangleF = GraphicsObject.GetExtent(this.m_Objects, true);
-			GraphicsObject graphicsObject;
-			GraphicsRectangleF graphicsRectangleF2 = graphicsCompositionRenderBase.Align(a, graphicsRectangleF);
-			GraphicsObject[] array2 = this.m_Objects;
-			for (int i = 0; i < array2.Length; i = checked(i + 1))
+			GraphicsRectangleF extent = GraphicsObject.GetExtent(this.m_Objects, true);
+			GraphicsRectangleF alignedExtent = graphicsCompositionRenderBase.Align(a, extent);
+			foreach (GraphicsObject graphicsObject in this.m_Objects)
 			{
-				GraphicsObject graphicsObject2 = array2[i];
-				graphicsObject = graphicsObject2;
-				graphicsObject2.X = graphicsObject.X + (graphicsRectangleF2.X - graphicsRectangleF.X);
-				graphicsObject = graphicsObject2;
-				graphicsObject2.Y = graphicsObject.Y + (graphicsRectangleF2.Y - graphicsRectangleF.Y);
+				graphicsObject.X += alignedExtent.X - extent.X;
+				graphicsObject.Y += alignedExtent.Y - extent.Y;
 			}
 			this.m_ObjectsManager.DoSelectedObjectsChanged();
 		}
 
 		private void m_DockRight_Click(object sender, EventArgs e)
 		{
-            RibbonButton ribbonButton1 = (RibbonButton)sender;
-			this.DoDock((GraphicsDock)Conversions.ToInteger(ribbonButton1.Tag));
+            RibbonButton button = (RibbonButton)sender;
+			this.DoDock((GraphicsDock)Conversions.ToInteger(button.Tag));
 		}
 
 		/// <summary>
@@ -1018,28 +1009,25 @@ namespace TitleEditor
 							editorUndo.Begin("CreateGroup");
 							LayerObject layerObject = rootComposition.AddLayer();
 							editorUndo.Add(layerObject, GraphicsEditorChangeType.AddObject);
-							int num = 0;
-							int num2 = checked(allObjects.Length - 1);
+							int index = 0;
 							// Removals are recorded from last to first, so undo can reinsert the
 							// objects in their original order.
-							for (int i = num2; i >= 0; i += -1)
+							for (int i = allObjects.Length - 1; i >= 0; i--)
 							{
 								GraphicsObject graphicsObject = allObjects[i];
 								GraphicsCompositionRenderBase graphicsCompositionRenderBase = (GraphicsCompositionRenderBase)graphicsObject.OwnerComposition;
 								editorUndo.Add(graphicsObject, GraphicsEditorChangeType.RemoveObject);
 							}
-							GraphicsObject[] array = allObjects;
-							for (int i = 0; i < array.Length; i = checked(i + 1))
+							foreach (GraphicsObject graphicsObject in allObjects)
 							{
-								GraphicsObject graphicsObject = array[i];
 								GraphicsCompositionRenderBase graphicsCompositionRenderBase2 = (GraphicsCompositionRenderBase)graphicsObject.OwnerComposition;
 								// Each object is moved into the layer's composition at the next
 								// index, 0, 1, 2 and so on, which keeps the sorted order. The
 								// object returned by MoveTo, not the original, is the one recorded
 								// as added.
-								GraphicsObject graphicsObject2 = graphicsCompositionRenderBase2.MoveTo(graphicsObject, (GraphicsCompositionRenderBase)layerObject.Composition, num);
-								editorUndo.Add(graphicsObject2, GraphicsEditorChangeType.AddObject);
-								num = checked(num + 1);
+								GraphicsObject movedObject = graphicsCompositionRenderBase2.MoveTo(graphicsObject, (GraphicsCompositionRenderBase)layerObject.Composition, index);
+								editorUndo.Add(movedObject, GraphicsEditorChangeType.AddObject);
+								index++;
 							}
 							// CropLayer fits the layer to its contents. Adding the owner's
 							// position then places the layer in the coordinate space of the owning
@@ -1071,14 +1059,14 @@ namespace TitleEditor
 		/// </summary>
 		private void m_AlignCMenu_DropDownItemClicked(object sender, ToolStripItemClickedEventArgs e)
 		{
-			ToolStripItem toolStripItem1 = e.ClickedItem;
-			this.DoAlign((GraphicsAlign)Conversions.ToInteger(toolStripItem1.Tag));
+			ToolStripItem clickedItem = e.ClickedItem;
+			this.DoAlign((GraphicsAlign)Conversions.ToInteger(clickedItem.Tag));
 		}
 
 		private void m_DockCMenu_DropDownItemClicked(object sender, ToolStripItemClickedEventArgs e)
 		{
-			ToolStripItem toolStripItem1 = e.ClickedItem;
-			this.DoDock((GraphicsDock)Conversions.ToInteger(toolStripItem1.Tag));
+			ToolStripItem clickedItem = e.ClickedItem;
+			this.DoDock((GraphicsDock)Conversions.ToInteger(clickedItem.Tag));
 		}
 
 		private C1.Win.C1Ribbon.RibbonButton _m_Left;
