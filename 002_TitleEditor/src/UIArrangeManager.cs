@@ -32,17 +32,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_Left_Click);
-				RibbonButton ribbonButton1 = this._m_Left;
-				if (ribbonButton1 != null)
+				EventHandler handler = new EventHandler(m_Left_Click);
+				RibbonButton ribbonButton = this._m_Left;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click -= val1;
+					ribbonButton.Click -= handler;
 				}
 				this._m_Left = value;
-				ribbonButton1 = this._m_Left;
-				if (ribbonButton1 != null)
+				ribbonButton = this._m_Left;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click += val1;
+					ribbonButton.Click += handler;
 				}
 			}
 		}
@@ -61,17 +61,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_Left_Click);
-				RibbonButton ribbonButton1 = this._m_Center;
-				if (ribbonButton1 != null)
+				EventHandler handler = new EventHandler(m_Left_Click);
+				RibbonButton ribbonButton = this._m_Center;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click -= val1;
+					ribbonButton.Click -= handler;
 				}
 				this._m_Center = value;
-				ribbonButton1 = this._m_Center;
-				if (ribbonButton1 != null)
+				ribbonButton = this._m_Center;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click += val1;
+					ribbonButton.Click += handler;
 				}
 			}
 		}
@@ -85,17 +85,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_Left_Click);
-				RibbonButton ribbonButton1 = this._m_Right;
-				if (ribbonButton1 != null)
+				EventHandler handler = new EventHandler(m_Left_Click);
+				RibbonButton ribbonButton = this._m_Right;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click -= val1;
+					ribbonButton.Click -= handler;
 				}
 				this._m_Right = value;
-				ribbonButton1 = this._m_Right;
-				if (ribbonButton1 != null)
+				ribbonButton = this._m_Right;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click += val1;
+					ribbonButton.Click += handler;
 				}
 			}
 		}
@@ -109,17 +109,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_Left_Click);
-				RibbonButton ribbonButton1 = this._m_Top;
-				if (ribbonButton1 != null)
+				EventHandler handler = new EventHandler(m_Left_Click);
+				RibbonButton ribbonButton = this._m_Top;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click -= val1;
+					ribbonButton.Click -= handler;
 				}
 				this._m_Top = value;
-				ribbonButton1 = this._m_Top;
-				if (ribbonButton1 != null)
+				ribbonButton = this._m_Top;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click += val1;
+					ribbonButton.Click += handler;
 				}
 			}
 		}
@@ -133,17 +133,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_Left_Click);
-				RibbonButton ribbonButton1 = this._m_Middle;
-				if (ribbonButton1 != null)
+				EventHandler handler = new EventHandler(m_Left_Click);
+				RibbonButton ribbonButton = this._m_Middle;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click -= val1;
+					ribbonButton.Click -= handler;
 				}
 				this._m_Middle = value;
-				ribbonButton1 = this._m_Middle;
-				if (ribbonButton1 != null)
+				ribbonButton = this._m_Middle;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click += val1;
+					ribbonButton.Click += handler;
 				}
 			}
 		}
@@ -157,17 +157,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_Left_Click);
-				RibbonButton ribbonButton1 = this._m_Bottom;
-				if (ribbonButton1 != null)
+				EventHandler handler = new EventHandler(m_Left_Click);
+				RibbonButton ribbonButton = this._m_Bottom;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click -= val1;
+					ribbonButton.Click -= handler;
 				}
 				this._m_Bottom = value;
-				ribbonButton1 = this._m_Bottom;
-				if (ribbonButton1 != null)
+				ribbonButton = this._m_Bottom;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click += val1;
+					ribbonButton.Click += handler;
 				}
 			}
 		}
@@ -186,17 +186,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_BringForward_Click);
-				RibbonSplitButton ribbonSplitButton1 = this._m_BringForward;
-				if (ribbonSplitButton1 != null)
+				EventHandler handler = new EventHandler(m_BringForward_Click);
+				RibbonSplitButton ribbonSplitButton = this._m_BringForward;
+				if (ribbonSplitButton != null)
 				{
-					ribbonSplitButton1.Click -= val1;
+					ribbonSplitButton.Click -= handler;
 				}
 				this._m_BringForward = value;
-				ribbonSplitButton1 = this._m_BringForward;
-				if (ribbonSplitButton1 != null)
+				ribbonSplitButton = this._m_BringForward;
+				if (ribbonSplitButton != null)
 				{
-					ribbonSplitButton1.Click += val1;
+					ribbonSplitButton.Click += handler;
 				}
 			}
 		}
@@ -210,17 +210,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_SendBackward_Click);
-				RibbonSplitButton ribbonSplitButton1 = this._m_SendBackward;
-				if (ribbonSplitButton1 != null)
+				EventHandler handler = new EventHandler(m_SendBackward_Click);
+				RibbonSplitButton ribbonSplitButton = this._m_SendBackward;
+				if (ribbonSplitButton != null)
 				{
-					ribbonSplitButton1.Click -= val1;
+					ribbonSplitButton.Click -= handler;
 				}
 				this._m_SendBackward = value;
-				ribbonSplitButton1 = this._m_SendBackward;
-				if (ribbonSplitButton1 != null)
+				ribbonSplitButton = this._m_SendBackward;
+				if (ribbonSplitButton != null)
 				{
-					ribbonSplitButton1.Click += val1;
+					ribbonSplitButton.Click += handler;
 				}
 			}
 		}
@@ -234,17 +234,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_BringToFront_Click);
-				RibbonButton ribbonButton1 = this._m_BringToFront;
-				if (ribbonButton1 != null)
+				EventHandler handler = new EventHandler(m_BringToFront_Click);
+				RibbonButton ribbonButton = this._m_BringToFront;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click -= val1;
+					ribbonButton.Click -= handler;
 				}
 				this._m_BringToFront = value;
-				ribbonButton1 = this._m_BringToFront;
-				if (ribbonButton1 != null)
+				ribbonButton = this._m_BringToFront;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click += val1;
+					ribbonButton.Click += handler;
 				}
 			}
 		}
@@ -258,17 +258,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_SendToBack_Click);
-				RibbonButton ribbonButton1 = this._m_SendToBack;
-				if (ribbonButton1 != null)
+				EventHandler handler = new EventHandler(m_SendToBack_Click);
+				RibbonButton ribbonButton = this._m_SendToBack;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click -= val1;
+					ribbonButton.Click -= handler;
 				}
 				this._m_SendToBack = value;
-				ribbonButton1 = this._m_SendToBack;
-				if (ribbonButton1 != null)
+				ribbonButton = this._m_SendToBack;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click += val1;
+					ribbonButton.Click += handler;
 				}
 			}
 		}
@@ -282,17 +282,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_BringForward_Click);
-				RibbonButton ribbonButton1 = this._m_BringForwardMenu;
-				if (ribbonButton1 != null)
+				EventHandler handler = new EventHandler(m_BringForward_Click);
+				RibbonButton ribbonButton = this._m_BringForwardMenu;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click -= val1;
+					ribbonButton.Click -= handler;
 				}
 				this._m_BringForwardMenu = value;
-				ribbonButton1 = this._m_BringForwardMenu;
-				if (ribbonButton1 != null)
+				ribbonButton = this._m_BringForwardMenu;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click += val1;
+					ribbonButton.Click += handler;
 				}
 			}
 		}
@@ -306,17 +306,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_SendBackward_Click);
-				RibbonButton ribbonButton1 = this._m_SendBackwardMenu;
-				if (ribbonButton1 != null)
+				EventHandler handler = new EventHandler(m_SendBackward_Click);
+				RibbonButton ribbonButton = this._m_SendBackwardMenu;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click -= val1;
+					ribbonButton.Click -= handler;
 				}
 				this._m_SendBackwardMenu = value;
-				ribbonButton1 = this._m_SendBackwardMenu;
-				if (ribbonButton1 != null)
+				ribbonButton = this._m_SendBackwardMenu;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click += val1;
+					ribbonButton.Click += handler;
 				}
 			}
 		}
@@ -334,17 +334,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_BringForward_Click);
-				ToolStripMenuItem toolStripMenuItem1 = this._m_BringForwardCMenu;
-				if (toolStripMenuItem1 != null)
+				EventHandler handler = new EventHandler(m_BringForward_Click);
+				ToolStripMenuItem toolStripMenuItem = this._m_BringForwardCMenu;
+				if (toolStripMenuItem != null)
 				{
-					toolStripMenuItem1.Click -= val1;
+					toolStripMenuItem.Click -= handler;
 				}
 				this._m_BringForwardCMenu = value;
-				toolStripMenuItem1 = this._m_BringForwardCMenu;
-				if (toolStripMenuItem1 != null)
+				toolStripMenuItem = this._m_BringForwardCMenu;
+				if (toolStripMenuItem != null)
 				{
-					toolStripMenuItem1.Click += val1;
+					toolStripMenuItem.Click += handler;
 				}
 			}
 		}
@@ -358,17 +358,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_SendBackward_Click);
-				ToolStripMenuItem toolStripMenuItem1 = this._m_SendBackwardCMenu;
-				if (toolStripMenuItem1 != null)
+				EventHandler handler = new EventHandler(m_SendBackward_Click);
+				ToolStripMenuItem toolStripMenuItem = this._m_SendBackwardCMenu;
+				if (toolStripMenuItem != null)
 				{
-					toolStripMenuItem1.Click -= val1;
+					toolStripMenuItem.Click -= handler;
 				}
 				this._m_SendBackwardCMenu = value;
-				toolStripMenuItem1 = this._m_SendBackwardCMenu;
-				if (toolStripMenuItem1 != null)
+				toolStripMenuItem = this._m_SendBackwardCMenu;
+				if (toolStripMenuItem != null)
 				{
-					toolStripMenuItem1.Click += val1;
+					toolStripMenuItem.Click += handler;
 				}
 			}
 		}
@@ -382,17 +382,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_BringToFront_Click);
-				ToolStripItem toolStripItem1 = this._m_BringToFrontCMenu;
-				if (toolStripItem1 != null)
+				EventHandler handler = new EventHandler(m_BringToFront_Click);
+				ToolStripItem toolStripItem = this._m_BringToFrontCMenu;
+				if (toolStripItem != null)
 				{
-					toolStripItem1.Click -= val1;
+					toolStripItem.Click -= handler;
 				}
 				this._m_BringToFrontCMenu = value;
-				toolStripItem1 = this._m_BringToFrontCMenu;
-				if (toolStripItem1 != null)
+				toolStripItem = this._m_BringToFrontCMenu;
+				if (toolStripItem != null)
 				{
-					toolStripItem1.Click += val1;
+					toolStripItem.Click += handler;
 				}
 			}
 		}
@@ -406,17 +406,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_SendToBack_Click);
-				ToolStripItem toolStripItem1 = this._m_SendToBackCMenu;
-				if (toolStripItem1 != null)
+				EventHandler handler = new EventHandler(m_SendToBack_Click);
+				ToolStripItem toolStripItem = this._m_SendToBackCMenu;
+				if (toolStripItem != null)
 				{
-					toolStripItem1.Click -= val1;
+					toolStripItem.Click -= handler;
 				}
 				this._m_SendToBackCMenu = value;
-				toolStripItem1 = this._m_SendToBackCMenu;
-				if (toolStripItem1 != null)
+				toolStripItem = this._m_SendToBackCMenu;
+				if (toolStripItem != null)
 				{
-					toolStripItem1.Click += val1;
+					toolStripItem.Click += handler;
 				}
 			}
 		}
@@ -430,17 +430,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_BringForward_Click);
-				ToolStripItem toolStripItem1 = this._m_BringForwardCMenu2;
-				if (toolStripItem1 != null)
+				EventHandler handler = new EventHandler(m_BringForward_Click);
+				ToolStripItem toolStripItem = this._m_BringForwardCMenu2;
+				if (toolStripItem != null)
 				{
-					toolStripItem1.Click -= val1;
+					toolStripItem.Click -= handler;
 				}
 				this._m_BringForwardCMenu2 = value;
-				toolStripItem1 = this._m_BringForwardCMenu2;
-				if (toolStripItem1 != null)
+				toolStripItem = this._m_BringForwardCMenu2;
+				if (toolStripItem != null)
 				{
-					toolStripItem1.Click += val1;
+					toolStripItem.Click += handler;
 				}
 			}
 		}
@@ -454,17 +454,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_SendBackward_Click);
-				ToolStripItem toolStripItem1 = this._m_SendBackwardCMenu2;
-				if (toolStripItem1 != null)
+				EventHandler handler = new EventHandler(m_SendBackward_Click);
+				ToolStripItem toolStripItem = this._m_SendBackwardCMenu2;
+				if (toolStripItem != null)
 				{
-					toolStripItem1.Click -= val1;
+					toolStripItem.Click -= handler;
 				}
 				this._m_SendBackwardCMenu2 = value;
-				toolStripItem1 = this._m_SendBackwardCMenu2;
-				if (toolStripItem1 != null)
+				toolStripItem = this._m_SendBackwardCMenu2;
+				if (toolStripItem != null)
 				{
-					toolStripItem1.Click += val1;
+					toolStripItem.Click += handler;
 				}
 			}
 		}
@@ -495,17 +495,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_DockRight_Click);
-				RibbonButton ribbonButton1 = this._m_DockTop;
-				if (ribbonButton1 != null)
+				EventHandler handler = new EventHandler(m_DockRight_Click);
+				RibbonButton ribbonButton = this._m_DockTop;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click -= val1;
+					ribbonButton.Click -= handler;
 				}
 				this._m_DockTop = value;
-				ribbonButton1 = this._m_DockTop;
-				if (ribbonButton1 != null)
+				ribbonButton = this._m_DockTop;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click += val1;
+					ribbonButton.Click += handler;
 				}
 			}
 		}
@@ -519,17 +519,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_DockRight_Click);
-				RibbonButton ribbonButton1 = this._m_DockFill;
-				if (ribbonButton1 != null)
+				EventHandler handler = new EventHandler(m_DockRight_Click);
+				RibbonButton ribbonButton = this._m_DockFill;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click -= val1;
+					ribbonButton.Click -= handler;
 				}
 				this._m_DockFill = value;
-				ribbonButton1 = this._m_DockFill;
-				if (ribbonButton1 != null)
+				ribbonButton = this._m_DockFill;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click += val1;
+					ribbonButton.Click += handler;
 				}
 			}
 		}
@@ -543,17 +543,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_DockRight_Click);
-				RibbonButton ribbonButton1 = this._m_DockLeft;
-				if (ribbonButton1 != null)
+				EventHandler handler = new EventHandler(m_DockRight_Click);
+				RibbonButton ribbonButton = this._m_DockLeft;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click -= val1;
+					ribbonButton.Click -= handler;
 				}
 				this._m_DockLeft = value;
-				ribbonButton1 = this._m_DockLeft;
-				if (ribbonButton1 != null)
+				ribbonButton = this._m_DockLeft;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click += val1;
+					ribbonButton.Click += handler;
 				}
 			}
 		}
@@ -567,17 +567,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_DockRight_Click);
-				RibbonButton ribbonButton1 = this._m_DockRight;
-				if (ribbonButton1 != null)
+				EventHandler handler = new EventHandler(m_DockRight_Click);
+				RibbonButton ribbonButton = this._m_DockRight;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click -= val1;
+					ribbonButton.Click -= handler;
 				}
 				this._m_DockRight = value;
-				ribbonButton1 = this._m_DockRight;
-				if (ribbonButton1 != null)
+				ribbonButton = this._m_DockRight;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click += val1;
+					ribbonButton.Click += handler;
 				}
 			}
 		}
@@ -591,17 +591,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_DockRight_Click);
-				RibbonButton ribbonButton1 = this._m_DockBottom;
-				if (ribbonButton1 != null)
+				EventHandler handler = new EventHandler(m_DockRight_Click);
+				RibbonButton ribbonButton = this._m_DockBottom;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click -= val1;
+					ribbonButton.Click -= handler;
 				}
 				this._m_DockBottom = value;
-				ribbonButton1 = this._m_DockBottom;
-				if (ribbonButton1 != null)
+				ribbonButton = this._m_DockBottom;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click += val1;
+					ribbonButton.Click += handler;
 				}
 			}
 		}
@@ -615,17 +615,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_Group_Click);
-				RibbonButton ribbonButton1 = this._m_Group;
-				if (ribbonButton1 != null)
+				EventHandler handler = new EventHandler(m_Group_Click);
+				RibbonButton ribbonButton = this._m_Group;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click -= val1;
+					ribbonButton.Click -= handler;
 				}
 				this._m_Group = value;
-				ribbonButton1 = this._m_Group;
-				if (ribbonButton1 != null)
+				ribbonButton = this._m_Group;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click += val1;
+					ribbonButton.Click += handler;
 				}
 			}
 		}
@@ -639,17 +639,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_Group_Click);
-				ToolStripItem toolStripItem1 = this._m_GroupMenu;
-				if (toolStripItem1 != null)
+				EventHandler handler = new EventHandler(m_Group_Click);
+				ToolStripItem toolStripItem = this._m_GroupMenu;
+				if (toolStripItem != null)
 				{
-					toolStripItem1.Click -= val1;
+					toolStripItem.Click -= handler;
 				}
 				this._m_GroupMenu = value;
-				toolStripItem1 = this._m_GroupMenu;
-				if (toolStripItem1 != null)
+				toolStripItem = this._m_GroupMenu;
+				if (toolStripItem != null)
 				{
-					toolStripItem1.Click += val1;
+					toolStripItem.Click += handler;
 				}
 			}
 		}
@@ -679,17 +679,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				ToolStripItemClickedEventHandler val1 = new ToolStripItemClickedEventHandler(m_AlignCMenu_DropDownItemClicked);
-				ToolStripMenuItem toolStripMenuItem1 = this._m_AlignCMenu;
-				if (toolStripMenuItem1 != null)
+				ToolStripItemClickedEventHandler handler = new ToolStripItemClickedEventHandler(m_AlignCMenu_DropDownItemClicked);
+				ToolStripMenuItem toolStripMenuItem = this._m_AlignCMenu;
+				if (toolStripMenuItem != null)
 				{
-					toolStripMenuItem1.DropDownItemClicked -= val1;
+					toolStripMenuItem.DropDownItemClicked -= handler;
 				}
 				this._m_AlignCMenu = value;
-				toolStripMenuItem1 = this._m_AlignCMenu;
-				if (toolStripMenuItem1 != null)
+				toolStripMenuItem = this._m_AlignCMenu;
+				if (toolStripMenuItem != null)
 				{
-					toolStripMenuItem1.DropDownItemClicked += val1;
+					toolStripMenuItem.DropDownItemClicked += handler;
 				}
 			}
 		}
@@ -703,17 +703,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				ToolStripItemClickedEventHandler val1 = new ToolStripItemClickedEventHandler(m_DockCMenu_DropDownItemClicked);
-				ToolStripMenuItem toolStripMenuItem1 = this._m_DockCMenu;
-				if (toolStripMenuItem1 != null)
+				ToolStripItemClickedEventHandler handler = new ToolStripItemClickedEventHandler(m_DockCMenu_DropDownItemClicked);
+				ToolStripMenuItem toolStripMenuItem = this._m_DockCMenu;
+				if (toolStripMenuItem != null)
 				{
-					toolStripMenuItem1.DropDownItemClicked -= val1;
+					toolStripMenuItem.DropDownItemClicked -= handler;
 				}
 				this._m_DockCMenu = value;
-				toolStripMenuItem1 = this._m_DockCMenu;
-				if (toolStripMenuItem1 != null)
+				toolStripMenuItem = this._m_DockCMenu;
+				if (toolStripMenuItem != null)
 				{
-					toolStripMenuItem1.DropDownItemClicked += val1;
+					toolStripMenuItem.DropDownItemClicked += handler;
 				}
 			}
 		}
