@@ -679,9 +679,8 @@ namespace TitleEditor
             cCombo.Items.Clear();
             foreach (object oValue in Enum.GetValues(eEnum.GetType()))
             {
-                object obj = System.Runtime.CompilerServices.RuntimeHelpers.GetObjectValue(oValue);
                 cCombo.Items.Add(Lang.GetText(oValue.ToString()));
-                if (VB.CompilerServices.Conversions.ToInteger(obj) == iValue)
+                if (VB.CompilerServices.Conversions.ToInteger(oValue) == iValue)
                 {
                     cCombo.SelectedIndex = (cCombo.Items.Count - 1);
                 }

@@ -1104,9 +1104,8 @@ namespace TitleEditor
                 using (CreateUndoXML("Flip"))
                 {
                     GraphicsEffectType graphicsEffectType = GraphicsEffectType.FlipVertical;
-                    // GetObjectValue leaves the RibbonCheckBox reference unchanged, so this is a
-                    // reference comparison against the horizontal box.
-                    if (RuntimeHelpers.GetObjectValue(sender) == m_FlipHorizontal)
+                    // The sender is compared by reference against the horizontal box.
+                    if (sender == m_FlipHorizontal)
                     {
                         graphicsEffectType = GraphicsEffectType.FlipHorizontal;
                     }

@@ -728,7 +728,7 @@ namespace TitleEditor
 		{
 			LayerObject firstSelectedLayer = GetFirstSelectedLayer();
 			GraphicsEditor result;
-			if ((GraphicsProperties)firstSelectedLayer != (GraphicsProperties)null)
+			if (firstSelectedLayer != null)
 			{
 				result = firstSelectedLayer.Composition.Editor;
 			}
@@ -986,7 +986,7 @@ namespace TitleEditor
 		{
 			List<LayerObject> list = new List<LayerObject>();
 			LayerObject firstSelectedLayer = GetFirstSelectedLayer();
-			if ((GraphicsProperties)firstSelectedLayer != (GraphicsProperties)null)
+			if (firstSelectedLayer != null)
 			{
 				list.Add(firstSelectedLayer);
 			}
@@ -1097,7 +1097,7 @@ namespace TitleEditor
 				return;
 			}
 			LayerObject firstSelectedLayer = GetFirstSelectedLayer();
-			if ((GraphicsProperties)firstSelectedLayer != (GraphicsProperties)null)
+			if (firstSelectedLayer != null)
 			{
 				GraphicsVector2 graphicsVector2 = graphicsVector;
 				if (firstSelectedLayer.ConvertPoint(ref graphicsVector2))
@@ -1118,7 +1118,7 @@ namespace TitleEditor
 			// Mouse-up goes to the selected layer's editor first and then always to the root
 			// editor, so a drag started in either one is ended.
 			LayerObject firstSelectedLayer = GetFirstSelectedLayer();
-			if ((GraphicsProperties)firstSelectedLayer != (GraphicsProperties)null)
+			if (firstSelectedLayer != null)
 			{
 				firstSelectedLayer.Composition.Editor.MouseUp(UIHelper.IsShiftKey(), UIHelper.IsCtrlKey());
 				m_ObjectsList.UpdateItems();
@@ -1129,13 +1129,13 @@ namespace TitleEditor
 			// and a menu has been set up.
 			if (e.Button == MouseButtons.Right)
 			{
-				ShowContextMenu(RuntimeHelpers.GetObjectValue(sender), e);
+				ShowContextMenu(sender, e);
 			}
 		}
 
 		protected void ShowContextMenu(object sender, MouseEventArgs e)
 		{
-			if ((GraphicsProperties)GetFirstSelectedLayer() != (GraphicsProperties)null && m_ContextMenu != null)
+			if (GetFirstSelectedLayer() != null && m_ContextMenu != null)
 			{
 				m_ContextMenu.Show((Control)sender, e.Location);
 			}
@@ -1166,7 +1166,7 @@ namespace TitleEditor
 		private void m_RemoveLayer_Click(object sender, EventArgs e)
 		{
 			LayerObject firstSelectedLayer = GetFirstSelectedLayer();
-			if ((GraphicsProperties)firstSelectedLayer != (GraphicsProperties)null)
+			if (firstSelectedLayer != null)
 			{
 				// At least one layer must remain. The last layer is never removed; an error is
 				// shown instead.
@@ -1205,7 +1205,7 @@ namespace TitleEditor
 		{
 			Point point = ConvertPoint(e.Location);
 			LayerObject firstSelectedLayer = GetFirstSelectedLayer();
-			if ((GraphicsProperties)firstSelectedLayer != (GraphicsProperties)null)
+			if (firstSelectedLayer != null)
 			{
 				GraphicsVector2 graphicsVector = new GraphicsVector2((float)point.X, (float)point.Y);
 				if (firstSelectedLayer.ConvertPoint(ref graphicsVector))
@@ -1214,7 +1214,7 @@ namespace TitleEditor
 					// Text, ticker and QR objects open a text input window instead of the editor's
 					// double-click. Any earlier window is closed first, so at most one is open at
 					// a time.
-					if ((GraphicsProperties)graphicsObject != (GraphicsProperties)null && ((graphicsObject is Text3DObject) | (graphicsObject is TickerObject) | (graphicsObject is QRObject)))
+					if (graphicsObject != null && ((graphicsObject is Text3DObject) | (graphicsObject is TickerObject) | (graphicsObject is QRObject)))
 					{
 						if (m_TextInput != null)
 						{
@@ -1326,7 +1326,7 @@ namespace TitleEditor
 		{
 			LayerObject firstSelectedLayer = GetFirstSelectedLayer();
 			GraphicsEditorUndo result;
-			if ((GraphicsProperties)firstSelectedLayer != (GraphicsProperties)null)
+			if (firstSelectedLayer != null)
 			{
 				result = ((GraphicsComposition)firstSelectedLayer.OwnerComposition.GetRootComposition()).Undo;
 			}
@@ -1351,7 +1351,7 @@ namespace TitleEditor
 				// Undo and redo split buttons share this DropDown handler, so the button instance
 				// decides whether the list shows undo or redo entries and which click handler they
 				// get.
-				if ((object)rb == (object)m_Redo || (object)rb == (object)m_RedoBig)
+				if (rb == m_Redo || rb == m_RedoBig)
 				{
 					editorUndo = editorUndo.GetRedo();
 					value = RedoItemClick;
@@ -1496,13 +1496,13 @@ namespace TitleEditor
 		private void m_Cut_Click(object sender, EventArgs e)
 		{
 			LayerObject firstSelectedLayer = GetFirstSelectedLayer();
-			if ((GraphicsProperties)firstSelectedLayer != (GraphicsProperties)null)
+			if (firstSelectedLayer != null)
 			{
 				GraphicsEditor graphicsEditor = firstSelectedLayer.Composition.Editor;
 				// One handler serves cut, copy and paste from the ribbon, the large ribbon and the
 				// context menu. The sender decides the action, and any sender that is not a cut or
 				// copy item pastes.
-				if (RuntimeHelpers.GetObjectValue(m_Cut) == RuntimeHelpers.GetObjectValue(sender) || RuntimeHelpers.GetObjectValue(m_CutBig) == RuntimeHelpers.GetObjectValue(sender) || RuntimeHelpers.GetObjectValue(m_CutMenu) == RuntimeHelpers.GetObjectValue(sender))
+				if (m_Cut == sender || m_CutBig == sender || m_CutMenu == sender)
 				{
 					// With no objects selected inside the layer, the command acts on the layer
 					// itself through the root editor.
@@ -1519,7 +1519,7 @@ namespace TitleEditor
 					}
 					graphicsEditor.Cut();
 				}
-				else if (RuntimeHelpers.GetObjectValue(m_Copy) == RuntimeHelpers.GetObjectValue(sender) || RuntimeHelpers.GetObjectValue(m_CopyBig) == RuntimeHelpers.GetObjectValue(sender) || RuntimeHelpers.GetObjectValue(m_CopyMenu) == RuntimeHelpers.GetObjectValue(sender))
+				else if (m_Copy == sender || m_CopyBig == sender || m_CopyMenu == sender)
 				{
 					if (GetSelectedObjects().Length == 0)
 					{
@@ -1594,7 +1594,7 @@ namespace TitleEditor
 						num = checked(num + 1);
 					}
 					LayerObject layerObject = (LayerObject)graphicsCompositionRenderBase2.GetOwner();
-					if ((GraphicsProperties)layerObject != (GraphicsProperties)null)
+					if (layerObject != null)
 					{
 						SelectSingleLayer(layerObject);
 					}
@@ -1642,7 +1642,7 @@ namespace TitleEditor
 
 		private void m_ObjectsList_MenuClick(object sender, MouseEventArgs e)
 		{
-			ShowContextMenu(RuntimeHelpers.GetObjectValue(sender), e);
+			ShowContextMenu(sender, e);
 		}
 
 		/// <summary>
@@ -1671,7 +1671,7 @@ namespace TitleEditor
 			SelectedObjectsEditedEventHandler selectedObjectsEditedEvent = SelectedObjectsEditedEvent;
 			if (selectedObjectsEditedEvent != null)
 			{
-				selectedObjectsEditedEvent.Invoke(RuntimeHelpers.GetObjectValue(sender), e);
+				selectedObjectsEditedEvent.Invoke(sender, e);
 			}
 		}
 

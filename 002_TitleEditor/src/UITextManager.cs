@@ -870,7 +870,7 @@ public class UITextManager : UIManagerBase
                 // The Strikethrough button is wired to this same handler, so the sender decides
                 // which decoration is edited. Any sender other than the Underline button is
                 // treated as strikethrough.
-                if (RuntimeHelpers.GetObjectValue(sender) == RuntimeHelpers.GetObjectValue(m_Underline))
+                if (sender == m_Underline)
                 {
                     loc = GraphicsTextDecorationLocation.Underline;
                 }

@@ -515,7 +515,7 @@ namespace TitleEditor
 			{
 				// The Rendered event args are cast to PaintEventArgs, so the control must raise
 				// Rendered with PaintEventArgs or the cast throws InvalidCastException.
-				UIRenderTarget.RenderedEventHandler value_ = new UIRenderTarget.RenderedEventHandler((object a0, EventArgs a1) => pctPreview_Paint(RuntimeHelpers.GetObjectValue(a0), (PaintEventArgs)a1));
+				UIRenderTarget.RenderedEventHandler value_ = new UIRenderTarget.RenderedEventHandler((object a0, EventArgs a1) => pctPreview_Paint(a0, (PaintEventArgs)a1));
 				MouseEventHandler value__1 = new MouseEventHandler(pctPreview_MouseUp);
 				// MouseWheel is hooked here; the wheel handler above does both zoom and scroll for
 				// the preview.
