@@ -991,11 +991,11 @@ namespace TitleEditor
 				list.Add(firstSelectedLayer);
 			}
 			GraphicsObject[] objects = m_Composition.Objects;
-			for (int num = checked(objects.Length - 1); num >= 0; num = checked(num + -1))
+			for (int i = objects.Length - 1; i >= 0; i--)
 			{
-				if (objects[num] is LayerObject)
+				if (objects[i] is LayerObject)
 				{
-					list.Add((LayerObject)objects[num]);
+					list.Add((LayerObject)objects[i]);
 				}
 			}
 			return list.ToArray();
@@ -1065,19 +1065,19 @@ namespace TitleEditor
 			// value is out of int range, instead of wrapping.
 			checked
 			{
-				float num2 = c.Height;
-				float num3 = c.Width;
-				num3 *= dst.PanZoom.Z;
-				num2 *= dst.PanZoom.Z;
-				p.X = (int)Math.Round((float)p.X - ((float)c.Width - num3) / 2f);
-				p.Y = (int)Math.Round((float)p.Y - ((float)c.Height - num2) / 2f);
+				float scaledHeight = c.Height;
+				float scaledWidth = c.Width;
+				scaledWidth *= dst.PanZoom.Z;
+				scaledHeight *= dst.PanZoom.Z;
+				p.X = (int)Math.Round((float)p.X - ((float)c.Width - scaledWidth) / 2f);
+				p.Y = (int)Math.Round((float)p.Y - ((float)c.Height - scaledHeight) / 2f);
 				// Dividing by size minus one makes the last pixel map to 1.0, so the far edge
 				// lands on the last surface pixel. Points in the margin give fractions below 0 or
 				// above 1.
-				float num4 = p.X / (num3 - 1f);
-				float num5 = p.Y / (num2 - 1f);
-				p.X = (int)Math.Round(num4 * (float)(dst.Surface.Size.Width - 1));
-				p.Y = (int)Math.Round(num5 * (float)(dst.Surface.Size.Height - 1));
+				float fractionX = p.X / (scaledWidth - 1f);
+				float fractionY = p.Y / (scaledHeight - 1f);
+				p.X = (int)Math.Round(fractionX * (float)(dst.Surface.Size.Width - 1));
+				p.Y = (int)Math.Round(fractionY * (float)(dst.Surface.Size.Height - 1));
 				p.X = (int)Math.Round((float)p.X + dst.PanZoom.X);
 				p.Y = (int)Math.Round((float)p.Y + dst.PanZoom.Y);
 				return p;
@@ -1088,12 +1088,12 @@ namespace TitleEditor
 		{
 			Point point = ConvertPoint(e.Location);
 			GraphicsVector2 graphicsVector = new GraphicsVector2((float)point.X, (float)point.Y);
-			bool num = UIHelper.IsShiftKey();
+			bool shiftKey = UIHelper.IsShiftKey();
 			// While over the label notch, movement goes to the root editor only and the position
 			// label is not updated.
 			if (m_Composition.Editor.LabelNotchHitTest(graphicsVector))
 			{
-				m_Composition.Editor.MouseMove(graphicsVector, num);
+				m_Composition.Editor.MouseMove(graphicsVector, shiftKey);
 				return;
 			}
 			LayerObject firstSelectedLayer = GetFirstSelectedLayer();
@@ -1105,9 +1105,9 @@ namespace TitleEditor
 					m_Position.Text = Conversions.ToString(graphicsVector2.X) + "," + Conversions.ToString(graphicsVector2.Y);
 					// If the layer editor does not consume the move, the root editor gets the
 					// untransformed point.
-					if (!firstSelectedLayer.Composition.Editor.MouseMove(graphicsVector2, num))
+					if (!firstSelectedLayer.Composition.Editor.MouseMove(graphicsVector2, shiftKey))
 					{
-						m_Composition.Editor.MouseMove(graphicsVector, num);
+						m_Composition.Editor.MouseMove(graphicsVector, shiftKey);
 					}
 				}
 			}
@@ -1542,9 +1542,9 @@ namespace TitleEditor
 			GraphicsObject destObject = e.DestObject;
 			// Only the first source object decides the source composition and the layer-or-object
 			// branch. All dragged objects are assumed to share that owner.
-			GraphicsCompositionRenderBase graphicsCompositionRenderBase = (GraphicsCompositionRenderBase)srcObjects[0].OwnerComposition;
-			GraphicsCompositionRenderBase graphicsCompositionRenderBase2 = (GraphicsCompositionRenderBase)destObject.OwnerComposition;
-			int num = destObject.ZIndex;
+			GraphicsCompositionRenderBase srcComposition = (GraphicsCompositionRenderBase)srcObjects[0].OwnerComposition;
+			GraphicsCompositionRenderBase destComposition = (GraphicsCompositionRenderBase)destObject.OwnerComposition;
+			int index = destObject.ZIndex;
 			// Dropping an object on a layer moves it into that layer's own composition at index 0.
 			// Dropping it on its own layer changes nothing, so the method returns before an undo
 			// step is opened.
@@ -1552,9 +1552,9 @@ namespace TitleEditor
 			{
 				if (!(srcObjects[0] is LayerObject))
 				{
-					graphicsCompositionRenderBase2 = ((LayerObject)destObject).Composition;
-					num = 0;
-					if ((object)graphicsCompositionRenderBase == (object)graphicsCompositionRenderBase2)
+					destComposition = ((LayerObject)destObject).Composition;
+					index = 0;
+					if ((object)srcComposition == (object)destComposition)
 					{
 						return;
 					}
@@ -1562,9 +1562,9 @@ namespace TitleEditor
 			}
 			else if (srcObjects[0] is LayerObject)
 			{
-				graphicsCompositionRenderBase2 = graphicsCompositionRenderBase;
+				destComposition = srcComposition;
 				destObject = destObject.OwnerComposition.GetOwner();
-				num = destObject.ZIndex;
+				index = destObject.ZIndex;
 			}
 			// The undo step is opened before any change and committed only after the selection is
 			// rebuilt. A delete/insert pair for a move across compositions, or an index change
@@ -1576,24 +1576,23 @@ namespace TitleEditor
 			m_Instance.Factory.Device.GetUserInterface().BeginObjectsUpdating();
 			try
 			{
-				if ((object)graphicsCompositionRenderBase != (object)graphicsCompositionRenderBase2)
+				if ((object)srcComposition != (object)destComposition)
 				{
-					GraphicsObject[] array = srcObjects;
-					foreach (GraphicsObject graphicsObject in array)
+					foreach (GraphicsObject graphicsObject in srcObjects)
 					{
 						editorUndo.Add(graphicsObject, GraphicsEditorChangeType.RemoveObject);
 						// The object is unselected in its old editor before the move, and the
 						// object returned by MoveTo is selected afterwards. The undo insert entry
 						// refers to that returned object, not the original.
-						graphicsCompositionRenderBase.Editor.UnselectObject(graphicsObject);
-						GraphicsObject graphicsObject2 = graphicsCompositionRenderBase.MoveTo(graphicsObject, graphicsCompositionRenderBase2, num);
-						editorUndo.Add(graphicsObject2, GraphicsEditorChangeType.AddObject);
-						graphicsCompositionRenderBase2.Editor.SelectObject(graphicsObject2);
+						srcComposition.Editor.UnselectObject(graphicsObject);
+						GraphicsObject movedObject = srcComposition.MoveTo(graphicsObject, destComposition, index);
+						editorUndo.Add(movedObject, GraphicsEditorChangeType.AddObject);
+						destComposition.Editor.SelectObject(movedObject);
 						// Consecutive indices keep the dragged objects in their original relative
 						// order at the drop point.
-						num = checked(num + 1);
+						index++;
 					}
-					LayerObject layerObject = (LayerObject)graphicsCompositionRenderBase2.GetOwner();
+					LayerObject layerObject = (LayerObject)destComposition.GetOwner();
 					if (layerObject != null)
 					{
 						SelectSingleLayer(layerObject);
@@ -1601,12 +1600,11 @@ namespace TitleEditor
 				}
 				else
 				{
-					GraphicsObject[] array2 = srcObjects;
-					foreach (GraphicsObject graphicsObject3 in array2)
+					foreach (GraphicsObject graphicsObject in srcObjects)
 					{
-						editorUndo.Add(graphicsObject3, GraphicsEditorChangeType.MoveObject);
-						graphicsObject3.ZIndex = num;
-						num = checked(num + 1);
+						editorUndo.Add(graphicsObject, GraphicsEditorChangeType.MoveObject);
+						graphicsObject.ZIndex = index;
+						index++;
 					}
 				}
 			}
