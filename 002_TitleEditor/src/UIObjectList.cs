@@ -57,27 +57,27 @@ namespace TitleEditor
                 // Lock-free add: retries the Combine until no other thread swapped the delegate
                 // between the read and the CompareExchange. The other five events follow the same
                 // pattern.
-                VisibilityChangedEventHandler num = VisibilityChangedEvent;
-                VisibilityChangedEventHandler num2;
+                VisibilityChangedEventHandler current = VisibilityChangedEvent;
+                VisibilityChangedEventHandler expected;
                 do
                 {
-                    num2 = num;
-                    VisibilityChangedEventHandler value2 = (VisibilityChangedEventHandler)Delegate.Combine(num2, value);
-                    num = Interlocked.CompareExchange(ref VisibilityChangedEvent, value2, num2);
+                    expected = current;
+                    VisibilityChangedEventHandler updated = (VisibilityChangedEventHandler)Delegate.Combine(expected, value);
+                    current = Interlocked.CompareExchange(ref VisibilityChangedEvent, updated, expected);
                 }
-                while ((object)num != num2);
+                while ((object)current != expected);
             }
             remove
             {
-                VisibilityChangedEventHandler num = VisibilityChangedEvent;
-                VisibilityChangedEventHandler num2;
+                VisibilityChangedEventHandler current = VisibilityChangedEvent;
+                VisibilityChangedEventHandler expected;
                 do
                 {
-                    num2 = num;
-                    VisibilityChangedEventHandler value2 = (VisibilityChangedEventHandler)Delegate.Remove(num2, value);
-                    num = Interlocked.CompareExchange(ref VisibilityChangedEvent, value2, num2);
+                    expected = current;
+                    VisibilityChangedEventHandler updated = (VisibilityChangedEventHandler)Delegate.Remove(expected, value);
+                    current = Interlocked.CompareExchange(ref VisibilityChangedEvent, updated, expected);
                 }
-                while ((object)num != num2);
+                while ((object)current != expected);
             }
         }
         public delegate void ObjectClickEventHandler(object sender, UIObjectEventArgs e);
@@ -85,27 +85,27 @@ namespace TitleEditor
         {
             add
             {
-                ObjectClickEventHandler num = ObjectClickEvent;
-                ObjectClickEventHandler num2;
+                ObjectClickEventHandler current = ObjectClickEvent;
+                ObjectClickEventHandler expected;
                 do
                 {
-                    num2 = num;
-                    ObjectClickEventHandler value2 = (ObjectClickEventHandler)Delegate.Combine(num2, value);
-                    num = Interlocked.CompareExchange(ref ObjectClickEvent, value2, num2);
+                    expected = current;
+                    ObjectClickEventHandler updated = (ObjectClickEventHandler)Delegate.Combine(expected, value);
+                    current = Interlocked.CompareExchange(ref ObjectClickEvent, updated, expected);
                 }
-                while ((object)num != num2);
+                while ((object)current != expected);
             }
             remove
             {
-                ObjectClickEventHandler num = ObjectClickEvent;
-                ObjectClickEventHandler num2;
+                ObjectClickEventHandler current = ObjectClickEvent;
+                ObjectClickEventHandler expected;
                 do
                 {
-                    num2 = num;
-                    ObjectClickEventHandler value2 = (ObjectClickEventHandler)Delegate.Remove(num2, value);
-                    num = Interlocked.CompareExchange(ref ObjectClickEvent, value2, num2);
+                    expected = current;
+                    ObjectClickEventHandler updated = (ObjectClickEventHandler)Delegate.Remove(expected, value);
+                    current = Interlocked.CompareExchange(ref ObjectClickEvent, updated, expected);
                 }
-                while ((object)num != num2);
+                while ((object)current != expected);
             }
         }
 
@@ -114,27 +114,27 @@ namespace TitleEditor
         {
             add
             {
-                ObjectClickUpEventHandler num = ObjectClickUpEvent;
-                ObjectClickUpEventHandler num2;
+                ObjectClickUpEventHandler current = ObjectClickUpEvent;
+                ObjectClickUpEventHandler expected;
                 do
                 {
-                    num2 = num;
-                    ObjectClickUpEventHandler value2 = (ObjectClickUpEventHandler)Delegate.Combine(num2, value);
-                    num = Interlocked.CompareExchange(ref ObjectClickUpEvent, value2, num2);
+                    expected = current;
+                    ObjectClickUpEventHandler updated = (ObjectClickUpEventHandler)Delegate.Combine(expected, value);
+                    current = Interlocked.CompareExchange(ref ObjectClickUpEvent, updated, expected);
                 }
-                while ((object)num != num2);
+                while ((object)current != expected);
             }
             remove
             {
-                ObjectClickUpEventHandler num = ObjectClickUpEvent;
-                ObjectClickUpEventHandler num2;
+                ObjectClickUpEventHandler current = ObjectClickUpEvent;
+                ObjectClickUpEventHandler expected;
                 do
                 {
-                    num2 = num;
-                    ObjectClickUpEventHandler value2 = (ObjectClickUpEventHandler)Delegate.Remove(num2, value);
-                    num = Interlocked.CompareExchange(ref ObjectClickUpEvent, value2, num2);
+                    expected = current;
+                    ObjectClickUpEventHandler updated = (ObjectClickUpEventHandler)Delegate.Remove(expected, value);
+                    current = Interlocked.CompareExchange(ref ObjectClickUpEvent, updated, expected);
                 }
-                while ((object)num != num2);
+                while ((object)current != expected);
             }
         }
 
@@ -143,27 +143,27 @@ namespace TitleEditor
         {
             add
             {
-                ObjectDraggedEventHandler num = ObjectDraggedEvent;
-                ObjectDraggedEventHandler num2;
+                ObjectDraggedEventHandler current = ObjectDraggedEvent;
+                ObjectDraggedEventHandler expected;
                 do
                 {
-                    num2 = num;
-                    ObjectDraggedEventHandler value2 = (ObjectDraggedEventHandler)Delegate.Combine(num2, value);
-                    num = Interlocked.CompareExchange(ref ObjectDraggedEvent, value2, num2);
+                    expected = current;
+                    ObjectDraggedEventHandler updated = (ObjectDraggedEventHandler)Delegate.Combine(expected, value);
+                    current = Interlocked.CompareExchange(ref ObjectDraggedEvent, updated, expected);
                 }
-                while ((object)num != num2);
+                while ((object)current != expected);
             }
             remove
             {
-                ObjectDraggedEventHandler num = ObjectDraggedEvent;
-                ObjectDraggedEventHandler num2;
+                ObjectDraggedEventHandler current = ObjectDraggedEvent;
+                ObjectDraggedEventHandler expected;
                 do
                 {
-                    num2 = num;
-                    ObjectDraggedEventHandler value2 = (ObjectDraggedEventHandler)Delegate.Remove(num2, value);
-                    num = Interlocked.CompareExchange(ref ObjectDraggedEvent, value2, num2);
+                    expected = current;
+                    ObjectDraggedEventHandler updated = (ObjectDraggedEventHandler)Delegate.Remove(expected, value);
+                    current = Interlocked.CompareExchange(ref ObjectDraggedEvent, updated, expected);
                 }
-                while ((object)num != num2);
+                while ((object)current != expected);
             }
         }
 
@@ -172,27 +172,27 @@ namespace TitleEditor
         {
             add
             {
-                ObjectNameChangedEventHandler num = ObjectNameChangedEvent;
-                ObjectNameChangedEventHandler num2;
+                ObjectNameChangedEventHandler current = ObjectNameChangedEvent;
+                ObjectNameChangedEventHandler expected;
                 do
                 {
-                    num2 = num;
-                    ObjectNameChangedEventHandler value2 = (ObjectNameChangedEventHandler)Delegate.Combine(num2, value);
-                    num = Interlocked.CompareExchange(ref ObjectNameChangedEvent, value2, num2);
+                    expected = current;
+                    ObjectNameChangedEventHandler updated = (ObjectNameChangedEventHandler)Delegate.Combine(expected, value);
+                    current = Interlocked.CompareExchange(ref ObjectNameChangedEvent, updated, expected);
                 }
-                while ((object)num != num2);
+                while ((object)current != expected);
             }
             remove
             {
-                ObjectNameChangedEventHandler num = ObjectNameChangedEvent;
-                ObjectNameChangedEventHandler num2;
+                ObjectNameChangedEventHandler current = ObjectNameChangedEvent;
+                ObjectNameChangedEventHandler expected;
                 do
                 {
-                    num2 = num;
-                    ObjectNameChangedEventHandler value2 = (ObjectNameChangedEventHandler)Delegate.Remove(num2, value);
-                    num = Interlocked.CompareExchange(ref ObjectNameChangedEvent, value2, num2);
+                    expected = current;
+                    ObjectNameChangedEventHandler updated = (ObjectNameChangedEventHandler)Delegate.Remove(expected, value);
+                    current = Interlocked.CompareExchange(ref ObjectNameChangedEvent, updated, expected);
                 }
-                while ((object)num != num2);
+                while ((object)current != expected);
             }
         }
 
@@ -201,27 +201,27 @@ namespace TitleEditor
         {
             add
             {
-                MenuClickEventHandler num = MenuClickEvent;
-                MenuClickEventHandler num2;
+                MenuClickEventHandler current = MenuClickEvent;
+                MenuClickEventHandler expected;
                 do
                 {
-                    num2 = num;
-                    MenuClickEventHandler value2 = (MenuClickEventHandler)Delegate.Combine(num2, value);
-                    num = Interlocked.CompareExchange(ref MenuClickEvent, value2, num2);
+                    expected = current;
+                    MenuClickEventHandler updated = (MenuClickEventHandler)Delegate.Combine(expected, value);
+                    current = Interlocked.CompareExchange(ref MenuClickEvent, updated, expected);
                 }
-                while ((object)num != num2);
+                while ((object)current != expected);
             }
             remove
             {
-                MenuClickEventHandler num = MenuClickEvent;
-                MenuClickEventHandler num2;
+                MenuClickEventHandler current = MenuClickEvent;
+                MenuClickEventHandler expected;
                 do
                 {
-                    num2 = num;
-                    MenuClickEventHandler value2 = (MenuClickEventHandler)Delegate.Remove(num2, value);
-                    num = Interlocked.CompareExchange(ref MenuClickEvent, value2, num2);
+                    expected = current;
+                    MenuClickEventHandler updated = (MenuClickEventHandler)Delegate.Remove(expected, value);
+                    current = Interlocked.CompareExchange(ref MenuClickEvent, updated, expected);
                 }
-                while ((object)num != num2);
+                while ((object)current != expected);
             }
         }
         private TextBox _m_Text;
@@ -324,20 +324,17 @@ namespace TitleEditor
             UpdateItems();
             foreach (ObjectItem current in m_Items)
             {
-                GraphicsObject[] array = selectedObjects;
-                GraphicsObject[] array2;
-                for (int i = 0; i < array.Length; i = checked(i + 1))
+                foreach (GraphicsObject selectedObject in selectedObjects)
                 {
-                    if (array[i] == current.Element)
+                    if (selectedObject == current.Element)
                     {
                         current.Selected = true;
                         break;
                     }
                 }
-                array2 = selectedLayers;
-                for (int i = 0; i < array2.Length; i = checked(i + 1))
+                foreach (GraphicsObject selectedLayer in selectedLayers)
                 {
-                    if (array2[i] == current.Element)
+                    if (selectedLayer == current.Element)
                     {
                         current.Selected = true;
                         break;
@@ -425,19 +422,18 @@ namespace TitleEditor
         /// </summary>
         public void UpdateItems()
         {
-            ObjectItem[] array = BuildObjects();
+            ObjectItem[] items = BuildObjects();
             m_Items.Clear();
-            int num = 0;
+            int y = 0;
             checked
             {
-                ObjectItem[] array2 = array;
-                for (int i = 0; i < array2.Length; i++)
+                for (int i = 0; i < items.Length; i++)
                 {
-                    ObjectItem objectItem = array2[i];
+                    ObjectItem objectItem = items[i];
                     Rectangle rectangle = new Rectangle
                     {
                         X = 0,
-                        Y = num,
+                        Y = y,
                         Height = 30,
                         Width = Width,
                     };
@@ -463,18 +459,18 @@ namespace TitleEditor
                     objectItem.LabelRectangle = new Rectangle
                     {
                         X = rectangle3.Right + 5,
-                        Y = num,
+                        Y = y,
                         Width = rectangle.Width - rectangle3.Right - 5,
                         Height = rectangle.Height
                     };
-                    num += 30;
+                    y += 30;
                 }
-                m_Items.AddRange(array);
+                m_Items.AddRange(items);
                 // With no rows the height is left unchanged instead of collapsing to zero. For 5
                 // rows it becomes 150.
-                if (num > 0 && Height != num)
+                if (y > 0 && Height != y)
                 {
-                    Height = num;
+                    Height = y;
                 }
                 Invalidate();
             }
