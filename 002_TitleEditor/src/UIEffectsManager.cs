@@ -756,8 +756,7 @@ namespace TitleEditor
                     graphicsEffectProperties.Depth = 0f;
                 }
 
-                int num = m_ReflectionGallery.Items.Count - 1;
-                for (int i = 0; i <= num; i = checked(i + 1))
+                for (int i = 0; i < m_ReflectionGallery.Items.Count; i++)
                 {
                     object tag = m_ReflectionGallery.Items[i].Tag;
                     // Reflection presets are matched by depth alone, compared exactly. A depth
@@ -785,8 +784,7 @@ namespace TitleEditor
                     graphicsEffectProperties = effect.ToProperties();
                 }
 
-                int num2 = m_ShadowGallery.Items.Count - 1;
-                for (int j = 0; j <= num2; j = checked(j + 1))
+                for (int j = 0; j < m_ShadowGallery.Items.Count; j++)
                 {
                     object tag2 = m_ShadowGallery.Items[j].Tag;
                     GraphicsEffectProperties graphicsEffectProperties2 = tag2 == null ? default(GraphicsEffectProperties) : ((GraphicsEffectProperties)tag2);

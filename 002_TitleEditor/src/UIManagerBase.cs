@@ -39,17 +39,17 @@ namespace TitleEditor
                 // Each setter below moves its event handlers from the old control to the new one,
                 // so a replaced control stops raising events into this manager and none is hooked
                 // twice.
-                var bla = new System.EventHandler(m_ColorPickerAlpha_ValueChanged);
+                var handler = new System.EventHandler(m_ColorPickerAlpha_ValueChanged);
                 RibbonColorPickerItem withBlock = _m_ColorPicker;
                 if (withBlock != null)
                 {
-                    withBlock.SelectedColorChanged -= bla;
+                    withBlock.SelectedColorChanged -= handler;
                 }
                 _m_ColorPicker = value;
                 withBlock = _m_ColorPicker;
                 if (withBlock != null)
                 {
-                    withBlock.SelectedColorChanged += bla;
+                    withBlock.SelectedColorChanged += handler;
                 }
             }
         }
@@ -64,21 +64,21 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                var blah = new UITrackTextBar.ValueChangedEventHandler(m_ColorPickerAlpha_ValueChanged);
-                var blah2 = new UITrackTextBar.BeginChangeEventHandler(m_ColorPickerAlpha_BeginChange);
+                var valueChangedHandler = new UITrackTextBar.ValueChangedEventHandler(m_ColorPickerAlpha_ValueChanged);
+                var beginChangeHandler = new UITrackTextBar.BeginChangeEventHandler(m_ColorPickerAlpha_BeginChange);
 
                 var withBlock = _m_ColorPickerAlpha;
                 if (withBlock != null)
                 {
-                    withBlock.ValueChanged -= blah;
-                    withBlock.BeginChange -= blah2;
+                    withBlock.ValueChanged -= valueChangedHandler;
+                    withBlock.BeginChange -= beginChangeHandler;
                 }
                 _m_ColorPickerAlpha = value;
                 withBlock = _m_ColorPickerAlpha;
                 if (withBlock != null)
                 {
-                    withBlock.ValueChanged += blah;
-                    withBlock.BeginChange += blah2;
+                    withBlock.ValueChanged += valueChangedHandler;
+                    withBlock.BeginChange += beginChangeHandler;
                 }
             }
         }
@@ -95,17 +95,17 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                var bla = new System.EventHandler(m_ColorPickerMore_Click);
+                var handler = new System.EventHandler(m_ColorPickerMore_Click);
                 var withBlock = _m_ColorPickerMore;
                 if (withBlock != null)
                 {
-                    withBlock.Click -= bla;
+                    withBlock.Click -= handler;
                 }
                 _m_ColorPickerMore = value;
                 withBlock = _m_ColorPickerMore;
                 if (withBlock != null)
                 {
-                    withBlock.Click += bla;
+                    withBlock.Click += handler;
                 }
             }
         }
@@ -120,17 +120,17 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                var bla = new System.EventHandler(m_ColorPickerRecent_SelectedColorChanged);
+                var handler = new System.EventHandler(m_ColorPickerRecent_SelectedColorChanged);
                 var withBlock = _m_ColorPickerRecent;
                 if (withBlock != null)
                 {
-                    withBlock.SelectedColorChanged -= bla;
+                    withBlock.SelectedColorChanged -= handler;
                 }
                 _m_ColorPickerRecent = value;
                 withBlock = _m_ColorPickerRecent;
                 if (withBlock != null)
                 {
-                    withBlock.SelectedColorChanged += bla;
+                    withBlock.SelectedColorChanged += handler;
                 }
             }
         }
@@ -145,17 +145,17 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                var bla = new GraphicsUI.frmColorDialog.ColorAppliedEventHandler(m_ColorDialog_ColorApplied);
+                var handler = new GraphicsUI.frmColorDialog.ColorAppliedEventHandler(m_ColorDialog_ColorApplied);
                 var withBlock = _m_ColorDialog;
-                if ((object)withBlock != null)
+                if (withBlock != null)
                 {
-                    withBlock.ColorApplied -= bla;
+                    withBlock.ColorApplied -= handler;
                 }
                 _m_ColorDialog = value;
                 withBlock = _m_ColorDialog;
-                if ((object)withBlock != null)
+                if (withBlock != null)
                 {
-                    withBlock.ColorApplied += bla;
+                    withBlock.ColorApplied += handler;
                 }
             }
         }
@@ -321,7 +321,7 @@ namespace TitleEditor
                 // entries beyond that are dropped from view.
                 if (i > 12)
                     i = 12;
-                for (int j = 0, loopTo = i - 1; j <= loopTo; j++)
+                for (int j = 0; j < i; j++)
                     pal.Add(l[j]);
             }
         }
@@ -422,7 +422,7 @@ namespace TitleEditor
             if ((m_Objects.Length > 0))
             {
                 var ge = GetEditorUndo();
-                if ((object)ge != null)
+                if (ge != null)
                 {
                     ge.Begin(szDescription);
                     foreach (GraphicsObject o in m_Objects)
@@ -443,7 +443,7 @@ namespace TitleEditor
         public void AddUndo(string szDescription, GraphicsObject o, string prop)
         {
             var ge = GetEditorUndo();
-            if ((object)ge != null)
+            if (ge != null)
             {
                 ge.Begin(szDescription);
                 ge.Add(o, prop);
@@ -465,7 +465,7 @@ namespace TitleEditor
             if ((m_Objects.Length > 0))
             {
                 var ge = GetEditorUndo();
-                if ((object)ge != null)
+                if (ge != null)
                 {
                     ge.Begin(szDescription);
                     foreach (GraphicsObject o in m_Objects)
@@ -485,7 +485,7 @@ namespace TitleEditor
         public void BeginUndo(string szDescription, GraphicsObject o, string prop)
         {
             var ge = GetEditorUndo();
-            if ((object)ge != null)
+            if (ge != null)
             {
                 ge.Begin(szDescription);
                 ge.Add(o, prop);
@@ -495,7 +495,7 @@ namespace TitleEditor
         public void CommitUndo()
         {
             var ge = GetEditorUndo();
-            if ((object)ge != null)
+            if (ge != null)
             {
                 // Commits with false, while the one-shot AddUndo overloads for property lists
                 // commit with true.
@@ -518,7 +518,7 @@ namespace TitleEditor
             var ge = GetEditorUndo();
             // Records every property of one object; a null object or missing undo list records
             // nothing.
-            if ((object)ge != null && o != null)
+            if (ge != null && o != null)
             {
                 ge.Begin(szDescription);
                 ge.Add(o, GraphicsEditorChangeType.UpdateObject);
