@@ -717,8 +717,7 @@ namespace TitleEditor
                 }
                 frm.tAngle.Value = (int)Math.Round(m_Brush.GradientAngle);
                 {
-                    var withBlock1 = frm.gStops;
-                    var items = withBlock1.Items;
+                    var items = frm.gStops.Items;
                     var stops = m_Brush.Stops;
                     int loopTo = stops.Count - 1;
                     for (int loopCounter = 0; loopCounter <= loopTo; loopCounter++)

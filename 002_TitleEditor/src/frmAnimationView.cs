@@ -1,7 +1,6 @@
 using System;
 using System.Linq;
 using System.Windows.Forms;
-using Microsoft.VisualBasic.CompilerServices;
 using GraphicsEngine;
 using GraphicsUI;
 
@@ -33,9 +32,9 @@ namespace TitleEditor
             lstAnimations.BeginUpdate();
             lstAnimations.Items.Clear();
 
-            for (int i3 = 0; i3 < objs.Length; i3++)
+            for (int objectIndex = 0; objectIndex < objs.Length; objectIndex++)
             {
-                GraphicsObject o = objs[i3];
+                GraphicsObject o = objs[objectIndex];
                 for (int i = 0; i < stories.Length; i++)
                 {
                     GraphicsStoryboard story = stories[i];
@@ -44,22 +43,22 @@ namespace TitleEditor
                     GraphicsAnimationBuilder[] anims = story.GetAnimationBuildersForObject(o.Name);
                     if (anims != null)
                     {
-                        for (int i2 = 0; i2 < anims.Length; i2++)
+                        for (int builderIndex = 0; builderIndex < anims.Length; builderIndex++)
                         {
-                            var a = anims[i2];
+                            var a = anims[builderIndex];
                             if (!(a is NoneTransition))
                             {
                                 var item = lstAnimations.Items.Add(o.Name);
-                                string a2 = Lang.GetText(evt.ToString(), "");
+                                string eventText = Lang.GetText(evt.ToString(), "");
                                 // Falls back to the untranslated event text when no translation
                                 // exists.
-                                if (a2 == "")
-                                    a2 = evt.ToString();
-                                item.SubItems.Add(a2);
+                                if (eventText == "")
+                                    eventText = evt.ToString();
+                                item.SubItems.Add(eventText);
                                 // The number is the position in the builder array, counting
                                 // skipped NoneTransition entries, so a row can show (2) with no
                                 // (1).
-                                item.SubItems.Add("(" + Conversions.ToString(i2 + 1) + ") " + Lang.GetText(a.ToString(), ""));
+                                item.SubItems.Add("(" + (builderIndex + 1) + ") " + Lang.GetText(a.ToString(), ""));
                                 item.SubItems.Add(a.Delay.ToString());
                                 item.SubItems.Add(a.Duration.ToString());
                                 item.SubItems.Add(Lang.GetText(a.Interpolation.ToString(), ""));
