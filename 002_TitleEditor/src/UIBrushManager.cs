@@ -534,13 +534,13 @@ namespace TitleEditor
             {
                 SetGroups(false);
             }
-            var Brush1 = m_Brush;
-            if (Brush1 is not null)
+            var brush = m_Brush;
+            if (brush is not null)
             {
                 // Alpha editing only applies to solid colour, so it is switched off here and
                 // turned back on in the Color case.
                 m_ColorPickerAlphaHost.Enabled = false;
-                switch (Brush1.Type)
+                switch (brush.Type)
                 {
                     case GraphicsEngine.GraphicsBrushType.None:
                         {

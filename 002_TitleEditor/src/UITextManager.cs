@@ -764,7 +764,7 @@ public class UITextManager : UIManagerBase
         // which is read back when the button is pressed and compared when the UI is refreshed.
         foreach (var v in Enum.GetValues(typeof(GraphicsAutoSize)))
         {
-            var a = (GraphicsAutoSize)Conversions.ToInteger(v);
+            var a = (GraphicsAutoSize)v;
             var cmd = new C1.Win.C1Ribbon.RibbonToggleButton();
             cmd.Text = Lang.GetText(a.ToString(), "");
             cmd.Tag = a;
