@@ -1,5 +1,4 @@
 using System;
-using System.Collections;
 using System.Collections.Generic;
 using System.Drawing;
 using System.Runtime.CompilerServices;
@@ -899,35 +898,12 @@ namespace TitleEditor
 					}
 				}
 			}
-			IEnumerator enumerator = m_Composition.Editor.SelectedObjects.GetEnumerator();
-			try
+			foreach (LayerObject layerObject in m_Composition.Editor.SelectedObjects)
 			{
-				while (enumerator.MoveNext())
+				m_ObjectsList.SelectObject(layerObject);
+				foreach (GraphicsObject graphicsObject in layerObject.Composition.Editor.SelectedObjects)
 				{
-					LayerObject layerObject = (LayerObject)enumerator.Current;
-					m_ObjectsList.SelectObject(layerObject);
-					IEnumerator enumerator2 = layerObject.Composition.Editor.SelectedObjects.GetEnumerator();
-					try
-					{
-						while (enumerator2.MoveNext())
-						{
-							m_ObjectsList.SelectObject((GraphicsObject)enumerator2.Current);
-						}
-					}
-					finally
-					{
-						if (enumerator2 is IDisposable)
-						{
-							(enumerator2 as IDisposable).Dispose();
-						}
-					}
-				}
-			}
-			finally
-			{
-				if (enumerator is IDisposable)
-				{
-					(enumerator as IDisposable).Dispose();
+					m_ObjectsList.SelectObject(graphicsObject);
 				}
 			}
 			DoSelectedObjectsChanged();
@@ -949,23 +925,11 @@ namespace TitleEditor
 			GraphicsObject[] selectedLayers = m_ObjectsList.SelectedLayers;
 			foreach (GraphicsObject graphicsObject in selectedLayers)
 			{
-				IEnumerator enumerator2 = ((LayerObject)graphicsObject).Composition.Editor.SelectedObjects.GetEnumerator();
-				try
+				foreach (GraphicsObject selectedObject in ((LayerObject)graphicsObject).Composition.Editor.SelectedObjects)
 				{
-					while (enumerator2.MoveNext())
+					if (t.IsAssignableFrom(selectedObject.GetType()))
 					{
-						GraphicsObject graphicsObject2 = (GraphicsObject)enumerator2.Current;
-						if (t.IsAssignableFrom(graphicsObject2.GetType()))
-						{
-							list.Add(graphicsObject2);
-						}
-					}
-				}
-				finally
-				{
-					if (enumerator2 is IDisposable)
-					{
-						(enumerator2 as IDisposable).Dispose();
+						list.Add(selectedObject);
 					}
 				}
 			}
@@ -1358,20 +1322,9 @@ namespace TitleEditor
 				}
 				// Handlers are detached from the old items before they are cleared, so each
 				// rebuild leaves no stale subscriptions.
-				IEnumerator enumerator = ((RibbonDropDownBase)rb).Items.GetEnumerator();
-				try
+				foreach (RibbonButton item in ((RibbonDropDownBase)rb).Items)
 				{
-					while (enumerator.MoveNext())
-					{
-						((RibbonButton)enumerator.Current).Click -= value;
-					}
-				}
-				finally
-				{
-					if (enumerator is IDisposable)
-					{
-						(enumerator as IDisposable).Dispose();
-					}
+					item.Click -= value;
 				}
 				((RibbonDropDownBase)rb).Items.Clear();
 				if (editorUndo != null)
