@@ -740,10 +740,8 @@ namespace TitleEditor
 			// Only RibbonButton entries are mirrored; any other ribbon item in the menu is
 			// skipped. Copying Tag carries the GraphicsAlign value over, so the context item
 			// dispatches exactly like its ribbon button.
-			var enumerator = this.m_AlignMenu.Items.GetEnumerator();
-			while (enumerator.MoveNext())
+			foreach (RibbonItem ribbonItem in this.m_AlignMenu.Items)
 			{
-				RibbonItem ribbonItem = (RibbonItem)enumerator.Current;
 				if (ribbonItem is RibbonButton)
 				{
 					RibbonButton ribbonButton = (RibbonButton)ribbonItem;
@@ -754,10 +752,8 @@ namespace TitleEditor
 			}
 
 			// Same mirroring for dock entries, carrying the GraphicsDock value in Tag.
-			enumerator = this.m_DockMenu.Items.GetEnumerator();
-			while (enumerator.MoveNext())
+			foreach (RibbonItem ribbonItem in this.m_DockMenu.Items)
 			{
-				RibbonItem ribbonItem = (RibbonItem)enumerator.Current;
 				if (ribbonItem is RibbonButton)
 				{
 					RibbonButton ribbonButton = (RibbonButton)ribbonItem;
