@@ -116,21 +116,21 @@ namespace TitleEditor
             {
                 // Handlers are detached from the outgoing slider before the new one is wired, so
                 // replacing it never leaves two subscriptions or a stale source.
-                EventHandler value1 = tbValue_ValueChanged;
-                MouseEventHandler value2 = tbValue_MouseDown;
+                EventHandler valueChangedHandler = tbValue_ValueChanged;
+                MouseEventHandler mouseDownHandler = tbValue_MouseDown;
                 var tbValueVB = _tbValue;
                 if (tbValueVB is not null)
                 {
-                    tbValueVB.ValueChanged -= value1;
-                    tbValueVB.MouseDown -= value2;
+                    tbValueVB.ValueChanged -= valueChangedHandler;
+                    tbValueVB.MouseDown -= mouseDownHandler;
                 }
 
                 _tbValue = value;
                 tbValueVB = _tbValue;
                 if (tbValueVB is not null)
                 {
-                    tbValueVB.ValueChanged += value1;
-                    tbValueVB.MouseDown += value2;
+                    tbValueVB.ValueChanged += valueChangedHandler;
+                    tbValueVB.MouseDown += mouseDownHandler;
                 }
             }
         }
@@ -151,18 +151,18 @@ namespace TitleEditor
             set
             {
                 // Same rewiring as the slider, so an old box stops feeding this control.
-                EventHandler value1 = txtValue_TextChanged;
+                EventHandler textChangedHandler = txtValue_TextChanged;
                 var txtValueVB = _txtValue;
                 if (txtValueVB is not null)
                 {
-                    txtValueVB.TextChanged -= value1;
+                    txtValueVB.TextChanged -= textChangedHandler;
                 }
 
                 _txtValue = value;
                 txtValueVB = _txtValue;
                 if (txtValueVB is not null)
                 {
-                    txtValueVB.TextChanged += value1;
+                    txtValueVB.TextChanged += textChangedHandler;
                 }
             }
         }
