@@ -32,17 +32,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_Left_Click);
-				RibbonButton ribbonButton1 = this._m_Left;
-				if (ribbonButton1 != null)
+				EventHandler handler = new EventHandler(m_Left_Click);
+				RibbonButton ribbonButton = this._m_Left;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click -= val1;
+					ribbonButton.Click -= handler;
 				}
 				this._m_Left = value;
-				ribbonButton1 = this._m_Left;
-				if (ribbonButton1 != null)
+				ribbonButton = this._m_Left;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click += val1;
+					ribbonButton.Click += handler;
 				}
 			}
 		}
@@ -61,17 +61,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_Left_Click);
-				RibbonButton ribbonButton1 = this._m_Center;
-				if (ribbonButton1 != null)
+				EventHandler handler = new EventHandler(m_Left_Click);
+				RibbonButton ribbonButton = this._m_Center;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click -= val1;
+					ribbonButton.Click -= handler;
 				}
 				this._m_Center = value;
-				ribbonButton1 = this._m_Center;
-				if (ribbonButton1 != null)
+				ribbonButton = this._m_Center;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click += val1;
+					ribbonButton.Click += handler;
 				}
 			}
 		}
@@ -85,17 +85,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_Left_Click);
-				RibbonButton ribbonButton1 = this._m_Right;
-				if (ribbonButton1 != null)
+				EventHandler handler = new EventHandler(m_Left_Click);
+				RibbonButton ribbonButton = this._m_Right;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click -= val1;
+					ribbonButton.Click -= handler;
 				}
 				this._m_Right = value;
-				ribbonButton1 = this._m_Right;
-				if (ribbonButton1 != null)
+				ribbonButton = this._m_Right;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click += val1;
+					ribbonButton.Click += handler;
 				}
 			}
 		}
@@ -109,17 +109,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_Left_Click);
-				RibbonButton ribbonButton1 = this._m_Top;
-				if (ribbonButton1 != null)
+				EventHandler handler = new EventHandler(m_Left_Click);
+				RibbonButton ribbonButton = this._m_Top;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click -= val1;
+					ribbonButton.Click -= handler;
 				}
 				this._m_Top = value;
-				ribbonButton1 = this._m_Top;
-				if (ribbonButton1 != null)
+				ribbonButton = this._m_Top;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click += val1;
+					ribbonButton.Click += handler;
 				}
 			}
 		}
@@ -133,17 +133,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_Left_Click);
-				RibbonButton ribbonButton1 = this._m_Middle;
-				if (ribbonButton1 != null)
+				EventHandler handler = new EventHandler(m_Left_Click);
+				RibbonButton ribbonButton = this._m_Middle;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click -= val1;
+					ribbonButton.Click -= handler;
 				}
 				this._m_Middle = value;
-				ribbonButton1 = this._m_Middle;
-				if (ribbonButton1 != null)
+				ribbonButton = this._m_Middle;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click += val1;
+					ribbonButton.Click += handler;
 				}
 			}
 		}
@@ -157,17 +157,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_Left_Click);
-				RibbonButton ribbonButton1 = this._m_Bottom;
-				if (ribbonButton1 != null)
+				EventHandler handler = new EventHandler(m_Left_Click);
+				RibbonButton ribbonButton = this._m_Bottom;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click -= val1;
+					ribbonButton.Click -= handler;
 				}
 				this._m_Bottom = value;
-				ribbonButton1 = this._m_Bottom;
-				if (ribbonButton1 != null)
+				ribbonButton = this._m_Bottom;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click += val1;
+					ribbonButton.Click += handler;
 				}
 			}
 		}
@@ -186,17 +186,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_BringForward_Click);
-				RibbonSplitButton ribbonSplitButton1 = this._m_BringForward;
-				if (ribbonSplitButton1 != null)
+				EventHandler handler = new EventHandler(m_BringForward_Click);
+				RibbonSplitButton ribbonSplitButton = this._m_BringForward;
+				if (ribbonSplitButton != null)
 				{
-					ribbonSplitButton1.Click -= val1;
+					ribbonSplitButton.Click -= handler;
 				}
 				this._m_BringForward = value;
-				ribbonSplitButton1 = this._m_BringForward;
-				if (ribbonSplitButton1 != null)
+				ribbonSplitButton = this._m_BringForward;
+				if (ribbonSplitButton != null)
 				{
-					ribbonSplitButton1.Click += val1;
+					ribbonSplitButton.Click += handler;
 				}
 			}
 		}
@@ -210,17 +210,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_SendBackward_Click);
-				RibbonSplitButton ribbonSplitButton1 = this._m_SendBackward;
-				if (ribbonSplitButton1 != null)
+				EventHandler handler = new EventHandler(m_SendBackward_Click);
+				RibbonSplitButton ribbonSplitButton = this._m_SendBackward;
+				if (ribbonSplitButton != null)
 				{
-					ribbonSplitButton1.Click -= val1;
+					ribbonSplitButton.Click -= handler;
 				}
 				this._m_SendBackward = value;
-				ribbonSplitButton1 = this._m_SendBackward;
-				if (ribbonSplitButton1 != null)
+				ribbonSplitButton = this._m_SendBackward;
+				if (ribbonSplitButton != null)
 				{
-					ribbonSplitButton1.Click += val1;
+					ribbonSplitButton.Click += handler;
 				}
 			}
 		}
@@ -234,17 +234,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_BringToFront_Click);
-				RibbonButton ribbonButton1 = this._m_BringToFront;
-				if (ribbonButton1 != null)
+				EventHandler handler = new EventHandler(m_BringToFront_Click);
+				RibbonButton ribbonButton = this._m_BringToFront;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click -= val1;
+					ribbonButton.Click -= handler;
 				}
 				this._m_BringToFront = value;
-				ribbonButton1 = this._m_BringToFront;
-				if (ribbonButton1 != null)
+				ribbonButton = this._m_BringToFront;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click += val1;
+					ribbonButton.Click += handler;
 				}
 			}
 		}
@@ -258,17 +258,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_SendToBack_Click);
-				RibbonButton ribbonButton1 = this._m_SendToBack;
-				if (ribbonButton1 != null)
+				EventHandler handler = new EventHandler(m_SendToBack_Click);
+				RibbonButton ribbonButton = this._m_SendToBack;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click -= val1;
+					ribbonButton.Click -= handler;
 				}
 				this._m_SendToBack = value;
-				ribbonButton1 = this._m_SendToBack;
-				if (ribbonButton1 != null)
+				ribbonButton = this._m_SendToBack;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click += val1;
+					ribbonButton.Click += handler;
 				}
 			}
 		}
@@ -282,17 +282,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_BringForward_Click);
-				RibbonButton ribbonButton1 = this._m_BringForwardMenu;
-				if (ribbonButton1 != null)
+				EventHandler handler = new EventHandler(m_BringForward_Click);
+				RibbonButton ribbonButton = this._m_BringForwardMenu;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click -= val1;
+					ribbonButton.Click -= handler;
 				}
 				this._m_BringForwardMenu = value;
-				ribbonButton1 = this._m_BringForwardMenu;
-				if (ribbonButton1 != null)
+				ribbonButton = this._m_BringForwardMenu;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click += val1;
+					ribbonButton.Click += handler;
 				}
 			}
 		}
@@ -306,17 +306,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_SendBackward_Click);
-				RibbonButton ribbonButton1 = this._m_SendBackwardMenu;
-				if (ribbonButton1 != null)
+				EventHandler handler = new EventHandler(m_SendBackward_Click);
+				RibbonButton ribbonButton = this._m_SendBackwardMenu;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click -= val1;
+					ribbonButton.Click -= handler;
 				}
 				this._m_SendBackwardMenu = value;
-				ribbonButton1 = this._m_SendBackwardMenu;
-				if (ribbonButton1 != null)
+				ribbonButton = this._m_SendBackwardMenu;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click += val1;
+					ribbonButton.Click += handler;
 				}
 			}
 		}
@@ -334,17 +334,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_BringForward_Click);
-				ToolStripMenuItem toolStripMenuItem1 = this._m_BringForwardCMenu;
-				if (toolStripMenuItem1 != null)
+				EventHandler handler = new EventHandler(m_BringForward_Click);
+				ToolStripMenuItem toolStripMenuItem = this._m_BringForwardCMenu;
+				if (toolStripMenuItem != null)
 				{
-					toolStripMenuItem1.Click -= val1;
+					toolStripMenuItem.Click -= handler;
 				}
 				this._m_BringForwardCMenu = value;
-				toolStripMenuItem1 = this._m_BringForwardCMenu;
-				if (toolStripMenuItem1 != null)
+				toolStripMenuItem = this._m_BringForwardCMenu;
+				if (toolStripMenuItem != null)
 				{
-					toolStripMenuItem1.Click += val1;
+					toolStripMenuItem.Click += handler;
 				}
 			}
 		}
@@ -358,17 +358,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_SendBackward_Click);
-				ToolStripMenuItem toolStripMenuItem1 = this._m_SendBackwardCMenu;
-				if (toolStripMenuItem1 != null)
+				EventHandler handler = new EventHandler(m_SendBackward_Click);
+				ToolStripMenuItem toolStripMenuItem = this._m_SendBackwardCMenu;
+				if (toolStripMenuItem != null)
 				{
-					toolStripMenuItem1.Click -= val1;
+					toolStripMenuItem.Click -= handler;
 				}
 				this._m_SendBackwardCMenu = value;
-				toolStripMenuItem1 = this._m_SendBackwardCMenu;
-				if (toolStripMenuItem1 != null)
+				toolStripMenuItem = this._m_SendBackwardCMenu;
+				if (toolStripMenuItem != null)
 				{
-					toolStripMenuItem1.Click += val1;
+					toolStripMenuItem.Click += handler;
 				}
 			}
 		}
@@ -382,17 +382,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_BringToFront_Click);
-				ToolStripItem toolStripItem1 = this._m_BringToFrontCMenu;
-				if (toolStripItem1 != null)
+				EventHandler handler = new EventHandler(m_BringToFront_Click);
+				ToolStripItem toolStripItem = this._m_BringToFrontCMenu;
+				if (toolStripItem != null)
 				{
-					toolStripItem1.Click -= val1;
+					toolStripItem.Click -= handler;
 				}
 				this._m_BringToFrontCMenu = value;
-				toolStripItem1 = this._m_BringToFrontCMenu;
-				if (toolStripItem1 != null)
+				toolStripItem = this._m_BringToFrontCMenu;
+				if (toolStripItem != null)
 				{
-					toolStripItem1.Click += val1;
+					toolStripItem.Click += handler;
 				}
 			}
 		}
@@ -406,17 +406,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_SendToBack_Click);
-				ToolStripItem toolStripItem1 = this._m_SendToBackCMenu;
-				if (toolStripItem1 != null)
+				EventHandler handler = new EventHandler(m_SendToBack_Click);
+				ToolStripItem toolStripItem = this._m_SendToBackCMenu;
+				if (toolStripItem != null)
 				{
-					toolStripItem1.Click -= val1;
+					toolStripItem.Click -= handler;
 				}
 				this._m_SendToBackCMenu = value;
-				toolStripItem1 = this._m_SendToBackCMenu;
-				if (toolStripItem1 != null)
+				toolStripItem = this._m_SendToBackCMenu;
+				if (toolStripItem != null)
 				{
-					toolStripItem1.Click += val1;
+					toolStripItem.Click += handler;
 				}
 			}
 		}
@@ -430,17 +430,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_BringForward_Click);
-				ToolStripItem toolStripItem1 = this._m_BringForwardCMenu2;
-				if (toolStripItem1 != null)
+				EventHandler handler = new EventHandler(m_BringForward_Click);
+				ToolStripItem toolStripItem = this._m_BringForwardCMenu2;
+				if (toolStripItem != null)
 				{
-					toolStripItem1.Click -= val1;
+					toolStripItem.Click -= handler;
 				}
 				this._m_BringForwardCMenu2 = value;
-				toolStripItem1 = this._m_BringForwardCMenu2;
-				if (toolStripItem1 != null)
+				toolStripItem = this._m_BringForwardCMenu2;
+				if (toolStripItem != null)
 				{
-					toolStripItem1.Click += val1;
+					toolStripItem.Click += handler;
 				}
 			}
 		}
@@ -454,17 +454,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_SendBackward_Click);
-				ToolStripItem toolStripItem1 = this._m_SendBackwardCMenu2;
-				if (toolStripItem1 != null)
+				EventHandler handler = new EventHandler(m_SendBackward_Click);
+				ToolStripItem toolStripItem = this._m_SendBackwardCMenu2;
+				if (toolStripItem != null)
 				{
-					toolStripItem1.Click -= val1;
+					toolStripItem.Click -= handler;
 				}
 				this._m_SendBackwardCMenu2 = value;
-				toolStripItem1 = this._m_SendBackwardCMenu2;
-				if (toolStripItem1 != null)
+				toolStripItem = this._m_SendBackwardCMenu2;
+				if (toolStripItem != null)
 				{
-					toolStripItem1.Click += val1;
+					toolStripItem.Click += handler;
 				}
 			}
 		}
@@ -495,17 +495,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_DockRight_Click);
-				RibbonButton ribbonButton1 = this._m_DockTop;
-				if (ribbonButton1 != null)
+				EventHandler handler = new EventHandler(m_DockRight_Click);
+				RibbonButton ribbonButton = this._m_DockTop;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click -= val1;
+					ribbonButton.Click -= handler;
 				}
 				this._m_DockTop = value;
-				ribbonButton1 = this._m_DockTop;
-				if (ribbonButton1 != null)
+				ribbonButton = this._m_DockTop;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click += val1;
+					ribbonButton.Click += handler;
 				}
 			}
 		}
@@ -519,17 +519,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_DockRight_Click);
-				RibbonButton ribbonButton1 = this._m_DockFill;
-				if (ribbonButton1 != null)
+				EventHandler handler = new EventHandler(m_DockRight_Click);
+				RibbonButton ribbonButton = this._m_DockFill;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click -= val1;
+					ribbonButton.Click -= handler;
 				}
 				this._m_DockFill = value;
-				ribbonButton1 = this._m_DockFill;
-				if (ribbonButton1 != null)
+				ribbonButton = this._m_DockFill;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click += val1;
+					ribbonButton.Click += handler;
 				}
 			}
 		}
@@ -543,17 +543,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_DockRight_Click);
-				RibbonButton ribbonButton1 = this._m_DockLeft;
-				if (ribbonButton1 != null)
+				EventHandler handler = new EventHandler(m_DockRight_Click);
+				RibbonButton ribbonButton = this._m_DockLeft;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click -= val1;
+					ribbonButton.Click -= handler;
 				}
 				this._m_DockLeft = value;
-				ribbonButton1 = this._m_DockLeft;
-				if (ribbonButton1 != null)
+				ribbonButton = this._m_DockLeft;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click += val1;
+					ribbonButton.Click += handler;
 				}
 			}
 		}
@@ -567,17 +567,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_DockRight_Click);
-				RibbonButton ribbonButton1 = this._m_DockRight;
-				if (ribbonButton1 != null)
+				EventHandler handler = new EventHandler(m_DockRight_Click);
+				RibbonButton ribbonButton = this._m_DockRight;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click -= val1;
+					ribbonButton.Click -= handler;
 				}
 				this._m_DockRight = value;
-				ribbonButton1 = this._m_DockRight;
-				if (ribbonButton1 != null)
+				ribbonButton = this._m_DockRight;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click += val1;
+					ribbonButton.Click += handler;
 				}
 			}
 		}
@@ -591,17 +591,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_DockRight_Click);
-				RibbonButton ribbonButton1 = this._m_DockBottom;
-				if (ribbonButton1 != null)
+				EventHandler handler = new EventHandler(m_DockRight_Click);
+				RibbonButton ribbonButton = this._m_DockBottom;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click -= val1;
+					ribbonButton.Click -= handler;
 				}
 				this._m_DockBottom = value;
-				ribbonButton1 = this._m_DockBottom;
-				if (ribbonButton1 != null)
+				ribbonButton = this._m_DockBottom;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click += val1;
+					ribbonButton.Click += handler;
 				}
 			}
 		}
@@ -615,17 +615,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_Group_Click);
-				RibbonButton ribbonButton1 = this._m_Group;
-				if (ribbonButton1 != null)
+				EventHandler handler = new EventHandler(m_Group_Click);
+				RibbonButton ribbonButton = this._m_Group;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click -= val1;
+					ribbonButton.Click -= handler;
 				}
 				this._m_Group = value;
-				ribbonButton1 = this._m_Group;
-				if (ribbonButton1 != null)
+				ribbonButton = this._m_Group;
+				if (ribbonButton != null)
 				{
-					ribbonButton1.Click += val1;
+					ribbonButton.Click += handler;
 				}
 			}
 		}
@@ -639,17 +639,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val1 = new EventHandler(m_Group_Click);
-				ToolStripItem toolStripItem1 = this._m_GroupMenu;
-				if (toolStripItem1 != null)
+				EventHandler handler = new EventHandler(m_Group_Click);
+				ToolStripItem toolStripItem = this._m_GroupMenu;
+				if (toolStripItem != null)
 				{
-					toolStripItem1.Click -= val1;
+					toolStripItem.Click -= handler;
 				}
 				this._m_GroupMenu = value;
-				toolStripItem1 = this._m_GroupMenu;
-				if (toolStripItem1 != null)
+				toolStripItem = this._m_GroupMenu;
+				if (toolStripItem != null)
 				{
-					toolStripItem1.Click += val1;
+					toolStripItem.Click += handler;
 				}
 			}
 		}
@@ -679,17 +679,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				ToolStripItemClickedEventHandler val1 = new ToolStripItemClickedEventHandler(m_AlignCMenu_DropDownItemClicked);
-				ToolStripMenuItem toolStripMenuItem1 = this._m_AlignCMenu;
-				if (toolStripMenuItem1 != null)
+				ToolStripItemClickedEventHandler handler = new ToolStripItemClickedEventHandler(m_AlignCMenu_DropDownItemClicked);
+				ToolStripMenuItem toolStripMenuItem = this._m_AlignCMenu;
+				if (toolStripMenuItem != null)
 				{
-					toolStripMenuItem1.DropDownItemClicked -= val1;
+					toolStripMenuItem.DropDownItemClicked -= handler;
 				}
 				this._m_AlignCMenu = value;
-				toolStripMenuItem1 = this._m_AlignCMenu;
-				if (toolStripMenuItem1 != null)
+				toolStripMenuItem = this._m_AlignCMenu;
+				if (toolStripMenuItem != null)
 				{
-					toolStripMenuItem1.DropDownItemClicked += val1;
+					toolStripMenuItem.DropDownItemClicked += handler;
 				}
 			}
 		}
@@ -703,17 +703,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				ToolStripItemClickedEventHandler val1 = new ToolStripItemClickedEventHandler(m_DockCMenu_DropDownItemClicked);
-				ToolStripMenuItem toolStripMenuItem1 = this._m_DockCMenu;
-				if (toolStripMenuItem1 != null)
+				ToolStripItemClickedEventHandler handler = new ToolStripItemClickedEventHandler(m_DockCMenu_DropDownItemClicked);
+				ToolStripMenuItem toolStripMenuItem = this._m_DockCMenu;
+				if (toolStripMenuItem != null)
 				{
-					toolStripMenuItem1.DropDownItemClicked -= val1;
+					toolStripMenuItem.DropDownItemClicked -= handler;
 				}
 				this._m_DockCMenu = value;
-				toolStripMenuItem1 = this._m_DockCMenu;
-				if (toolStripMenuItem1 != null)
+				toolStripMenuItem = this._m_DockCMenu;
+				if (toolStripMenuItem != null)
 				{
-					toolStripMenuItem1.DropDownItemClicked += val1;
+					toolStripMenuItem.DropDownItemClicked += handler;
 				}
 			}
 		}
@@ -740,30 +740,26 @@ namespace TitleEditor
 			// Only RibbonButton entries are mirrored; any other ribbon item in the menu is
 			// skipped. Copying Tag carries the GraphicsAlign value over, so the context item
 			// dispatches exactly like its ribbon button.
-			var enumerator = this.m_AlignMenu.Items.GetEnumerator();
-			while (enumerator.MoveNext())
+			foreach (RibbonItem ribbonItem in this.m_AlignMenu.Items)
 			{
-				RibbonItem ribbonItem = (RibbonItem)enumerator.Current;
 				if (ribbonItem is RibbonButton)
 				{
 					RibbonButton ribbonButton = (RibbonButton)ribbonItem;
 					ToolStripMenuItem toolStripMenuItem = (ToolStripMenuItem)this.m_AlignCMenu.DropDownItems.Add(ribbonButton.Text);
 					toolStripMenuItem.Image = ribbonButton.SmallImage;
-					toolStripMenuItem.Tag = RuntimeHelpers.GetObjectValue(ribbonButton.Tag);
+					toolStripMenuItem.Tag = ribbonButton.Tag;
 				}
 			}
 
 			// Same mirroring for dock entries, carrying the GraphicsDock value in Tag.
-			enumerator = this.m_DockMenu.Items.GetEnumerator();
-			while (enumerator.MoveNext())
+			foreach (RibbonItem ribbonItem in this.m_DockMenu.Items)
 			{
-				RibbonItem ribbonItem2 = (RibbonItem)enumerator.Current;
-				if (ribbonItem2 is RibbonButton)
+				if (ribbonItem is RibbonButton)
 				{
-					RibbonButton ribbonButton2 = (RibbonButton)ribbonItem2;
-					ToolStripMenuItem toolStripMenuItem2 = (ToolStripMenuItem)this.m_DockCMenu.DropDownItems.Add(ribbonButton2.Text);
-					toolStripMenuItem2.Image = ribbonButton2.SmallImage;
-					toolStripMenuItem2.Tag = RuntimeHelpers.GetObjectValue(ribbonButton2.Tag);
+					RibbonButton ribbonButton = (RibbonButton)ribbonItem;
+					ToolStripMenuItem toolStripMenuItem = (ToolStripMenuItem)this.m_DockCMenu.DropDownItems.Add(ribbonButton.Text);
+					toolStripMenuItem.Image = ribbonButton.SmallImage;
+					toolStripMenuItem.Tag = ribbonButton.Tag;
 				}
 			}
 			ctx.Items.Add("-");
@@ -858,11 +854,9 @@ namespace TitleEditor
 		protected void UpdateEnabled(bool enabled)
 		{
 			this.SetGroups(enabled);
-			ToolStripItem[] array = this.m_Menus;
-			// Uses checked arithmetic, so an index overflow throws instead of wrapping.
-			for (int i = 0; i < array.Length; i = checked(i + 1))
+			foreach (ToolStripItem menuItem in this.m_Menus)
 			{
-				array[i].Enabled = enabled;
+				menuItem.Enabled = enabled;
 			}
 		}
 
@@ -872,8 +866,8 @@ namespace TitleEditor
 		/// </summary>
 		private void m_Left_Click(object sender, EventArgs e)
 		{
-            RibbonButton ribbonButton1 = (RibbonButton)sender;
-			this.DoAlign((GraphicsAlign)Conversions.ToInteger(ribbonButton1.Tag));
+            RibbonButton button = (RibbonButton)sender;
+			this.DoAlign((GraphicsAlign)Conversions.ToInteger(button.Tag));
 		}
 
 		private void m_BringForward_Click(object sender, EventArgs e)
@@ -938,10 +932,9 @@ namespace TitleEditor
 				"Location",
 				"Dimensions"
 			}, false);
-			GraphicsObject[] array = this.m_Objects;
-			for (int i = 0; i < array.Length; i = checked(i + 1))
+			foreach (GraphicsObject graphicsObject in this.m_Objects)
 			{
-				array[i].Dock(t);
+				graphicsObject.Dock(t);
 			}
 			this.m_ObjectsManager.DoSelectedObjectsChanged();
 		}
@@ -954,10 +947,9 @@ namespace TitleEditor
 		{
 			// If any selected object is locked, the whole alignment is abandoned before an undo
 			// entry is created. No object moves in that case.
-			GraphicsObject[] array = this.m_Objects;
-			for (int i = 0; i < array.Length; i = checked(i + 1))
+			foreach (GraphicsObject graphicsObject in this.m_Objects)
 			{
-				if (array[i].Locked)
+				if (graphicsObject.Locked)
 				{
 					return;
 				}
@@ -968,25 +960,20 @@ namespace TitleEditor
 			// composition, and each object then shifts by the same offset, so their spacing is
 			// kept. For example, if the extent starts at X=120 and aligns to X=0, every object
 			// moves by -120.
-			GraphicsRectangleF graphicsRectangleF = GraphicsObject.GetExtent(this.m_Objects, true);
-			GraphicsObject graphicsObject;
-			GraphicsRectangleF graphicsRectangleF2 = graphicsCompositionRenderBase.Align(a, graphicsRectangleF);
-			GraphicsObject[] array2 = this.m_Objects;
-			for (int i = 0; i < array2.Length; i = checked(i + 1))
+			GraphicsRectangleF extent = GraphicsObject.GetExtent(this.m_Objects, true);
+			GraphicsRectangleF alignedExtent = graphicsCompositionRenderBase.Align(a, extent);
+			foreach (GraphicsObject graphicsObject in this.m_Objects)
 			{
-				GraphicsObject graphicsObject2 = array2[i];
-				graphicsObject = graphicsObject2;
-				graphicsObject2.X = graphicsObject.X + (graphicsRectangleF2.X - graphicsRectangleF.X);
-				graphicsObject = graphicsObject2;
-				graphicsObject2.Y = graphicsObject.Y + (graphicsRectangleF2.Y - graphicsRectangleF.Y);
+				graphicsObject.X += alignedExtent.X - extent.X;
+				graphicsObject.Y += alignedExtent.Y - extent.Y;
 			}
 			this.m_ObjectsManager.DoSelectedObjectsChanged();
 		}
 
 		private void m_DockRight_Click(object sender, EventArgs e)
 		{
-            RibbonButton ribbonButton1 = (RibbonButton)sender;
-			this.DoDock((GraphicsDock)Conversions.ToInteger(ribbonButton1.Tag));
+            RibbonButton button = (RibbonButton)sender;
+			this.DoDock((GraphicsDock)Conversions.ToInteger(button.Tag));
 		}
 
 		/// <summary>
@@ -1018,28 +1005,25 @@ namespace TitleEditor
 							editorUndo.Begin("CreateGroup");
 							LayerObject layerObject = rootComposition.AddLayer();
 							editorUndo.Add(layerObject, GraphicsEditorChangeType.AddObject);
-							int num = 0;
-							int num2 = checked(allObjects.Length - 1);
+							int index = 0;
 							// Removals are recorded from last to first, so undo can reinsert the
 							// objects in their original order.
-							for (int i = num2; i >= 0; i += -1)
+							for (int i = allObjects.Length - 1; i >= 0; i--)
 							{
 								GraphicsObject graphicsObject = allObjects[i];
 								GraphicsCompositionRenderBase graphicsCompositionRenderBase = (GraphicsCompositionRenderBase)graphicsObject.OwnerComposition;
 								editorUndo.Add(graphicsObject, GraphicsEditorChangeType.RemoveObject);
 							}
-							GraphicsObject[] array = allObjects;
-							for (int i = 0; i < array.Length; i = checked(i + 1))
+							foreach (GraphicsObject graphicsObject in allObjects)
 							{
-								GraphicsObject graphicsObject = array[i];
 								GraphicsCompositionRenderBase graphicsCompositionRenderBase2 = (GraphicsCompositionRenderBase)graphicsObject.OwnerComposition;
 								// Each object is moved into the layer's composition at the next
 								// index, 0, 1, 2 and so on, which keeps the sorted order. The
 								// object returned by MoveTo, not the original, is the one recorded
 								// as added.
-								GraphicsObject graphicsObject2 = graphicsCompositionRenderBase2.MoveTo(graphicsObject, (GraphicsCompositionRenderBase)layerObject.Composition, num);
-								editorUndo.Add(graphicsObject2, GraphicsEditorChangeType.AddObject);
-								num = checked(num + 1);
+								GraphicsObject movedObject = graphicsCompositionRenderBase2.MoveTo(graphicsObject, (GraphicsCompositionRenderBase)layerObject.Composition, index);
+								editorUndo.Add(movedObject, GraphicsEditorChangeType.AddObject);
+								index++;
 							}
 							// CropLayer fits the layer to its contents. Adding the owner's
 							// position then places the layer in the coordinate space of the owning
@@ -1071,14 +1055,14 @@ namespace TitleEditor
 		/// </summary>
 		private void m_AlignCMenu_DropDownItemClicked(object sender, ToolStripItemClickedEventArgs e)
 		{
-			ToolStripItem toolStripItem1 = e.ClickedItem;
-			this.DoAlign((GraphicsAlign)Conversions.ToInteger(toolStripItem1.Tag));
+			ToolStripItem clickedItem = e.ClickedItem;
+			this.DoAlign((GraphicsAlign)Conversions.ToInteger(clickedItem.Tag));
 		}
 
 		private void m_DockCMenu_DropDownItemClicked(object sender, ToolStripItemClickedEventArgs e)
 		{
-			ToolStripItem toolStripItem1 = e.ClickedItem;
-			this.DoDock((GraphicsDock)Conversions.ToInteger(toolStripItem1.Tag));
+			ToolStripItem clickedItem = e.ClickedItem;
+			this.DoDock((GraphicsDock)Conversions.ToInteger(clickedItem.Tag));
 		}
 
 		private C1.Win.C1Ribbon.RibbonButton _m_Left;

@@ -534,13 +534,13 @@ namespace TitleEditor
             {
                 SetGroups(false);
             }
-            var Brush1 = m_Brush;
-            if (Brush1 is not null)
+            var brush = m_Brush;
+            if (brush is not null)
             {
                 // Alpha editing only applies to solid colour, so it is switched off here and
                 // turned back on in the Color case.
                 m_ColorPickerAlphaHost.Enabled = false;
-                switch (Brush1.Type)
+                switch (brush.Type)
                 {
                     case GraphicsEngine.GraphicsBrushType.None:
                         {
@@ -679,9 +679,8 @@ namespace TitleEditor
             cCombo.Items.Clear();
             foreach (object oValue in Enum.GetValues(eEnum.GetType()))
             {
-                object obj = System.Runtime.CompilerServices.RuntimeHelpers.GetObjectValue(oValue);
                 cCombo.Items.Add(Lang.GetText(oValue.ToString()));
-                if (VB.CompilerServices.Conversions.ToInteger(obj) == iValue)
+                if (VB.CompilerServices.Conversions.ToInteger(oValue) == iValue)
                 {
                     cCombo.SelectedIndex = (cCombo.Items.Count - 1);
                 }
@@ -718,8 +717,7 @@ namespace TitleEditor
                 }
                 frm.tAngle.Value = (int)Math.Round(m_Brush.GradientAngle);
                 {
-                    var withBlock1 = frm.gStops;
-                    var items = withBlock1.Items;
+                    var items = frm.gStops.Items;
                     var stops = m_Brush.Stops;
                     int loopTo = stops.Count - 1;
                     for (int loopCounter = 0; loopCounter <= loopTo; loopCounter++)

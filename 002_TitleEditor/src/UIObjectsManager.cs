@@ -1,5 +1,4 @@
 using System;
-using System.Collections;
 using System.Collections.Generic;
 using System.Drawing;
 using System.Runtime.CompilerServices;
@@ -60,35 +59,35 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				KeyEventHandler val = new KeyEventHandler(m_RenderTarget_KeyDown);
-				PreviewKeyDownEventHandler val2 = new PreviewKeyDownEventHandler(m_RenderTarget_PreviewKeyDown);
-				MouseEventHandler val3 = new MouseEventHandler(m_RenderTarget_MouseDown);
-				MouseEventHandler val4 = new MouseEventHandler(m_RenderTarget_MouseMove);
-				MouseEventHandler val5 = new MouseEventHandler(m_RenderTarget_MouseUp);
-				KeyPressEventHandler val6 = new KeyPressEventHandler(m_RenderTarget_KeyPress);
-				MouseEventHandler val7 = new MouseEventHandler(m_RenderTarget_MouseDoubleClick);
+				KeyEventHandler keyDownHandler = new KeyEventHandler(m_RenderTarget_KeyDown);
+				PreviewKeyDownEventHandler previewKeyDownHandler = new PreviewKeyDownEventHandler(m_RenderTarget_PreviewKeyDown);
+				MouseEventHandler mouseDownHandler = new MouseEventHandler(m_RenderTarget_MouseDown);
+				MouseEventHandler mouseMoveHandler = new MouseEventHandler(m_RenderTarget_MouseMove);
+				MouseEventHandler mouseUpHandler = new MouseEventHandler(m_RenderTarget_MouseUp);
+				KeyPressEventHandler keyPressHandler = new KeyPressEventHandler(m_RenderTarget_KeyPress);
+				MouseEventHandler mouseDoubleClickHandler = new MouseEventHandler(m_RenderTarget_MouseDoubleClick);
 				UIRenderTarget uIRenderTarget = _m_RenderTarget;
 				if (uIRenderTarget != null)
 				{
-					uIRenderTarget.KeyDown -= val;
-					uIRenderTarget.PreviewKeyDown -= val2;
-					uIRenderTarget.MouseDown -= val3;
-					uIRenderTarget.MouseMove -= val4;
-					uIRenderTarget.MouseUp -= val5;
-					uIRenderTarget.KeyPress -= val6;
-					uIRenderTarget.MouseDoubleClick -= val7;
+					uIRenderTarget.KeyDown -= keyDownHandler;
+					uIRenderTarget.PreviewKeyDown -= previewKeyDownHandler;
+					uIRenderTarget.MouseDown -= mouseDownHandler;
+					uIRenderTarget.MouseMove -= mouseMoveHandler;
+					uIRenderTarget.MouseUp -= mouseUpHandler;
+					uIRenderTarget.KeyPress -= keyPressHandler;
+					uIRenderTarget.MouseDoubleClick -= mouseDoubleClickHandler;
 				}
 				_m_RenderTarget = value;
 				uIRenderTarget = _m_RenderTarget;
 				if (uIRenderTarget != null)
 				{
-					uIRenderTarget.KeyDown += val;
-					uIRenderTarget.PreviewKeyDown += val2;
-					uIRenderTarget.MouseDown += val3;
-					uIRenderTarget.MouseMove += val4;
-					uIRenderTarget.MouseUp += val5;
-					uIRenderTarget.KeyPress += val6;
-					uIRenderTarget.MouseDoubleClick += val7;
+					uIRenderTarget.KeyDown += keyDownHandler;
+					uIRenderTarget.PreviewKeyDown += previewKeyDownHandler;
+					uIRenderTarget.MouseDown += mouseDownHandler;
+					uIRenderTarget.MouseMove += mouseMoveHandler;
+					uIRenderTarget.MouseUp += mouseUpHandler;
+					uIRenderTarget.KeyPress += keyPressHandler;
+					uIRenderTarget.MouseDoubleClick += mouseDoubleClickHandler;
 				}
 			}
 		}
@@ -102,44 +101,44 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				KeyEventHandler val = new KeyEventHandler(m_RenderTarget_KeyDown);
-				KeyPressEventHandler val2 = new KeyPressEventHandler(m_RenderTarget_KeyPress);
-				UIObjectList.VisibilityChangedEventHandler val3 = new UIObjectList.VisibilityChangedEventHandler(m_Objects_VisibilityChanged);
-				UIObjectList.ObjectClickEventHandler val4 = new UIObjectList.ObjectClickEventHandler(m_Objects_ObjectClick);
-				UIObjectList.ObjectClickUpEventHandler val5 = new UIObjectList.ObjectClickUpEventHandler(m_ObjectsList_ObjectClickUp);
-				UIObjectList.ObjectDraggedEventHandler val6 = new UIObjectList.ObjectDraggedEventHandler(m_ObjectsList_ObjectDragged);
-				UIObjectList.ObjectNameChangedEventHandler val7 = new UIObjectList.ObjectNameChangedEventHandler(m_ObjectsList_ObjectNameChanged);
-				UIObjectList.MenuClickEventHandler val8 = new UIObjectList.MenuClickEventHandler(m_ObjectsList_MenuClick);
-				EventHandler val9 = new EventHandler(m_ObjectsList_SizeChanged);
-				PreviewKeyDownEventHandler val10 = new PreviewKeyDownEventHandler(m_RenderTarget_PreviewKeyDown);
+				KeyEventHandler keyDownHandler = new KeyEventHandler(m_RenderTarget_KeyDown);
+				KeyPressEventHandler keyPressHandler = new KeyPressEventHandler(m_RenderTarget_KeyPress);
+				UIObjectList.VisibilityChangedEventHandler visibilityChangedHandler = new UIObjectList.VisibilityChangedEventHandler(m_Objects_VisibilityChanged);
+				UIObjectList.ObjectClickEventHandler objectClickHandler = new UIObjectList.ObjectClickEventHandler(m_Objects_ObjectClick);
+				UIObjectList.ObjectClickUpEventHandler objectClickUpHandler = new UIObjectList.ObjectClickUpEventHandler(m_ObjectsList_ObjectClickUp);
+				UIObjectList.ObjectDraggedEventHandler objectDraggedHandler = new UIObjectList.ObjectDraggedEventHandler(m_ObjectsList_ObjectDragged);
+				UIObjectList.ObjectNameChangedEventHandler objectNameChangedHandler = new UIObjectList.ObjectNameChangedEventHandler(m_ObjectsList_ObjectNameChanged);
+				UIObjectList.MenuClickEventHandler menuClickHandler = new UIObjectList.MenuClickEventHandler(m_ObjectsList_MenuClick);
+				EventHandler sizeChangedHandler = new EventHandler(m_ObjectsList_SizeChanged);
+				PreviewKeyDownEventHandler previewKeyDownHandler = new PreviewKeyDownEventHandler(m_RenderTarget_PreviewKeyDown);
 				UIObjectList uIObjectList = _m_ObjectsList;
 				if (uIObjectList != null)
 				{
-					uIObjectList.PreviewKeyDown -= val10;
-					uIObjectList.KeyDown -= val;
-					uIObjectList.KeyPress -= val2;
-					uIObjectList.VisibilityChanged -= val3;
-					uIObjectList.ObjectClick -= val4;
-					uIObjectList.ObjectClickUp -= val5;
-					uIObjectList.ObjectDragged -= val6;
-					uIObjectList.ObjectNameChanged -= val7;
-					uIObjectList.MenuClick -= val8;
-					uIObjectList.SizeChanged -= val9;
+					uIObjectList.PreviewKeyDown -= previewKeyDownHandler;
+					uIObjectList.KeyDown -= keyDownHandler;
+					uIObjectList.KeyPress -= keyPressHandler;
+					uIObjectList.VisibilityChanged -= visibilityChangedHandler;
+					uIObjectList.ObjectClick -= objectClickHandler;
+					uIObjectList.ObjectClickUp -= objectClickUpHandler;
+					uIObjectList.ObjectDragged -= objectDraggedHandler;
+					uIObjectList.ObjectNameChanged -= objectNameChangedHandler;
+					uIObjectList.MenuClick -= menuClickHandler;
+					uIObjectList.SizeChanged -= sizeChangedHandler;
 				}
 				_m_ObjectsList = value;
 				uIObjectList = _m_ObjectsList;
 				if (uIObjectList != null)
 				{
-					uIObjectList.PreviewKeyDown += val10;
-					uIObjectList.KeyDown += val;
-					uIObjectList.KeyPress += val2;
-					uIObjectList.VisibilityChanged += val3;
-					uIObjectList.ObjectClick += val4;
-					uIObjectList.ObjectClickUp += val5;
-					uIObjectList.ObjectDragged += val6;
-					uIObjectList.ObjectNameChanged += val7;
-					uIObjectList.MenuClick += val8;
-					uIObjectList.SizeChanged += val9;
+					uIObjectList.PreviewKeyDown += previewKeyDownHandler;
+					uIObjectList.KeyDown += keyDownHandler;
+					uIObjectList.KeyPress += keyPressHandler;
+					uIObjectList.VisibilityChanged += visibilityChangedHandler;
+					uIObjectList.ObjectClick += objectClickHandler;
+					uIObjectList.ObjectClickUp += objectClickUpHandler;
+					uIObjectList.ObjectDragged += objectDraggedHandler;
+					uIObjectList.ObjectNameChanged += objectNameChangedHandler;
+					uIObjectList.MenuClick += menuClickHandler;
+					uIObjectList.SizeChanged += sizeChangedHandler;
 				}
 			}
 		}
@@ -302,32 +301,32 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				GraphicsUserInterface.UndoUpdatedEventHandler val = new GraphicsUserInterface.UndoUpdatedEventHandler(m_UI_UndoUpdated);
-				GraphicsUserInterface.UndoAppliedEventHandler val2 = new GraphicsUserInterface.UndoAppliedEventHandler(m_UI_UndoApplied);
-				GraphicsUserInterface.ObjectsChangedEventHandler val3 = new GraphicsUserInterface.ObjectsChangedEventHandler(m_UI_ObjectsChanged);
-				GraphicsUserInterface.ShowConfirmationEventHandler val4 = new GraphicsUserInterface.ShowConfirmationEventHandler(m_UI_ShowConfirmation);
-				GraphicsUserInterface.ShowErrorEventHandler val5 = new GraphicsUserInterface.ShowErrorEventHandler(m_UI_ShowError);
-				GraphicsUserInterface.ObjectsEditedEventHandler val6 = new GraphicsUserInterface.ObjectsEditedEventHandler(m_UI_ObjectsEdited);
+				GraphicsUserInterface.UndoUpdatedEventHandler undoUpdatedHandler = new GraphicsUserInterface.UndoUpdatedEventHandler(m_UI_UndoUpdated);
+				GraphicsUserInterface.UndoAppliedEventHandler undoAppliedHandler = new GraphicsUserInterface.UndoAppliedEventHandler(m_UI_UndoApplied);
+				GraphicsUserInterface.ObjectsChangedEventHandler objectsChangedHandler = new GraphicsUserInterface.ObjectsChangedEventHandler(m_UI_ObjectsChanged);
+				GraphicsUserInterface.ShowConfirmationEventHandler showConfirmationHandler = new GraphicsUserInterface.ShowConfirmationEventHandler(m_UI_ShowConfirmation);
+				GraphicsUserInterface.ShowErrorEventHandler showErrorHandler = new GraphicsUserInterface.ShowErrorEventHandler(m_UI_ShowError);
+				GraphicsUserInterface.ObjectsEditedEventHandler objectsEditedHandler = new GraphicsUserInterface.ObjectsEditedEventHandler(m_UI_ObjectsEdited);
 				GraphicsUserInterface uI = _m_UI;
 				if (uI != null)
 				{
-					uI.UndoUpdated -= val;
-					uI.UndoApplied -= val2;
-					uI.ObjectsChanged -= val3;
-					uI.ShowConfirmation -= val4;
-					uI.ShowError -= val5;
-					uI.ObjectsEdited -= val6;
+					uI.UndoUpdated -= undoUpdatedHandler;
+					uI.UndoApplied -= undoAppliedHandler;
+					uI.ObjectsChanged -= objectsChangedHandler;
+					uI.ShowConfirmation -= showConfirmationHandler;
+					uI.ShowError -= showErrorHandler;
+					uI.ObjectsEdited -= objectsEditedHandler;
 				}
 				_m_UI = value;
 				uI = _m_UI;
 				if (uI != null)
 				{
-					uI.UndoUpdated += val;
-					uI.UndoApplied += val2;
-					uI.ObjectsChanged += val3;
-					uI.ShowConfirmation += val4;
-					uI.ShowError += val5;
-					uI.ObjectsEdited += val6;
+					uI.UndoUpdated += undoUpdatedHandler;
+					uI.UndoApplied += undoAppliedHandler;
+					uI.ObjectsChanged += objectsChangedHandler;
+					uI.ShowConfirmation += showConfirmationHandler;
+					uI.ShowError += showErrorHandler;
+					uI.ObjectsEdited += objectsEditedHandler;
 				}
 			}
 		}
@@ -341,20 +340,20 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler value2 = new EventHandler(m_Undo_DropDown);
-				EventHandler value3 = new EventHandler(m_Undo_Click);
+				EventHandler dropDownHandler = new EventHandler(m_Undo_DropDown);
+				EventHandler clickHandler = new EventHandler(m_Undo_Click);
 				RibbonSplitButton ribbonSplitButton = _m_Undo;
 				if (ribbonSplitButton != null)
 				{
-					((RibbonDropDownBase)ribbonSplitButton).DropDown -= value2;
-					ribbonSplitButton.Click -= value3;
+					((RibbonDropDownBase)ribbonSplitButton).DropDown -= dropDownHandler;
+					ribbonSplitButton.Click -= clickHandler;
 				}
 				_m_Undo = value;
 				ribbonSplitButton = _m_Undo;
 				if (ribbonSplitButton != null)
 				{
-					((RibbonDropDownBase)ribbonSplitButton).DropDown += value2;
-					ribbonSplitButton.Click += value3;
+					((RibbonDropDownBase)ribbonSplitButton).DropDown += dropDownHandler;
+					ribbonSplitButton.Click += clickHandler;
 				}
 			}
 		}
@@ -370,20 +369,20 @@ namespace TitleEditor
 			{
 				// Redo buttons use the same dropdown handler as undo. ConfigureUndoDropdown
 				// decides by button instance.
-				EventHandler val = new EventHandler(m_Undo_DropDown);
-				EventHandler val2 = new EventHandler(m_Redo_Click);
+				EventHandler dropDownHandler = new EventHandler(m_Undo_DropDown);
+				EventHandler clickHandler = new EventHandler(m_Redo_Click);
 				RibbonSplitButton ribbonSplitButton = _m_Redo;
 				if (ribbonSplitButton != null)
 				{
-					((RibbonDropDownBase)ribbonSplitButton).DropDown -= val;
-					ribbonSplitButton.Click -= val2;
+					((RibbonDropDownBase)ribbonSplitButton).DropDown -= dropDownHandler;
+					ribbonSplitButton.Click -= clickHandler;
 				}
 				_m_Redo = value;
 				ribbonSplitButton = _m_Redo;
 				if (ribbonSplitButton != null)
 				{
-					((RibbonDropDownBase)ribbonSplitButton).DropDown += val;
-					ribbonSplitButton.Click += val2;
+					((RibbonDropDownBase)ribbonSplitButton).DropDown += dropDownHandler;
+					ribbonSplitButton.Click += clickHandler;
 				}
 			}
 		}
@@ -471,20 +470,20 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val = new EventHandler(m_Undo_DropDown);
-				EventHandler val2 = new EventHandler(m_Undo_Click);
+				EventHandler dropDownHandler = new EventHandler(m_Undo_DropDown);
+				EventHandler clickHandler = new EventHandler(m_Undo_Click);
 				RibbonSplitButton ribbonSplitButton = _m_UndoBig;
 				if (ribbonSplitButton != null)
 				{
-					((RibbonDropDownBase)ribbonSplitButton).DropDown -= val;
-					ribbonSplitButton.Click -= val2;
+					((RibbonDropDownBase)ribbonSplitButton).DropDown -= dropDownHandler;
+					ribbonSplitButton.Click -= clickHandler;
 				}
 				_m_UndoBig = value;
 				ribbonSplitButton = _m_UndoBig;
 				if (ribbonSplitButton != null)
 				{
-					((RibbonDropDownBase)ribbonSplitButton).DropDown += val;
-					ribbonSplitButton.Click += val2;
+					((RibbonDropDownBase)ribbonSplitButton).DropDown += dropDownHandler;
+					ribbonSplitButton.Click += clickHandler;
 				}
 			}
 		}
@@ -498,20 +497,20 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler val = new EventHandler(m_Undo_DropDown);
-				EventHandler val2 = new EventHandler(m_Redo_Click);
+				EventHandler dropDownHandler = new EventHandler(m_Undo_DropDown);
+				EventHandler clickHandler = new EventHandler(m_Redo_Click);
 				RibbonSplitButton ribbonSplitButton = _m_RedoBig;
 				if (ribbonSplitButton != null)
 				{
-					((RibbonDropDownBase)ribbonSplitButton).DropDown -= val;
-					ribbonSplitButton.Click -= val2;
+					((RibbonDropDownBase)ribbonSplitButton).DropDown -= dropDownHandler;
+					ribbonSplitButton.Click -= clickHandler;
 				}
 				_m_RedoBig = value;
 				ribbonSplitButton = _m_RedoBig;
 				if (ribbonSplitButton != null)
 				{
-					((RibbonDropDownBase)ribbonSplitButton).DropDown += val;
-					ribbonSplitButton.Click += val2;
+					((RibbonDropDownBase)ribbonSplitButton).DropDown += dropDownHandler;
+					ribbonSplitButton.Click += clickHandler;
 				}
 			}
 		}
@@ -728,7 +727,7 @@ namespace TitleEditor
 		{
 			LayerObject firstSelectedLayer = GetFirstSelectedLayer();
 			GraphicsEditor result;
-			if ((GraphicsProperties)firstSelectedLayer != (GraphicsProperties)null)
+			if (firstSelectedLayer != null)
 			{
 				result = firstSelectedLayer.Composition.Editor;
 			}
@@ -814,7 +813,7 @@ namespace TitleEditor
 		{
 			// Keys.Left through Keys.Down are 37 to 40, so this marks the arrow keys as input
 			// keys. Without it, Windows Forms uses them to move focus and KeyDown never sees them.
-			if ((uint)((int)e.KeyCode - 37) <= 3u)
+			if (e.KeyCode >= Keys.Left && e.KeyCode <= Keys.Down)
 			{
 				e.IsInputKey = true;
 			}
@@ -899,35 +898,12 @@ namespace TitleEditor
 					}
 				}
 			}
-			IEnumerator enumerator = m_Composition.Editor.SelectedObjects.GetEnumerator();
-			try
+			foreach (LayerObject layerObject in m_Composition.Editor.SelectedObjects)
 			{
-				while (enumerator.MoveNext())
+				m_ObjectsList.SelectObject(layerObject);
+				foreach (GraphicsObject graphicsObject in layerObject.Composition.Editor.SelectedObjects)
 				{
-					LayerObject layerObject = (LayerObject)enumerator.Current;
-					m_ObjectsList.SelectObject(layerObject);
-					IEnumerator enumerator2 = layerObject.Composition.Editor.SelectedObjects.GetEnumerator();
-					try
-					{
-						while (enumerator2.MoveNext())
-						{
-							m_ObjectsList.SelectObject((GraphicsObject)enumerator2.Current);
-						}
-					}
-					finally
-					{
-						if (enumerator2 is IDisposable)
-						{
-							(enumerator2 as IDisposable).Dispose();
-						}
-					}
-				}
-			}
-			finally
-			{
-				if (enumerator is IDisposable)
-				{
-					(enumerator as IDisposable).Dispose();
+					m_ObjectsList.SelectObject(graphicsObject);
 				}
 			}
 			DoSelectedObjectsChanged();
@@ -949,23 +925,11 @@ namespace TitleEditor
 			GraphicsObject[] selectedLayers = m_ObjectsList.SelectedLayers;
 			foreach (GraphicsObject graphicsObject in selectedLayers)
 			{
-				IEnumerator enumerator2 = ((LayerObject)graphicsObject).Composition.Editor.SelectedObjects.GetEnumerator();
-				try
+				foreach (GraphicsObject selectedObject in ((LayerObject)graphicsObject).Composition.Editor.SelectedObjects)
 				{
-					while (enumerator2.MoveNext())
+					if (t.IsAssignableFrom(selectedObject.GetType()))
 					{
-						GraphicsObject graphicsObject2 = (GraphicsObject)enumerator2.Current;
-						if (t.IsAssignableFrom(graphicsObject2.GetType()))
-						{
-							list.Add(graphicsObject2);
-						}
-					}
-				}
-				finally
-				{
-					if (enumerator2 is IDisposable)
-					{
-						(enumerator2 as IDisposable).Dispose();
+						list.Add(selectedObject);
 					}
 				}
 			}
@@ -986,16 +950,16 @@ namespace TitleEditor
 		{
 			List<LayerObject> list = new List<LayerObject>();
 			LayerObject firstSelectedLayer = GetFirstSelectedLayer();
-			if ((GraphicsProperties)firstSelectedLayer != (GraphicsProperties)null)
+			if (firstSelectedLayer != null)
 			{
 				list.Add(firstSelectedLayer);
 			}
 			GraphicsObject[] objects = m_Composition.Objects;
-			for (int num = checked(objects.Length - 1); num >= 0; num = checked(num + -1))
+			for (int i = objects.Length - 1; i >= 0; i--)
 			{
-				if (objects[num] is LayerObject)
+				if (objects[i] is LayerObject)
 				{
-					list.Add((LayerObject)objects[num]);
+					list.Add((LayerObject)objects[i]);
 				}
 			}
 			return list.ToArray();
@@ -1065,19 +1029,19 @@ namespace TitleEditor
 			// value is out of int range, instead of wrapping.
 			checked
 			{
-				float num2 = c.Height;
-				float num3 = c.Width;
-				num3 *= dst.PanZoom.Z;
-				num2 *= dst.PanZoom.Z;
-				p.X = (int)Math.Round((float)p.X - ((float)c.Width - num3) / 2f);
-				p.Y = (int)Math.Round((float)p.Y - ((float)c.Height - num2) / 2f);
+				float scaledHeight = c.Height;
+				float scaledWidth = c.Width;
+				scaledWidth *= dst.PanZoom.Z;
+				scaledHeight *= dst.PanZoom.Z;
+				p.X = (int)Math.Round((float)p.X - ((float)c.Width - scaledWidth) / 2f);
+				p.Y = (int)Math.Round((float)p.Y - ((float)c.Height - scaledHeight) / 2f);
 				// Dividing by size minus one makes the last pixel map to 1.0, so the far edge
 				// lands on the last surface pixel. Points in the margin give fractions below 0 or
 				// above 1.
-				float num4 = p.X / (num3 - 1f);
-				float num5 = p.Y / (num2 - 1f);
-				p.X = (int)Math.Round(num4 * (float)(dst.Surface.Size.Width - 1));
-				p.Y = (int)Math.Round(num5 * (float)(dst.Surface.Size.Height - 1));
+				float fractionX = p.X / (scaledWidth - 1f);
+				float fractionY = p.Y / (scaledHeight - 1f);
+				p.X = (int)Math.Round(fractionX * (float)(dst.Surface.Size.Width - 1));
+				p.Y = (int)Math.Round(fractionY * (float)(dst.Surface.Size.Height - 1));
 				p.X = (int)Math.Round((float)p.X + dst.PanZoom.X);
 				p.Y = (int)Math.Round((float)p.Y + dst.PanZoom.Y);
 				return p;
@@ -1088,16 +1052,16 @@ namespace TitleEditor
 		{
 			Point point = ConvertPoint(e.Location);
 			GraphicsVector2 graphicsVector = new GraphicsVector2((float)point.X, (float)point.Y);
-			bool num = UIHelper.IsShiftKey();
+			bool shiftKey = UIHelper.IsShiftKey();
 			// While over the label notch, movement goes to the root editor only and the position
 			// label is not updated.
 			if (m_Composition.Editor.LabelNotchHitTest(graphicsVector))
 			{
-				m_Composition.Editor.MouseMove(graphicsVector, num);
+				m_Composition.Editor.MouseMove(graphicsVector, shiftKey);
 				return;
 			}
 			LayerObject firstSelectedLayer = GetFirstSelectedLayer();
-			if ((GraphicsProperties)firstSelectedLayer != (GraphicsProperties)null)
+			if (firstSelectedLayer != null)
 			{
 				GraphicsVector2 graphicsVector2 = graphicsVector;
 				if (firstSelectedLayer.ConvertPoint(ref graphicsVector2))
@@ -1105,9 +1069,9 @@ namespace TitleEditor
 					m_Position.Text = Conversions.ToString(graphicsVector2.X) + "," + Conversions.ToString(graphicsVector2.Y);
 					// If the layer editor does not consume the move, the root editor gets the
 					// untransformed point.
-					if (!firstSelectedLayer.Composition.Editor.MouseMove(graphicsVector2, num))
+					if (!firstSelectedLayer.Composition.Editor.MouseMove(graphicsVector2, shiftKey))
 					{
-						m_Composition.Editor.MouseMove(graphicsVector, num);
+						m_Composition.Editor.MouseMove(graphicsVector, shiftKey);
 					}
 				}
 			}
@@ -1118,7 +1082,7 @@ namespace TitleEditor
 			// Mouse-up goes to the selected layer's editor first and then always to the root
 			// editor, so a drag started in either one is ended.
 			LayerObject firstSelectedLayer = GetFirstSelectedLayer();
-			if ((GraphicsProperties)firstSelectedLayer != (GraphicsProperties)null)
+			if (firstSelectedLayer != null)
 			{
 				firstSelectedLayer.Composition.Editor.MouseUp(UIHelper.IsShiftKey(), UIHelper.IsCtrlKey());
 				m_ObjectsList.UpdateItems();
@@ -1129,13 +1093,13 @@ namespace TitleEditor
 			// and a menu has been set up.
 			if (e.Button == MouseButtons.Right)
 			{
-				ShowContextMenu(RuntimeHelpers.GetObjectValue(sender), e);
+				ShowContextMenu(sender, e);
 			}
 		}
 
 		protected void ShowContextMenu(object sender, MouseEventArgs e)
 		{
-			if ((GraphicsProperties)GetFirstSelectedLayer() != (GraphicsProperties)null && m_ContextMenu != null)
+			if (GetFirstSelectedLayer() != null && m_ContextMenu != null)
 			{
 				m_ContextMenu.Show((Control)sender, e.Location);
 			}
@@ -1166,7 +1130,7 @@ namespace TitleEditor
 		private void m_RemoveLayer_Click(object sender, EventArgs e)
 		{
 			LayerObject firstSelectedLayer = GetFirstSelectedLayer();
-			if ((GraphicsProperties)firstSelectedLayer != (GraphicsProperties)null)
+			if (firstSelectedLayer != null)
 			{
 				// At least one layer must remain. The last layer is never removed; an error is
 				// shown instead.
@@ -1205,7 +1169,7 @@ namespace TitleEditor
 		{
 			Point point = ConvertPoint(e.Location);
 			LayerObject firstSelectedLayer = GetFirstSelectedLayer();
-			if ((GraphicsProperties)firstSelectedLayer != (GraphicsProperties)null)
+			if (firstSelectedLayer != null)
 			{
 				GraphicsVector2 graphicsVector = new GraphicsVector2((float)point.X, (float)point.Y);
 				if (firstSelectedLayer.ConvertPoint(ref graphicsVector))
@@ -1214,7 +1178,7 @@ namespace TitleEditor
 					// Text, ticker and QR objects open a text input window instead of the editor's
 					// double-click. Any earlier window is closed first, so at most one is open at
 					// a time.
-					if ((GraphicsProperties)graphicsObject != (GraphicsProperties)null && ((graphicsObject is Text3DObject) | (graphicsObject is TickerObject) | (graphicsObject is QRObject)))
+					if (graphicsObject != null && ((graphicsObject is Text3DObject) | (graphicsObject is TickerObject) | (graphicsObject is QRObject)))
 					{
 						if (m_TextInput != null)
 						{
@@ -1326,7 +1290,7 @@ namespace TitleEditor
 		{
 			LayerObject firstSelectedLayer = GetFirstSelectedLayer();
 			GraphicsEditorUndo result;
-			if ((GraphicsProperties)firstSelectedLayer != (GraphicsProperties)null)
+			if (firstSelectedLayer != null)
 			{
 				result = ((GraphicsComposition)firstSelectedLayer.OwnerComposition.GetRootComposition()).Undo;
 			}
@@ -1351,27 +1315,16 @@ namespace TitleEditor
 				// Undo and redo split buttons share this DropDown handler, so the button instance
 				// decides whether the list shows undo or redo entries and which click handler they
 				// get.
-				if ((object)rb == (object)m_Redo || (object)rb == (object)m_RedoBig)
+				if (rb == m_Redo || rb == m_RedoBig)
 				{
 					editorUndo = editorUndo.GetRedo();
 					value = RedoItemClick;
 				}
 				// Handlers are detached from the old items before they are cleared, so each
 				// rebuild leaves no stale subscriptions.
-				IEnumerator enumerator = ((RibbonDropDownBase)rb).Items.GetEnumerator();
-				try
+				foreach (RibbonButton item in ((RibbonDropDownBase)rb).Items)
 				{
-					while (enumerator.MoveNext())
-					{
-						((RibbonButton)enumerator.Current).Click -= value;
-					}
-				}
-				finally
-				{
-					if (enumerator is IDisposable)
-					{
-						(enumerator as IDisposable).Dispose();
-					}
+					item.Click -= value;
 				}
 				((RibbonDropDownBase)rb).Items.Clear();
 				if (editorUndo != null)
@@ -1496,13 +1449,13 @@ namespace TitleEditor
 		private void m_Cut_Click(object sender, EventArgs e)
 		{
 			LayerObject firstSelectedLayer = GetFirstSelectedLayer();
-			if ((GraphicsProperties)firstSelectedLayer != (GraphicsProperties)null)
+			if (firstSelectedLayer != null)
 			{
 				GraphicsEditor graphicsEditor = firstSelectedLayer.Composition.Editor;
 				// One handler serves cut, copy and paste from the ribbon, the large ribbon and the
 				// context menu. The sender decides the action, and any sender that is not a cut or
 				// copy item pastes.
-				if (RuntimeHelpers.GetObjectValue(m_Cut) == RuntimeHelpers.GetObjectValue(sender) || RuntimeHelpers.GetObjectValue(m_CutBig) == RuntimeHelpers.GetObjectValue(sender) || RuntimeHelpers.GetObjectValue(m_CutMenu) == RuntimeHelpers.GetObjectValue(sender))
+				if (m_Cut == sender || m_CutBig == sender || m_CutMenu == sender)
 				{
 					// With no objects selected inside the layer, the command acts on the layer
 					// itself through the root editor.
@@ -1519,7 +1472,7 @@ namespace TitleEditor
 					}
 					graphicsEditor.Cut();
 				}
-				else if (RuntimeHelpers.GetObjectValue(m_Copy) == RuntimeHelpers.GetObjectValue(sender) || RuntimeHelpers.GetObjectValue(m_CopyBig) == RuntimeHelpers.GetObjectValue(sender) || RuntimeHelpers.GetObjectValue(m_CopyMenu) == RuntimeHelpers.GetObjectValue(sender))
+				else if (m_Copy == sender || m_CopyBig == sender || m_CopyMenu == sender)
 				{
 					if (GetSelectedObjects().Length == 0)
 					{
@@ -1542,9 +1495,9 @@ namespace TitleEditor
 			GraphicsObject destObject = e.DestObject;
 			// Only the first source object decides the source composition and the layer-or-object
 			// branch. All dragged objects are assumed to share that owner.
-			GraphicsCompositionRenderBase graphicsCompositionRenderBase = (GraphicsCompositionRenderBase)srcObjects[0].OwnerComposition;
-			GraphicsCompositionRenderBase graphicsCompositionRenderBase2 = (GraphicsCompositionRenderBase)destObject.OwnerComposition;
-			int num = destObject.ZIndex;
+			GraphicsCompositionRenderBase srcComposition = (GraphicsCompositionRenderBase)srcObjects[0].OwnerComposition;
+			GraphicsCompositionRenderBase destComposition = (GraphicsCompositionRenderBase)destObject.OwnerComposition;
+			int index = destObject.ZIndex;
 			// Dropping an object on a layer moves it into that layer's own composition at index 0.
 			// Dropping it on its own layer changes nothing, so the method returns before an undo
 			// step is opened.
@@ -1552,9 +1505,9 @@ namespace TitleEditor
 			{
 				if (!(srcObjects[0] is LayerObject))
 				{
-					graphicsCompositionRenderBase2 = ((LayerObject)destObject).Composition;
-					num = 0;
-					if ((object)graphicsCompositionRenderBase == (object)graphicsCompositionRenderBase2)
+					destComposition = ((LayerObject)destObject).Composition;
+					index = 0;
+					if ((object)srcComposition == (object)destComposition)
 					{
 						return;
 					}
@@ -1562,9 +1515,9 @@ namespace TitleEditor
 			}
 			else if (srcObjects[0] is LayerObject)
 			{
-				graphicsCompositionRenderBase2 = graphicsCompositionRenderBase;
+				destComposition = srcComposition;
 				destObject = destObject.OwnerComposition.GetOwner();
-				num = destObject.ZIndex;
+				index = destObject.ZIndex;
 			}
 			// The undo step is opened before any change and committed only after the selection is
 			// rebuilt. A delete/insert pair for a move across compositions, or an index change
@@ -1576,37 +1529,35 @@ namespace TitleEditor
 			m_Instance.Factory.Device.GetUserInterface().BeginObjectsUpdating();
 			try
 			{
-				if ((object)graphicsCompositionRenderBase != (object)graphicsCompositionRenderBase2)
+				if ((object)srcComposition != (object)destComposition)
 				{
-					GraphicsObject[] array = srcObjects;
-					foreach (GraphicsObject graphicsObject in array)
+					foreach (GraphicsObject graphicsObject in srcObjects)
 					{
 						editorUndo.Add(graphicsObject, GraphicsEditorChangeType.RemoveObject);
 						// The object is unselected in its old editor before the move, and the
 						// object returned by MoveTo is selected afterwards. The undo insert entry
 						// refers to that returned object, not the original.
-						graphicsCompositionRenderBase.Editor.UnselectObject(graphicsObject);
-						GraphicsObject graphicsObject2 = graphicsCompositionRenderBase.MoveTo(graphicsObject, graphicsCompositionRenderBase2, num);
-						editorUndo.Add(graphicsObject2, GraphicsEditorChangeType.AddObject);
-						graphicsCompositionRenderBase2.Editor.SelectObject(graphicsObject2);
+						srcComposition.Editor.UnselectObject(graphicsObject);
+						GraphicsObject movedObject = srcComposition.MoveTo(graphicsObject, destComposition, index);
+						editorUndo.Add(movedObject, GraphicsEditorChangeType.AddObject);
+						destComposition.Editor.SelectObject(movedObject);
 						// Consecutive indices keep the dragged objects in their original relative
 						// order at the drop point.
-						num = checked(num + 1);
+						index++;
 					}
-					LayerObject layerObject = (LayerObject)graphicsCompositionRenderBase2.GetOwner();
-					if ((GraphicsProperties)layerObject != (GraphicsProperties)null)
+					LayerObject layerObject = (LayerObject)destComposition.GetOwner();
+					if (layerObject != null)
 					{
 						SelectSingleLayer(layerObject);
 					}
 				}
 				else
 				{
-					GraphicsObject[] array2 = srcObjects;
-					foreach (GraphicsObject graphicsObject3 in array2)
+					foreach (GraphicsObject graphicsObject in srcObjects)
 					{
-						editorUndo.Add(graphicsObject3, GraphicsEditorChangeType.MoveObject);
-						graphicsObject3.ZIndex = num;
-						num = checked(num + 1);
+						editorUndo.Add(graphicsObject, GraphicsEditorChangeType.MoveObject);
+						graphicsObject.ZIndex = index;
+						index++;
 					}
 				}
 			}
@@ -1642,7 +1593,7 @@ namespace TitleEditor
 
 		private void m_ObjectsList_MenuClick(object sender, MouseEventArgs e)
 		{
-			ShowContextMenu(RuntimeHelpers.GetObjectValue(sender), e);
+			ShowContextMenu(sender, e);
 		}
 
 		/// <summary>
@@ -1671,7 +1622,7 @@ namespace TitleEditor
 			SelectedObjectsEditedEventHandler selectedObjectsEditedEvent = SelectedObjectsEditedEvent;
 			if (selectedObjectsEditedEvent != null)
 			{
-				selectedObjectsEditedEvent.Invoke(RuntimeHelpers.GetObjectValue(sender), e);
+				selectedObjectsEditedEvent.Invoke(sender, e);
 			}
 		}
 

@@ -764,7 +764,7 @@ public class UITextManager : UIManagerBase
         // which is read back when the button is pressed and compared when the UI is refreshed.
         foreach (var v in Enum.GetValues(typeof(GraphicsAutoSize)))
         {
-            var a = (GraphicsAutoSize)Conversions.ToInteger(v);
+            var a = (GraphicsAutoSize)v;
             var cmd = new C1.Win.C1Ribbon.RibbonToggleButton();
             cmd.Text = Lang.GetText(a.ToString(), "");
             cmd.Tag = a;
@@ -870,7 +870,7 @@ public class UITextManager : UIManagerBase
                 // The Strikethrough button is wired to this same handler, so the sender decides
                 // which decoration is edited. Any sender other than the Underline button is
                 // treated as strikethrough.
-                if (RuntimeHelpers.GetObjectValue(sender) == RuntimeHelpers.GetObjectValue(m_Underline))
+                if (sender == m_Underline)
                 {
                     loc = GraphicsTextDecorationLocation.Underline;
                 }
