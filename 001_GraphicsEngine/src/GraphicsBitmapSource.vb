@@ -85,7 +85,7 @@ Public Class GraphicsBitmapCache
                     ' The temp file name gets the source's file name appended, so the
                     ' extension of the source is kept. The file is never deleted here, so the
                     ' caller owns it.
-                    Dim szFilename As String = IO.Path.GetTempFileName() & "." & IO.Path.GetFileName(source)
+                    Dim szFilename As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName()) & "." & IO.Path.GetFileName(source)
                     IO.File.WriteAllBytes(szFilename, v.Resources(0).SourceData)
                     Return szFilename
                 End If
@@ -130,6 +130,7 @@ Public Class GraphicsBitmapCache
                         SyncLock m_Cache
                             If m_Cache.ContainsKey(req.Source) Then
                                 ii = m_Cache(req.Source)
+                                If ii.Resources IsNot Nothing AndAlso ii.Resources.Length() <> 0 Then ii.AddRef()
                                 GraphicsLogging.WriteInfo(req.Source, "BitmapCache.Existing")
                             End If
                         End SyncLock
@@ -208,15 +209,21 @@ Public Class GraphicsBitmapCache
                             If ii IsNot Nothing AndAlso ii.Resources IsNot Nothing AndAlso ii.Resources.Length() <> 0 Then
                                 SyncLock m_Cache
                                     ' Another path may have cached the same source meanwhile.
-                                    ' The existing entry is kept in that case.
+                                    ' The existing entry is kept and delivered in that case.
                                     If m_Cache.ContainsKey(req.Source) = False Then
                                         m_Cache.Add(req.Source, ii)
+                                        ii.AddRef()
+                                    ElseIf m_Cache(req.Source) IsNot ii Then
+                                        For Each br In ii.Resources
+                                            br.Dispose()
+                                        Next
+                                        ii = m_Cache(req.Source)
+                                        ii.AddRef()
                                     End If
                                 End SyncLock
                                 GraphicsLogging.WriteInfo(req.Source, "BitmapCache.Success")
                                 ' Every successful delivery takes one reference, which the
                                 ' receiver gives back through ReturnResources.
-                                ii.AddRef()
                                 ' The callback runs on the worker thread, and any exception it
                                 ' throws is logged so the loop keeps serving requests.
                                 req.Callback(req.Source, ii.Resources)
@@ -424,7 +431,7 @@ Public Class GraphicsBitmapSource
     End Function
     ''' <summary>
     ''' Runs on the cache worker thread. A result for a Source that has since changed is
-    ''' dropped.
+    ''' handed back to the cache.
     ''' </summary>
     Private Sub _BitmapCallback(ByVal source As String, ByVal bitmaps As GraphicsBitmapResource())
         If source = Me.Source Then
@@ -434,6 +441,8 @@ Public Class GraphicsBitmapSource
             If Not bitmaps Is Nothing Then
                 m_PendingRequest = False
             End If
+        ElseIf bitmaps IsNot Nothing Then
+            m_Composition.Device.BitmapCache.ReturnResources(bitmaps)
         End If
     End Sub
 
