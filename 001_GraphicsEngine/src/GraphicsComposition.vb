@@ -244,6 +244,8 @@ Public Class GraphicsComposition
    For Each o In objects
     Dim mask = o.Mask
     If mask IsNot Nothing AndAlso mask.Object = name Then mask.Object = ""
+    Dim bounding = o.Bounding
+    If bounding IsNot Nothing AndAlso bounding.Object = name Then bounding.Object = ""
    Next
   End If
 
@@ -325,7 +327,9 @@ Public Class GraphicsComposition
  ''' </summary>
  Public Overrides Sub Clear()
   MyBase.Clear()
-  ClearPendingTimelines()
+  SyncLock m_PendingTimelines
+   ClearPendingTimelines()
+  End SyncLock
   If m_Storyboards IsNot Nothing Then
    For Each t In m_Storyboards
     t.Dispose()
