@@ -449,22 +449,24 @@ Public Class GraphicsCompositionRenderBase
     ''' The index is clamped to the valid range, where 0 is the back.
     ''' </summary>
     Public Sub SetObjectZIndex(o As GraphicsObject, index As Integer)
-        Dim objects As List(Of GraphicsObject) = New List(Of GraphicsObject)
-        objects.AddRange(m_Objects)
-        If objects.Contains(o) Then
-            If index < 0 Then
-                index = 0
+        SyncLock m_SyncRoot
+            Dim objects As List(Of GraphicsObject) = New List(Of GraphicsObject)
+            objects.AddRange(m_Objects)
+            If objects.Contains(o) Then
+                If index < 0 Then
+                    index = 0
+                End If
+                If index >= objects.Count Then
+                    index = objects.Count - 1
+                End If
+                objects.Remove(o)
+                objects.Insert(index, o)
+                m_Objects = objects.ToArray
+                ' Reordering needs only recomposition, not a new render of object contents.
+                OnInvalidated(InvalidatedType.Composition)
+                m_Device.GetUserInterface.OnObjectsChanged()
             End If
-            If index >= objects.Count Then
-                index = objects.Count - 1
-            End If
-            objects.Remove(o)
-            objects.Insert(index, o)
-            m_Objects = objects.ToArray
-            ' Reordering needs only recomposition, not a new render of object contents.
-            OnInvalidated(InvalidatedType.Composition)
-            m_Device.GetUserInterface.OnObjectsChanged()
-        End If
+        End SyncLock
     End Sub
 
     ''' <summary>
@@ -472,47 +474,53 @@ Public Class GraphicsCompositionRenderBase
     ''' still fire.
     ''' </summary>
     Public Sub MoveBack(o As GraphicsObject)
-        Dim objects As List(Of GraphicsObject) = New List(Of GraphicsObject)
-        objects.AddRange(m_Objects)
-        If objects.Contains(o) Then
-            For i = 0 To objects.Count - 1
-                If objects(i) Is o Then
-                    If i <= 0 Then
+        SyncLock m_SyncRoot
+            Dim objects As List(Of GraphicsObject) = New List(Of GraphicsObject)
+            objects.AddRange(m_Objects)
+            If objects.Contains(o) Then
+                For i = 0 To objects.Count - 1
+                    If objects(i) Is o Then
+                        If i <= 0 Then
+                            Exit For
+                        End If
+                        objects.Remove(o)
+                        objects.Insert(i - 1, o)
                         Exit For
                     End If
-                    objects.Remove(o)
-                    objects.Insert(i - 1, o)
-                    Exit For
-                End If
-            Next
-            m_Objects = objects.ToArray
-            OnInvalidated(InvalidatedType.Composition)
-            m_Device.GetUserInterface.OnObjectsChanged()
-        End If
+                Next
+                m_Objects = objects.ToArray
+                OnInvalidated(InvalidatedType.Composition)
+                m_Device.GetUserInterface.OnObjectsChanged()
+            End If
+        End SyncLock
     End Sub
 
     Public Sub MoveToBack(o As GraphicsObject)
-        Dim objects As List(Of GraphicsObject) = New List(Of GraphicsObject)
-        objects.AddRange(m_Objects)
-        If objects.Contains(o) Then
-            objects.Remove(o)
-            objects.Insert(0, o)
-            m_Objects = objects.ToArray
-            OnInvalidated(InvalidatedType.Composition)
-            m_Device.GetUserInterface.OnObjectsChanged()
-        End If
+        SyncLock m_SyncRoot
+            Dim objects As List(Of GraphicsObject) = New List(Of GraphicsObject)
+            objects.AddRange(m_Objects)
+            If objects.Contains(o) Then
+                objects.Remove(o)
+                objects.Insert(0, o)
+                m_Objects = objects.ToArray
+                OnInvalidated(InvalidatedType.Composition)
+                m_Device.GetUserInterface.OnObjectsChanged()
+            End If
+        End SyncLock
     End Sub
 
     Public Sub MoveToFront(o As GraphicsObject)
-        Dim objects As List(Of GraphicsObject) = New List(Of GraphicsObject)
-        objects.AddRange(m_Objects)
-        If objects.Contains(o) Then
-            objects.Remove(o)
-            objects.Add(o)
-            m_Objects = objects.ToArray
-            OnInvalidated(InvalidatedType.Composition)
-            m_Device.GetUserInterface.OnObjectsChanged()
-        End If
+        SyncLock m_SyncRoot
+            Dim objects As List(Of GraphicsObject) = New List(Of GraphicsObject)
+            objects.AddRange(m_Objects)
+            If objects.Contains(o) Then
+                objects.Remove(o)
+                objects.Add(o)
+                m_Objects = objects.ToArray
+                OnInvalidated(InvalidatedType.Composition)
+                m_Device.GetUserInterface.OnObjectsChanged()
+            End If
+        End SyncLock
     End Sub
 
     ''' <summary>
@@ -520,23 +528,25 @@ Public Class GraphicsCompositionRenderBase
     ''' event still fire.
     ''' </summary>
     Public Sub MoveForward(o As GraphicsObject)
-        Dim objects As List(Of GraphicsObject) = New List(Of GraphicsObject)
-        objects.AddRange(m_Objects)
-        If objects.Contains(o) Then
-            For i = 0 To objects.Count - 1
-                If objects(i) Is o Then
-                    If i >= (objects.Count - 1) Then
+        SyncLock m_SyncRoot
+            Dim objects As List(Of GraphicsObject) = New List(Of GraphicsObject)
+            objects.AddRange(m_Objects)
+            If objects.Contains(o) Then
+                For i = 0 To objects.Count - 1
+                    If objects(i) Is o Then
+                        If i >= (objects.Count - 1) Then
+                            Exit For
+                        End If
+                        objects.Remove(o)
+                        objects.Insert(i + 1, o)
                         Exit For
                     End If
-                    objects.Remove(o)
-                    objects.Insert(i + 1, o)
-                    Exit For
-                End If
-            Next
-            m_Objects = objects.ToArray
-            OnInvalidated(InvalidatedType.Composition)
-            m_Device.GetUserInterface.OnObjectsChanged()
-        End If
+                Next
+                m_Objects = objects.ToArray
+                OnInvalidated(InvalidatedType.Composition)
+                m_Device.GetUserInterface.OnObjectsChanged()
+            End If
+        End SyncLock
     End Sub
 
     ''' <summary>
