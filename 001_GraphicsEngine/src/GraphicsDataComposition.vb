@@ -177,7 +177,13 @@ Public Class GraphicsDataComposition : Implements IGraphicsData
                         End If
 
                     Case PendingUpdateState.InTransitionWait
-                        If pd.InTimeline.StoppedOrHolding Then
+                        If pd.InTimeline Is Nothing Then
+                            ' Waiting on a DataChangeIn timeline this update did not start.
+                            If m_Composition.TimelineState = GraphicsTimelineState.Running AndAlso m_Composition.TimelineType = GraphicsEventType.DataChangeIn Then
+                                Exit Do
+                            End If
+                            pd.State = PendingUpdateState.OutTransition
+                        ElseIf pd.InTimeline.StoppedOrHolding Then
                             pd.State = PendingUpdateState.OutTransition
                         Else
                             Exit Do
