@@ -88,7 +88,8 @@ Public Class GraphicsDispatcher : Inherits GraphicsBase
 
         Public Sub Wait()
             ' After 15 seconds this returns even though the callback may still be running.
-            m_Complete.WaitOne(15000)
+            ' The handle is closed only once signalled; after a timeout the dispatcher still sets it.
+            If (m_Complete.WaitOne(15000)) Then m_Complete.Close()
             If (m_Exception IsNot Nothing) Then Throw m_Exception
         End Sub
 
