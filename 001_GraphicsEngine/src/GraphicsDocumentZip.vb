@@ -102,7 +102,7 @@ Public Class GraphicsDocumentZip
                                 strm.Position = 0
                                 ' A zero-length part gives b(0 To -1), which is an empty array.
                                 Dim b(0 To CInt(strm.Length - 1)) As Byte
-                                strm.Read(b, 0, b.Length)
+                                ReadFully(strm, b)
 
                                 bmp.SourceData = b
 
@@ -156,7 +156,7 @@ Public Class GraphicsDocumentZip
             Using strm As Stream = ReadStream(z, s)
                 Dim b(0 To CInt(strm.Length - 1)) As Byte
 
-                strm.Read(b, 0, b.Length)
+                ReadFully(strm, b)
                 Return b
             End Using
         End If
@@ -167,7 +167,7 @@ Public Class GraphicsDocumentZip
     Private Function ReadXML(ByVal z As ZipPackage, ByVal url As String) As String
         Using strm As Stream = z.GetPart(New Uri(url, UriKind.Relative)).GetStream
             Dim b(0 To CInt(strm.Length - 1)) As Byte
-            strm.Read(b, 0, b.Length)
+            ReadFully(strm, b)
             Return System.Text.Encoding.UTF8.GetString(b)
         End Using
     End Function
@@ -175,6 +175,15 @@ Public Class GraphicsDocumentZip
     Private Shared Function ReadStream(ByVal z As ZipPackage, ByVal url As String) As Stream
         Return z.GetPart(New Uri(url, UriKind.Relative)).GetStream
     End Function
+
+    Private Shared Sub ReadFully(ByVal strm As Stream, ByVal b() As Byte)
+        Dim off As Integer = 0
+        While off < b.Length
+            Dim n As Integer = strm.Read(b, off, b.Length - off)
+            If n <= 0 Then Exit While
+            off += n
+        End While
+    End Sub
 
     Private m_Generalize As Boolean
 
