@@ -45,7 +45,7 @@ Public Class GraphicsDrag
 
             If dx <> 0 Or dy <> 0 Then
                 m_Moved = True
-                m_DragLast = v
+                m_DragLast = New GraphicsVector2(m_DragLast.X + dx, m_DragLast.Y + dy)
             End If
 
 
