@@ -162,6 +162,7 @@ Public Class GraphicsEditor
 
           'verify layer cannot be pasted except in root
           If node.Name = GraphicsXMLAttribute.GetAttribute(GetType(LayerObject)).TypeName AndAlso dst IsNot src Then
+            undo.Commit(False)
             'paste object in root composition
             dst.Editor.Paste()
             Return
@@ -969,9 +970,9 @@ Public Class GraphicsEditor
     End If
 
     ' Signals one waiting caller per render and then drops the event.
-    If Not Me.m_WaitForRender Is Nothing Then
-      Me.m_WaitForRender.Set() 'allow WaitForRender's execution to continue
-      Me.m_WaitForRender = Nothing
+    Dim w = Threading.Interlocked.Exchange(Me.m_WaitForRender, Nothing)
+    If Not w Is Nothing Then
+      w.Set() 'allow WaitForRender's execution to continue
     End If
   End Sub
 
