@@ -295,7 +295,7 @@ Public Class GraphicsEditorItem
             End If
             m_AlignmentDst = m_Editor.CreateAlignmentDstPoints(New GraphicsObject() {m_Object})
             Return (True)
-        ElseIf (HitRotate(p)) Then
+        ElseIf (m_Rotate.Visible AndAlso HitRotate(p)) Then
             ' rotating
             m_RotateDrag.Begin(p, False)
             m_Undo.Begin("Rotate")
@@ -447,6 +447,7 @@ Public Class GraphicsEditorItem
             If (m_Drag.End) Then
                 m_Undo.Commit()
             End If
+            ConfigureAlignment(False, GraphicsAlignmentMode.None, Nothing, Nothing)
             Return (True)
         End If
         If (m_RotateDrag.Dragging) Then
