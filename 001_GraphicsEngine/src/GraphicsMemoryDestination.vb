@@ -112,9 +112,9 @@ Public Class GraphicsMemoryDestination
             Throw New GraphicsException("Already locked")
         End If
 
-        If m_ReadQueue.Count = 0 Then
+        Do While m_ReadQueue.Count = 0
             m_ReadyEvent.WaitOne()
-        End If
+        Loop
 
         SyncLock (m_ReadQueue)
             If m_ReadQueue.Count > 0 Then
