@@ -114,7 +114,9 @@ Public MustInherit Class GraphicsProperties
     Public Function GetProperties() As GraphicsProperty()
         ' Returns a copied array, so callers can iterate it while properties are added or
         ' cleared.
-        Return m_Properties.Values.ToArray
+        SyncLock m_Properties
+            Return m_Properties.Values.ToArray
+        End SyncLock
     End Function
 
     ''' <summary>
