@@ -156,7 +156,9 @@ Public Class GraphicsProperty
         Else 'the value shows a static change so we have to see if that differs
             If Not ValueEquals(m_Value, value) Then
                 ' Only one previous value is kept; the one before it is disposed here.
-                DisposeValue(m_PreviousValue)
+                If Not m_PreviousValue Is value Then
+                    DisposeValue(m_PreviousValue)
+                End If
                 m_PreviousValue = m_Value
                 m_Value = value
                 'if we are changing the static value then we have to break the linkage of any dynamic value
@@ -242,7 +244,9 @@ Public Class GraphicsProperty
         If Not m_ChangeSource.IsActive Then
             m_DynamicValue = m_Value
             m_ChangeSource = Nothing
-            m_Parent.OnPropertyChanged(New GraphicsPropertyEventArgs(Me))
+            If Not m_Parent Is Nothing Then
+                m_Parent.OnPropertyChanged(New GraphicsPropertyEventArgs(Me))
+            End If
         End If
     End Sub
 
