@@ -35,11 +35,7 @@ Public Class GraphicsRenderer
         Get
             ' Each read returns the frames presented since the previous read and resets the
             ' count. Reading once a second gives frames per second.
-            Try
-                Return m_FPS
-            Finally
-                m_FPS = 0
-            End Try
+            Return Interlocked.Exchange(m_FPS, 0)
         End Get
     End Property
     Private Sub RenderThread()
@@ -69,7 +65,7 @@ Public Class GraphicsRenderer
                     Next
                 End SyncLock
                 If attached Then
-                    m_FPS += 1
+                    Interlocked.Increment(m_FPS)
                 End If
                 ' ticks is the target time of the next frame. Milliseconds times 10000 puts
                 ' the stopwatch in the same units. At 30/1, each frame waits until another
