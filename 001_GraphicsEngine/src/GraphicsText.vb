@@ -253,7 +253,7 @@ Public MustInherit Class GraphicsText
 
                         l = 2
                     ElseIf (t.Length > m_SelectionStart + 1 AndAlso t.Substring(m_SelectionStart, 2) = vbCrLf) Then
-                        m_SelectionStart -= 1
+                        l = 2
                     End If
                 End If
             Else
@@ -263,7 +263,7 @@ Public MustInherit Class GraphicsText
         m_SelectionLength = 0
 
         If (t.Length > m_SelectionStart) Then
-            Return t.Remove(m_SelectionStart, l)
+            Return t.Remove(m_SelectionStart, Math.Min(l, t.Length - m_SelectionStart))
         Else
             Return t
         End If
@@ -357,9 +357,9 @@ Public MustInherit Class GraphicsText
 
     Public ReadOnly Property SelectedText() As String
         Get
-            ' Start plus length must lie within the text, or Substring throws
-            ' ArgumentOutOfRangeException.
-            Return m_Text.Substring(m_SelectionStart, m_SelectionLength)
+            ' Start must lie within the text, or Substring throws ArgumentOutOfRangeException. A
+            ' length past the end, left by a shorter Text, stops at the end.
+            Return m_Text.Substring(m_SelectionStart, Math.Min(m_SelectionLength, m_Text.Length - m_SelectionStart))
         End Get
     End Property
 
@@ -374,9 +374,9 @@ Public MustInherit Class GraphicsText
             If Not (curText = value) Then
                 m_Text = value
 
-                ' Only a caret at 0 with no selection is moved to the end of the new text. Any
-                ' other selection is not clamped to the new length.
-                If (m_SelectionStart = 0 And m_SelectionLength = 0) Then
+                ' Only a caret at 0 with no selection, while not editing, is moved to the end of
+                ' the new text. Any other selection is not clamped to the new length.
+                If (m_SelectionStart = 0 And m_SelectionLength = 0 And Not m_Editing) Then
                     m_SelectionStart = m_Text.Length
 
                     OnSelectionChanged()

@@ -1,4 +1,5 @@
 Imports System.IO
+Imports D2DEngine
 Imports Xunit
 
 ''' <summary>
@@ -153,5 +154,40 @@ Public Class EngineJobTests
         c.RenderObjects()
 
         Assert.Equal("Breaking news", CType(c.FindObject("Title"), TextObject).Text)
+    End Sub
+
+    ''' <summary>
+    ''' Typing into a text, with keys handed on as the editor does. The arrows move the caret one
+    ''' character, so it can stand between the CR and LF of a line break.
+    ''' </summary>
+    <Fact>
+    Public Sub TypingEditsTheTextAtTheCaret()
+        Using f As New D2DFactory(25, 1)
+            Dim c As New GraphicsComposition(f.Device, New GraphicsSize(320, 180))
+            Dim lc As GraphicsCompositionLayer = c.AddLayer().Composition
+            Dim title As New TextObject(lc)
+            title.Text = "ab" & vbCrLf & "cd"
+            lc.Add(title, False)
+            ' The first render builds the text layout that takes the keys.
+            c.RenderObjects()
+            title.BeginEdit(GraphicsVector2.Zero)
+
+            ' Backspace between CR and LF removes the line break.
+            For i = 1 To 3 : title.CommandPress(GraphicsCommandKey.Right) : Next
+            title.KeyPress(ChrW(8))
+            Assert.Equal("abcd", title.Text)
+
+            ' A backspace that leaves the caret at 0 keeps it there.
+            title.CommandPress(GraphicsCommandKey.Left)
+            title.KeyPress(ChrW(8))
+            title.KeyPress("X"c)
+            Assert.Equal("Xbcd", title.Text)
+
+            ' A selection longer than a text set meanwhile is replaced up to the text's end.
+            title.KeyPress(ChrW(1))
+            title.Text = "Hi"
+            title.KeyPress("Z"c)
+            Assert.Equal("Z", title.Text)
+        End Using
     End Sub
 End Class
