@@ -256,9 +256,9 @@ Public Class GraphicsTimeline
     ''' Clock time is reset before entering Running, so the first Tick renders position 0.
     ''' </summary>
     Public Sub Begin()
-        Me.m_ClockTime = 0
-        Me.SetState(GraphicsTimelineState.Running)
         SyncLock m_Lock
+            Me.m_ClockTime = 0
+            Me.SetState(GraphicsTimelineState.Running)
             Dim i As Integer
             For i = 0 To Me.m_Animations.Count - 1
                 CType(Me.m_Animations.Item(i), GraphicsAnimation).Begin()
