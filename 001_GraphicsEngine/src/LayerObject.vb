@@ -139,8 +139,8 @@ Public Class LayerObject
             e.Y = 0
         End If
 
-        X = e.X
-        Y = e.Y
+        X = X + e.X
+        Y = Y + e.Y
         Width = e.Width
         Height = e.Height
 
