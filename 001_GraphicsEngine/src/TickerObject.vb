@@ -406,10 +406,10 @@ Imports System.IO
             For Each o As GraphicsObject In objs
                 Select Case dir
                     Case GraphicsTickerDirection.Right
-                        If o.X <= 0 Then
+                        If o.X + o.Width <= screenLength Then
                             thislen = o.Width
-                        ElseIf o.X < screenLength Then
-                            thislen = o.X
+                        Else
+                            thislen = screenLength - o.X
                         End If
                     Case GraphicsTickerDirection.Top
                         If o.Y >= 0 Then
@@ -418,10 +418,10 @@ Imports System.IO
                             thislen = o.Y + o.Height
                         End If
                     Case GraphicsTickerDirection.Bottom
-                        If o.Y <= 0 Then
+                        If o.Y + o.Height <= screenLength Then
                             thislen = o.Height
-                        ElseIf o.Y < screenLength Then
-                            thislen = o.Y
+                        Else
+                            thislen = screenLength - o.Y
                         End If
                     Case Else
                         If o.X >= 0 Then
