@@ -12,7 +12,7 @@ namespace Tools
         /// Looks for an exact signature from the runtime argument types, with null treated as
         /// object; failing that, picks by name and parameter count only.
         /// </summary>
-        private static MethodInfo FindMethoed(Type type, string methodName, BindingFlags flag, params object[] args)
+        private static MethodInfo FindMethod(Type type, string methodName, BindingFlags flag, params object[] args)
         {
             if (args == null)
             {
@@ -79,7 +79,7 @@ namespace Tools
             }
             // BindingFlags.Public alone specifies neither Instance nor Static, so the exact lookup
             // can find nothing and the name-and-count fallback is used.
-            MethodInfo method = ReflectionUtil.FindMethoed(type, methodName, BindingFlags.Public, args);
+            MethodInfo method = ReflectionUtil.FindMethod(type, methodName, BindingFlags.Public, args);
             object result;
             if (method == null)
             {
@@ -98,7 +98,7 @@ namespace Tools
         public static object[] StaticMethodExec(Type type, string methodName, params object[] args)
         {
             BindingFlags flag = BindingFlags.Static | BindingFlags.Public;
-            MethodInfo method = ReflectionUtil.FindMethoed(type, methodName, flag, args);
+            MethodInfo method = ReflectionUtil.FindMethod(type, methodName, flag, args);
             // A method that cannot be found throws NullReferenceException here.
             object obj = method.Invoke(null, args);
             if (method.GetParameters().Length != 0)
