@@ -853,7 +853,7 @@ namespace mypkg
             MemoryStream stream;
             if (Compress)
             {
-                RecuriveReplaceSource(rootNode);
+                RecursiveReplaceSource(rootNode);
             }
             else
             {
@@ -871,7 +871,7 @@ namespace mypkg
                         item.Stream.CopyTo(fs);
                     }
                 }
-                RecuriveReplaceSource(rootNode, folder);
+                RecursiveReplaceSource(rootNode, folder);
             }
             stream = new MemoryStream();
             rootNode.Save(stream);
@@ -879,7 +879,7 @@ namespace mypkg
             MainFile.Stream = stream;
         }
 
-        private void RecuriveReplaceSource(XElement element, string folder = "")
+        private void RecursiveReplaceSource(XElement element, string folder = "")
         {
             if (element.HasAttributes)
             {
@@ -902,7 +902,7 @@ namespace mypkg
             {
                 foreach (var el in element.Elements())
                 {
-                    RecuriveReplaceSource(el, folder);
+                    RecursiveReplaceSource(el, folder);
                 }
             }
         }
