@@ -175,15 +175,15 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = new EventHandler(this.cmdTop_Click);
+                EventHandler clickHandler = new EventHandler(this.cmdTop_Click);
                 if (this._cmdTop != null)
                 {
-                    this._cmdTop.Click -= value2;
+                    this._cmdTop.Click -= clickHandler;
                 }
                 this._cmdTop = value;
                 if (this._cmdTop != null)
                 {
-                    this._cmdTop.Click += value2;
+                    this._cmdTop.Click += clickHandler;
                 }
             }
         }
@@ -200,15 +200,15 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = new EventHandler(this.cmdTopLeft_Click);
+                EventHandler clickHandler = new EventHandler(this.cmdTopLeft_Click);
                 if (this._cmdTopLeft != null)
                 {
-                    this._cmdTopLeft.Click -= value2;
+                    this._cmdTopLeft.Click -= clickHandler;
                 }
                 this._cmdTopLeft = value;
                 if (this._cmdTopLeft != null)
                 {
-                    this._cmdTopLeft.Click += value2;
+                    this._cmdTopLeft.Click += clickHandler;
                 }
             }
         }
@@ -224,15 +224,15 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = new EventHandler(this.cmdTopRight_Click);
+                EventHandler clickHandler = new EventHandler(this.cmdTopRight_Click);
                 if (this._cmdTopRight != null)
                 {
-                    this._cmdTopRight.Click -= value2;
+                    this._cmdTopRight.Click -= clickHandler;
                 }
                 this._cmdTopRight = value;
                 if (this._cmdTopRight != null)
                 {
-                    this._cmdTopRight.Click += value2;
+                    this._cmdTopRight.Click += clickHandler;
                 }
             }
         }
@@ -248,15 +248,15 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = new EventHandler(this.cmdBottomRight_Click);
+                EventHandler clickHandler = new EventHandler(this.cmdBottomRight_Click);
                 if (this._cmdBottomRight != null)
                 {
-                    this._cmdBottomRight.Click -= value2;
+                    this._cmdBottomRight.Click -= clickHandler;
                 }
                 this._cmdBottomRight = value;
                 if (this._cmdBottomRight != null)
                 {
-                    this._cmdBottomRight.Click += value2;
+                    this._cmdBottomRight.Click += clickHandler;
                 }
             }
         }
@@ -272,15 +272,15 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = new EventHandler(this.cmdBottomLeft_Click);
+                EventHandler clickHandler = new EventHandler(this.cmdBottomLeft_Click);
                 if (this._cmdBottomLeft != null)
                 {
-                    this._cmdBottomLeft.Click -= value2;
+                    this._cmdBottomLeft.Click -= clickHandler;
                 }
                 this._cmdBottomLeft = value;
                 if (this._cmdBottomLeft != null)
                 {
-                    this._cmdBottomLeft.Click += value2;
+                    this._cmdBottomLeft.Click += clickHandler;
                 }
             }
         }
@@ -296,15 +296,15 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = new EventHandler(this.cmdBottom_Click);
+                EventHandler clickHandler = new EventHandler(this.cmdBottom_Click);
                 if (this._cmdBottom != null)
                 {
-                    this._cmdBottom.Click -= value2;
+                    this._cmdBottom.Click -= clickHandler;
                 }
                 this._cmdBottom = value;
                 if (this._cmdBottom != null)
                 {
-                    this._cmdBottom.Click += value2;
+                    this._cmdBottom.Click += clickHandler;
                 }
             }
         }
@@ -320,15 +320,15 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = new EventHandler(this.cmdRight_Click);
+                EventHandler clickHandler = new EventHandler(this.cmdRight_Click);
                 if (this._cmdRight != null)
                 {
-                    this._cmdRight.Click -= value2;
+                    this._cmdRight.Click -= clickHandler;
                 }
                 this._cmdRight = value;
                 if (this._cmdRight != null)
                 {
-                    this._cmdRight.Click += value2;
+                    this._cmdRight.Click += clickHandler;
                 }
             }
         }
@@ -344,15 +344,15 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = new EventHandler(this.cmdLeft_Click);
+                EventHandler clickHandler = new EventHandler(this.cmdLeft_Click);
                 if (this._cmdLeft != null)
                 {
-                    this._cmdLeft.Click -= value2;
+                    this._cmdLeft.Click -= clickHandler;
                 }
                 this._cmdLeft = value;
                 if (this._cmdLeft != null)
                 {
-                    this._cmdLeft.Click += value2;
+                    this._cmdLeft.Click += clickHandler;
                 }
             }
         }
@@ -368,15 +368,15 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = new EventHandler(this.cmdCenter_Click);
+                EventHandler clickHandler = new EventHandler(this.cmdCenter_Click);
                 if (this._cmdCenter != null)
                 {
-                    this._cmdCenter.Click -= value2;
+                    this._cmdCenter.Click -= clickHandler;
                 }
                 this._cmdCenter = value;
                 if (this._cmdCenter != null)
                 {
-                    this._cmdCenter.Click += value2;
+                    this._cmdCenter.Click += clickHandler;
                 }
             }
         }
