@@ -274,15 +274,15 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler value2 = new EventHandler(cmdCancel_Click);
+				EventHandler clickHandler = new EventHandler(cmdCancel_Click);
 				if (_cmdCancel != null)
 				{
-					_cmdCancel.Click -= value2;
+					_cmdCancel.Click -= clickHandler;
 				}
 				_cmdCancel = value;
 				if (_cmdCancel != null)
 				{
-					_cmdCancel.Click += value2;
+					_cmdCancel.Click += clickHandler;
 				}
 			}
 		}
@@ -299,15 +299,15 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler value2 = new EventHandler(cmdOK_Click);
+				EventHandler clickHandler = new EventHandler(cmdOK_Click);
 				if (_cmdOK != null)
 				{
-					_cmdOK.Click -= value2;
+					_cmdOK.Click -= clickHandler;
 				}
 				_cmdOK = value;
 				if (_cmdOK != null)
 				{
-					_cmdOK.Click += value2;
+					_cmdOK.Click += clickHandler;
 				}
 			}
 		}
@@ -416,15 +416,15 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler value2 = new EventHandler(cmdAddStop_Click);
+				EventHandler clickHandler = new EventHandler(cmdAddStop_Click);
 				if (_cmdAddStop != null)
 				{
-					_cmdAddStop.Click -= value2;
+					_cmdAddStop.Click -= clickHandler;
 				}
 				_cmdAddStop = value;
 				if (_cmdAddStop != null)
 				{
-					_cmdAddStop.Click += value2;
+					_cmdAddStop.Click += clickHandler;
 				}
 			}
 		}
@@ -441,15 +441,15 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler value2 = new EventHandler(cmdRemoveStop_Click);
+				EventHandler clickHandler = new EventHandler(cmdRemoveStop_Click);
 				if (_cmdRemoveStop != null)
 				{
-					_cmdRemoveStop.Click -= value2;
+					_cmdRemoveStop.Click -= clickHandler;
 				}
 				_cmdRemoveStop = value;
 				if (_cmdRemoveStop != null)
 				{
-					_cmdRemoveStop.Click += value2;
+					_cmdRemoveStop.Click += clickHandler;
 				}
 			}
 		}
@@ -496,15 +496,15 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler value2 = new EventHandler(txtPosition_TextChanged);
+				EventHandler textChangedHandler = new EventHandler(txtPosition_TextChanged);
 				if (_txtPosition != null)
 				{
-					_txtPosition.TextChanged -= value2;
+					_txtPosition.TextChanged -= textChangedHandler;
 				}
 				_txtPosition = value;
 				if (_txtPosition != null)
 				{
-					_txtPosition.TextChanged += value2;
+					_txtPosition.TextChanged += textChangedHandler;
 				}
 			}
 		}
@@ -521,15 +521,15 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler value2 = new EventHandler(cmdApply_Click);
+				EventHandler clickHandler = new EventHandler(cmdApply_Click);
 				if (_cmdApply != null)
 				{
-					_cmdApply.Click -= value2;
+					_cmdApply.Click -= clickHandler;
 				}
 				_cmdApply = value;
 				if (_cmdApply != null)
 				{
-					_cmdApply.Click += value2;
+					_cmdApply.Click += clickHandler;
 				}
 			}
 		}
