@@ -59,17 +59,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler value2 = new EventHandler(this.cmdAnimationReport_Click);
+				EventHandler clickHandler = new EventHandler(this.cmdAnimationReport_Click);
 				RibbonButton ribbonButton = this._cmdAnimationReport;
 				if (ribbonButton != null)
 				{
-					ribbonButton.Click -= value2;
+					ribbonButton.Click -= clickHandler;
 				}
 				this._cmdAnimationReport = value;
 				ribbonButton = this._cmdAnimationReport;
 				if (ribbonButton != null)
 				{
-					ribbonButton.Click += value2;
+					ribbonButton.Click += clickHandler;
 				}
 			}
 		}
@@ -83,17 +83,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler value2 = new EventHandler(this.cmdResize_Click);
+				EventHandler clickHandler = new EventHandler(this.cmdResize_Click);
 				RibbonButton ribbonButton = this._cmdResize;
 				if (ribbonButton != null)
 				{
-					ribbonButton.Click -= value2;
+					ribbonButton.Click -= clickHandler;
 				}
 				this._cmdResize = value;
 				ribbonButton = this._cmdResize;
 				if (ribbonButton != null)
 				{
-					ribbonButton.Click += value2;
+					ribbonButton.Click += clickHandler;
 				}
 			}
 		}
@@ -119,17 +119,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler value2 = new EventHandler(this.toolRectangle_Click);
+				EventHandler clickHandler = new EventHandler(this.toolRectangle_Click);
 				ToolStripButton toolStripButton = this._toolQRCode;
 				if (toolStripButton != null)
 				{
-					toolStripButton.Click -= value2;
+					toolStripButton.Click -= clickHandler;
 				}
 				this._toolQRCode = value;
 				toolStripButton = this._toolQRCode;
 				if (toolStripButton != null)
 				{
-					toolStripButton.Click += value2;
+					toolStripButton.Click += clickHandler;
 				}
 			}
 		}
