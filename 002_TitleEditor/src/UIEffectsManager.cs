@@ -137,18 +137,18 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = m_ReflectionGallery_SelectedIndexChanged;
+                EventHandler selectedIndexChangedHandler = m_ReflectionGallery_SelectedIndexChanged;
                 RibbonGallery ribbonGallery = _m_ReflectionGallery;
                 if (ribbonGallery != null)
                 {
-                    ribbonGallery.SelectedIndexChanged -= value2;
+                    ribbonGallery.SelectedIndexChanged -= selectedIndexChangedHandler;
                 }
 
                 _m_ReflectionGallery = value;
                 ribbonGallery = _m_ReflectionGallery;
                 if (ribbonGallery != null)
                 {
-                    ribbonGallery.SelectedIndexChanged += value2;
+                    ribbonGallery.SelectedIndexChanged += selectedIndexChangedHandler;
                 }
             }
         }
@@ -190,18 +190,18 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = m_FlipVertical_CheckedChanged;
+                EventHandler checkedChangedHandler = m_FlipVertical_CheckedChanged;
                 RibbonCheckBox ribbonCheckBox = _m_FlipVertical;
                 if (ribbonCheckBox != null)
                 {
-                    ribbonCheckBox.CheckedChanged -= value2;
+                    ribbonCheckBox.CheckedChanged -= checkedChangedHandler;
                 }
 
                 _m_FlipVertical = value;
                 ribbonCheckBox = _m_FlipVertical;
                 if (ribbonCheckBox != null)
                 {
-                    ribbonCheckBox.CheckedChanged += value2;
+                    ribbonCheckBox.CheckedChanged += checkedChangedHandler;
                 }
             }
         }
@@ -217,18 +217,18 @@ namespace TitleEditor
             {
                 // The horizontal flip shares the vertical handler. m_FlipVertical_CheckedChanged
                 // picks the effect type by comparing the sender with m_FlipHorizontal.
-                EventHandler value2 = m_FlipVertical_CheckedChanged;
+                EventHandler checkedChangedHandler = m_FlipVertical_CheckedChanged;
                 RibbonCheckBox ribbonCheckBox = _m_FlipHorizontal;
                 if (ribbonCheckBox != null)
                 {
-                    ribbonCheckBox.CheckedChanged -= value2;
+                    ribbonCheckBox.CheckedChanged -= checkedChangedHandler;
                 }
 
                 _m_FlipHorizontal = value;
                 ribbonCheckBox = _m_FlipHorizontal;
                 if (ribbonCheckBox != null)
                 {
-                    ribbonCheckBox.CheckedChanged += value2;
+                    ribbonCheckBox.CheckedChanged += checkedChangedHandler;
                 }
             }
         }
@@ -242,18 +242,18 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = m_Mask_DropDown;
+                EventHandler dropDownHandler = m_Mask_DropDown;
                 RibbonMenu ribbonMenu = _m_Mask;
                 if (ribbonMenu != null)
                 {
-                    ribbonMenu.DropDown -= value2;
+                    ribbonMenu.DropDown -= dropDownHandler;
                 }
 
                 _m_Mask = value;
                 ribbonMenu = _m_Mask;
                 if (ribbonMenu != null)
                 {
-                    ribbonMenu.DropDown += value2;
+                    ribbonMenu.DropDown += dropDownHandler;
                 }
             }
         }
@@ -440,18 +440,18 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = m_CropReset_Click;
+                EventHandler clickHandler = m_CropReset_Click;
                 RibbonButton ribbonButton = _m_CropReset;
                 if (ribbonButton != null)
                 {
-                    ribbonButton.Click -= value2;
+                    ribbonButton.Click -= clickHandler;
                 }
 
                 _m_CropReset = value;
                 ribbonButton = _m_CropReset;
                 if (ribbonButton != null)
                 {
-                    ribbonButton.Click += value2;
+                    ribbonButton.Click += clickHandler;
                 }
             }
         }
@@ -465,18 +465,18 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = m_SkewReset_Click;
+                EventHandler clickHandler = m_SkewReset_Click;
                 RibbonButton ribbonButton = _m_SkewReset;
                 if (ribbonButton != null)
                 {
-                    ribbonButton.Click -= value2;
+                    ribbonButton.Click -= clickHandler;
                 }
 
                 _m_SkewReset = value;
                 ribbonButton = _m_SkewReset;
                 if (ribbonButton != null)
                 {
-                    ribbonButton.Click += value2;
+                    ribbonButton.Click += clickHandler;
                 }
             }
         }
