@@ -237,21 +237,21 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = m_Text_LostFocus;
-                KeyEventHandler value3 = m_Text_KeyDown;
+                EventHandler lostFocusHandler = m_Text_LostFocus;
+                KeyEventHandler keyDownHandler = m_Text_KeyDown;
                 TextBox obj = _m_Text;
                 if (obj != null)
                 {
-                    obj.LostFocus -= value2;
-                    obj.KeyDown -= value3;
+                    obj.LostFocus -= lostFocusHandler;
+                    obj.KeyDown -= keyDownHandler;
                 }
 
                 _m_Text = value;
                 obj = _m_Text;
                 if (obj != null)
                 {
-                    obj.LostFocus += value2;
-                    obj.KeyDown += value3;
+                    obj.LostFocus += lostFocusHandler;
+                    obj.KeyDown += keyDownHandler;
                 }
             }
         }
