@@ -620,17 +620,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler value2 = new EventHandler(m_Cut_Click);
+				EventHandler clickHandler = new EventHandler(m_Cut_Click);
 				ToolStripItem toolStripItem = _m_CopyMenu;
 				if (toolStripItem != null)
 				{
-					toolStripItem.Click -= value2;
+					toolStripItem.Click -= clickHandler;
 				}
 				_m_CopyMenu = value;
 				toolStripItem = _m_CopyMenu;
 				if (toolStripItem != null)
 				{
-					toolStripItem.Click += value2;
+					toolStripItem.Click += clickHandler;
 				}
 			}
 		}
