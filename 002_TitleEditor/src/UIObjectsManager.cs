@@ -212,27 +212,27 @@ namespace TitleEditor
 		{
 			add
 			{
-				SelectedObjectsChangedEventHandler selectedObjectsChangedEventHandler = SelectedObjectsChangedEvent;
-				SelectedObjectsChangedEventHandler selectedObjectsChangedEventHandler2;
+				SelectedObjectsChangedEventHandler current = SelectedObjectsChangedEvent;
+				SelectedObjectsChangedEventHandler previous;
 				do
 				{
-					selectedObjectsChangedEventHandler2 = selectedObjectsChangedEventHandler;
-					SelectedObjectsChangedEventHandler value2 = (SelectedObjectsChangedEventHandler)Delegate.Combine(selectedObjectsChangedEventHandler2, value);
-					selectedObjectsChangedEventHandler = Interlocked.CompareExchange(ref SelectedObjectsChangedEvent, value2, selectedObjectsChangedEventHandler2);
+					previous = current;
+					SelectedObjectsChangedEventHandler updated = (SelectedObjectsChangedEventHandler)Delegate.Combine(previous, value);
+					current = Interlocked.CompareExchange(ref SelectedObjectsChangedEvent, updated, previous);
 				}
-				while (selectedObjectsChangedEventHandler != selectedObjectsChangedEventHandler2);
+				while (current != previous);
 			}
 			remove
 			{
-				SelectedObjectsChangedEventHandler selectedObjectsChangedEventHandler = SelectedObjectsChangedEvent;
-				SelectedObjectsChangedEventHandler selectedObjectsChangedEventHandler2;
+				SelectedObjectsChangedEventHandler current = SelectedObjectsChangedEvent;
+				SelectedObjectsChangedEventHandler previous;
 				do
 				{
-					selectedObjectsChangedEventHandler2 = selectedObjectsChangedEventHandler;
-					SelectedObjectsChangedEventHandler value2 = (SelectedObjectsChangedEventHandler)Delegate.Remove(selectedObjectsChangedEventHandler2, value);
-					selectedObjectsChangedEventHandler = Interlocked.CompareExchange(ref SelectedObjectsChangedEvent, value2, selectedObjectsChangedEventHandler2);
+					previous = current;
+					SelectedObjectsChangedEventHandler updated = (SelectedObjectsChangedEventHandler)Delegate.Remove(previous, value);
+					current = Interlocked.CompareExchange(ref SelectedObjectsChangedEvent, updated, previous);
 				}
-				while (selectedObjectsChangedEventHandler != selectedObjectsChangedEventHandler2);
+				while (current != previous);
 			}
 		}
 
@@ -240,27 +240,27 @@ namespace TitleEditor
 		{
 			add
 			{
-				SelectedObjectsEditedEventHandler selectedObjectsEditedEventHandler = SelectedObjectsEditedEvent;
-				SelectedObjectsEditedEventHandler selectedObjectsEditedEventHandler2;
+				SelectedObjectsEditedEventHandler current = SelectedObjectsEditedEvent;
+				SelectedObjectsEditedEventHandler previous;
 				do
 				{
-					selectedObjectsEditedEventHandler2 = selectedObjectsEditedEventHandler;
-					SelectedObjectsEditedEventHandler value2 = (SelectedObjectsEditedEventHandler)Delegate.Combine(selectedObjectsEditedEventHandler2, value);
-					selectedObjectsEditedEventHandler = Interlocked.CompareExchange(ref SelectedObjectsEditedEvent, value2, selectedObjectsEditedEventHandler2);
+					previous = current;
+					SelectedObjectsEditedEventHandler updated = (SelectedObjectsEditedEventHandler)Delegate.Combine(previous, value);
+					current = Interlocked.CompareExchange(ref SelectedObjectsEditedEvent, updated, previous);
 				}
-				while (selectedObjectsEditedEventHandler != selectedObjectsEditedEventHandler2);
+				while (current != previous);
 			}
 			remove
 			{
-				SelectedObjectsEditedEventHandler selectedObjectsEditedEventHandler = SelectedObjectsEditedEvent;
-				SelectedObjectsEditedEventHandler selectedObjectsEditedEventHandler2;
+				SelectedObjectsEditedEventHandler current = SelectedObjectsEditedEvent;
+				SelectedObjectsEditedEventHandler previous;
 				do
 				{
-					selectedObjectsEditedEventHandler2 = selectedObjectsEditedEventHandler;
-					SelectedObjectsEditedEventHandler value2 = (SelectedObjectsEditedEventHandler)Delegate.Remove(selectedObjectsEditedEventHandler2, value);
-					selectedObjectsEditedEventHandler = Interlocked.CompareExchange(ref SelectedObjectsEditedEvent, value2, selectedObjectsEditedEventHandler2);
+					previous = current;
+					SelectedObjectsEditedEventHandler updated = (SelectedObjectsEditedEventHandler)Delegate.Remove(previous, value);
+					current = Interlocked.CompareExchange(ref SelectedObjectsEditedEvent, updated, previous);
 				}
-				while (selectedObjectsEditedEventHandler != selectedObjectsEditedEventHandler2);
+				while (current != previous);
 			}
 		}
 
@@ -268,27 +268,27 @@ namespace TitleEditor
 		{
 			add
 			{
-				FunctionKeyPressEventHandler functionKeyPressEventHandler = FunctionKeyPressEvent;
-				FunctionKeyPressEventHandler functionKeyPressEventHandler2;
+				FunctionKeyPressEventHandler current = FunctionKeyPressEvent;
+				FunctionKeyPressEventHandler previous;
 				do
 				{
-					functionKeyPressEventHandler2 = functionKeyPressEventHandler;
-					FunctionKeyPressEventHandler value2 = (FunctionKeyPressEventHandler)Delegate.Combine(functionKeyPressEventHandler2, value);
-					functionKeyPressEventHandler = Interlocked.CompareExchange(ref FunctionKeyPressEvent, value2, functionKeyPressEventHandler2);
+					previous = current;
+					FunctionKeyPressEventHandler updated = (FunctionKeyPressEventHandler)Delegate.Combine(previous, value);
+					current = Interlocked.CompareExchange(ref FunctionKeyPressEvent, updated, previous);
 				}
-				while (functionKeyPressEventHandler != functionKeyPressEventHandler2);
+				while (current != previous);
 			}
 			remove
 			{
-				FunctionKeyPressEventHandler functionKeyPressEventHandler = FunctionKeyPressEvent;
-				FunctionKeyPressEventHandler functionKeyPressEventHandler2;
+				FunctionKeyPressEventHandler current = FunctionKeyPressEvent;
+				FunctionKeyPressEventHandler previous;
 				do
 				{
-					functionKeyPressEventHandler2 = functionKeyPressEventHandler;
-					FunctionKeyPressEventHandler value2 = (FunctionKeyPressEventHandler)Delegate.Remove(functionKeyPressEventHandler2, value);
-					functionKeyPressEventHandler = Interlocked.CompareExchange(ref FunctionKeyPressEvent, value2, functionKeyPressEventHandler2);
+					previous = current;
+					FunctionKeyPressEventHandler updated = (FunctionKeyPressEventHandler)Delegate.Remove(previous, value);
+					current = Interlocked.CompareExchange(ref FunctionKeyPressEvent, updated, previous);
 				}
-				while (functionKeyPressEventHandler != functionKeyPressEventHandler2);
+				while (current != previous);
 			}
 		}
 
