@@ -1447,9 +1447,9 @@ namespace TitleEditor
             if (u != null)
             {
                 u.Begin(desc);
-                foreach (GraphicsEngine.GraphicsObject obj in o)
+                foreach (GraphicsEngine.GraphicsObject graphicsObject in o)
                 {
-                    u.Add((GraphicsEngine.GraphicsComposition)obj.OwnerComposition.GetRootComposition(), obj.Name, m_CurrentEvent, m_CurrentIndex, t);
+                    u.Add((GraphicsEngine.GraphicsComposition)graphicsObject.OwnerComposition.GetRootComposition(), graphicsObject.Name, m_CurrentEvent, m_CurrentIndex, t);
                 }
 
                 u.Commit(false);
@@ -1465,9 +1465,9 @@ namespace TitleEditor
             if (u != null)
             {
                 u.Begin(desc);
-                foreach (GraphicsEngine.GraphicsObject obj in o)
+                foreach (GraphicsEngine.GraphicsObject graphicsObject in o)
                 {
-                    u.Add((GraphicsEngine.GraphicsComposition)obj.OwnerComposition.GetRootComposition(), obj.Name, m_CurrentEvent, m_CurrentIndex, t);
+                    u.Add((GraphicsEngine.GraphicsComposition)graphicsObject.OwnerComposition.GetRootComposition(), graphicsObject.Name, m_CurrentEvent, m_CurrentIndex, t);
                 }
             }
         }
