@@ -991,62 +991,59 @@ namespace TitleEditor
 				// The finally block makes sure EndObjectsUpdating always runs, even if building
 				// the group throws.
 				this.m_ObjectsManager.UI.BeginObjectsUpdating();
-				checked
+				try
 				{
-					try
+					if (!(allObjects[0] is LayerObject))
 					{
-						if (!(allObjects[0] is LayerObject))
+						// The owner of the first object's composition is cast to LayerObject.
+						// Its X and Y are later used to offset the new layer.
+						LayerObject ownwer = (LayerObject)allObjects[0].OwnerComposition.GetOwner();
+						GraphicsComposition rootComposition = (GraphicsComposition)allObjects[0].OwnerComposition.GetRootComposition();
+						GraphicsEditorUndo editorUndo = this.GetEditorUndo();
+						editorUndo.Begin("CreateGroup");
+						LayerObject layerObject = rootComposition.AddLayer();
+						editorUndo.Add(layerObject, GraphicsEditorChangeType.AddObject);
+						int index = 0;
+						// Removals are recorded from last to first, so undo can reinsert the
+						// objects in their original order.
+						for (int i = allObjects.Length - 1; i >= 0; i--)
 						{
-							// The owner of the first object's composition is cast to LayerObject.
-							// Its X and Y are later used to offset the new layer.
-							LayerObject ownwer = (LayerObject)allObjects[0].OwnerComposition.GetOwner();
-							GraphicsComposition rootComposition = (GraphicsComposition)allObjects[0].OwnerComposition.GetRootComposition();
-							GraphicsEditorUndo editorUndo = this.GetEditorUndo();
-							editorUndo.Begin("CreateGroup");
-							LayerObject layerObject = rootComposition.AddLayer();
-							editorUndo.Add(layerObject, GraphicsEditorChangeType.AddObject);
-							int index = 0;
-							// Removals are recorded from last to first, so undo can reinsert the
-							// objects in their original order.
-							for (int i = allObjects.Length - 1; i >= 0; i--)
-							{
-								GraphicsObject graphicsObject = allObjects[i];
-								GraphicsCompositionRenderBase graphicsCompositionRenderBase = (GraphicsCompositionRenderBase)graphicsObject.OwnerComposition;
-								editorUndo.Add(graphicsObject, GraphicsEditorChangeType.RemoveObject);
-							}
-							foreach (GraphicsObject graphicsObject in allObjects)
-							{
-								GraphicsCompositionRenderBase graphicsCompositionRenderBase2 = (GraphicsCompositionRenderBase)graphicsObject.OwnerComposition;
-								// Each object is moved into the layer's composition at the next
-								// index, 0, 1, 2 and so on, which keeps the sorted order. The
-								// object returned by MoveTo, not the original, is the one recorded
-								// as added.
-								GraphicsObject movedObject = graphicsCompositionRenderBase2.MoveTo(graphicsObject, (GraphicsCompositionRenderBase)layerObject.Composition, index);
-								editorUndo.Add(movedObject, GraphicsEditorChangeType.AddObject);
-								index++;
-							}
-							// CropLayer fits the layer to its contents. Adding the owner's
-							// position then places the layer in the coordinate space of the owning
-							// layer.
-							layerObject.CropLayer();
-							layerObject.X = layerObject.X + ownwer.X;
-							layerObject.Y = layerObject.Y + ownwer.Y;
-							editorUndo.Commit(false);
-							// Locked is set to false after Commit. The new group then ends up
-							// editable and becomes the only selected object.
-							layerObject.Locked = false;
-							rootComposition.Editor.UnselectAll(null);
-							rootComposition.Editor.SelectObject(layerObject);
+							GraphicsObject graphicsObject = allObjects[i];
+							GraphicsCompositionRenderBase graphicsCompositionRenderBase = (GraphicsCompositionRenderBase)graphicsObject.OwnerComposition;
+							editorUndo.Add(graphicsObject, GraphicsEditorChangeType.RemoveObject);
 						}
+						foreach (GraphicsObject graphicsObject in allObjects)
+						{
+							GraphicsCompositionRenderBase graphicsCompositionRenderBase2 = (GraphicsCompositionRenderBase)graphicsObject.OwnerComposition;
+							// Each object is moved into the layer's composition at the next
+							// index, 0, 1, 2 and so on, which keeps the sorted order. The
+							// object returned by MoveTo, not the original, is the one recorded
+							// as added.
+							GraphicsObject movedObject = graphicsCompositionRenderBase2.MoveTo(graphicsObject, (GraphicsCompositionRenderBase)layerObject.Composition, index);
+							editorUndo.Add(movedObject, GraphicsEditorChangeType.AddObject);
+							index++;
+						}
+						// CropLayer fits the layer to its contents. Adding the owner's
+						// position then places the layer in the coordinate space of the owning
+						// layer.
+						layerObject.CropLayer();
+						layerObject.X = layerObject.X + ownwer.X;
+						layerObject.Y = layerObject.Y + ownwer.Y;
+						editorUndo.Commit(false);
+						// Locked is set to false after Commit. The new group then ends up
+						// editable and becomes the only selected object.
+						layerObject.Locked = false;
+						rootComposition.Editor.UnselectAll(null);
+						rootComposition.Editor.SelectObject(layerObject);
 					}
-					finally
-					{
-						this.m_ObjectsManager.UI.EndObjectsUpdating();
-					}
-					// Runs after EndObjectsUpdating, so the selection refresh happens once the
-					// batched update has finished.
-					this.m_ObjectsManager.UpdateSelectedObjects();
 				}
+				finally
+				{
+					this.m_ObjectsManager.UI.EndObjectsUpdating();
+				}
+				// Runs after EndObjectsUpdating, so the selection refresh happens once the
+				// batched update has finished.
+				this.m_ObjectsManager.UpdateSelectedObjects();
 			}
 		}
 
