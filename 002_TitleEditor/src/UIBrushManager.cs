@@ -28,18 +28,18 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = m_Menu_DropDown;
+                EventHandler dropDownHandler = m_Menu_DropDown;
                 RibbonMenu temp = _m_Menu;
                 if ((temp is not null))
                 {
-                    temp.DropDown -= obj;
+                    temp.DropDown -= dropDownHandler;
                 }
 
                 _m_Menu = value;
                 temp = _m_Menu;
                 if ((temp is not null))
                 {
-                    temp.DropDown += obj;
+                    temp.DropDown += dropDownHandler;
                 }
             }
         }
@@ -56,18 +56,18 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = m_Transparent_Click;
+                EventHandler clickHandler = m_Transparent_Click;
                 RibbonButton temp = _m_Transparent;
                 if ((temp is not null))
                 {
-                    temp.Click -= obj;
+                    temp.Click -= clickHandler;
                 }
 
                 _m_Transparent = value;
                 temp = _m_Transparent;
                 if ((temp is not null))
                 {
-                    temp.Click += obj;
+                    temp.Click += clickHandler;
                 }
             }
         }
@@ -84,18 +84,18 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = m_Gradient_Click;
+                EventHandler clickHandler = m_Gradient_Click;
                 RibbonButton temp = _m_Gradient;
                 if ((temp is not null))
                 {
-                    temp.Click -= obj;
+                    temp.Click -= clickHandler;
                 }
 
                 _m_Gradient = value;
                 temp = _m_Gradient;
                 if ((temp is not null))
                 {
-                    temp.Click += obj;
+                    temp.Click += clickHandler;
                 }
             }
         }
@@ -112,18 +112,18 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = m_Bitmap_Click;
+                EventHandler clickHandler = m_Bitmap_Click;
                 RibbonButton temp = _m_Bitmap;
                 if ((temp is not null))
                 {
-                    temp.Click -= obj;
+                    temp.Click -= clickHandler;
                 }
 
                 _m_Bitmap = value;
                 temp = _m_Bitmap;
                 if ((temp is not null))
                 {
-                    temp.Click += obj;
+                    temp.Click += clickHandler;
                 }
             }
         }
@@ -142,18 +142,18 @@ namespace TitleEditor
             {
                 // The thickness combo is wrapped so that changes arrive through ValueChanged
                 // rather than the raw combo text events.
-                RibbonComboWrapper.ValueChangedEventHandler obj = m_StrokeThickness_TextChanged;
+                RibbonComboWrapper.ValueChangedEventHandler valueChangedHandler = m_StrokeThickness_TextChanged;
                 RibbonComboWrapper temp = _m_StrokeThickness;
                 if ((temp is not null))
                 {
-                    temp.ValueChanged -= obj;
+                    temp.ValueChanged -= valueChangedHandler;
                 }
 
                 _m_StrokeThickness = value;
                 temp = _m_StrokeThickness;
                 if ((temp is not null))
                 {
-                    temp.ValueChanged += obj;
+                    temp.ValueChanged += valueChangedHandler;
                 }
             }
         }
@@ -172,18 +172,18 @@ namespace TitleEditor
             {
                 // Dash and corner style react only to ChangeCommitted, so typing or scrolling the
                 // list does not write to the shape until a choice is made.
-                EventHandler obj = m_StrokeStyle_TextChanged;
+                EventHandler changeCommittedHandler = m_StrokeStyle_TextChanged;
                 RibbonComboBox temp = _m_StrokeStyle;
                 if ((temp is not null))
                 {
-                    temp.ChangeCommitted -= obj;
+                    temp.ChangeCommitted -= changeCommittedHandler;
                 }
 
                 _m_StrokeStyle = value;
                 temp = _m_StrokeStyle;
                 if ((temp is not null))
                 {
-                    temp.ChangeCommitted += obj;
+                    temp.ChangeCommitted += changeCommittedHandler;
                 }
             }
         }
@@ -202,18 +202,18 @@ namespace TitleEditor
             {
                 // The gradient form raises Applied while it is still open. The handler reads this
                 // property, so it must stay set for as long as the dialog is shown.
-                frmGradient.AppliedEventHandler obj = m_GradientForm_Applied;
+                frmGradient.AppliedEventHandler appliedHandler = m_GradientForm_Applied;
                 frmGradient temp = _m_GradientForm;
                 if (temp is not null)
                 {
-                    temp.Applied -= obj;
+                    temp.Applied -= appliedHandler;
                 }
 
                 _m_GradientForm = value;
                 temp = _m_GradientForm;
                 if (temp is not null)
                 {
-                    temp.Applied += obj;
+                    temp.Applied += appliedHandler;
                 }
             }
         }
@@ -229,18 +229,18 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = m_CornerStyle_TextChanged;
+                EventHandler changeCommittedHandler = m_CornerStyle_TextChanged;
                 RibbonComboBox temp = _m_CornerStyle;
                 if ((temp is not null))
                 {
-                    temp.ChangeCommitted -= obj;
+                    temp.ChangeCommitted -= changeCommittedHandler;
                 }
 
                 _m_CornerStyle = value;
                 temp = _m_CornerStyle;
                 if ((temp is not null))
                 {
-                    temp.ChangeCommitted += obj;
+                    temp.ChangeCommitted += changeCommittedHandler;
                 }
             }
         }
@@ -260,18 +260,18 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                frmBitmap.AppliedEventHandler obj = m_BitmapForm_Applied;
+                frmBitmap.AppliedEventHandler appliedHandler = m_BitmapForm_Applied;
                 frmBitmap temp = _m_BitmapForm;
                 if (temp is not null)
                 {
-                    temp.Applied -= obj;
+                    temp.Applied -= appliedHandler;
                 }
 
                 _m_BitmapForm = value;
                 temp = _m_BitmapForm;
                 if (temp is not null)
                 {
-                    temp.Applied += obj;
+                    temp.Applied += appliedHandler;
                 }
             }
         }
@@ -287,18 +287,18 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler obj = m_ShowBrush_Click;
+                EventHandler clickHandler = m_ShowBrush_Click;
                 ToolStripItem temp = _m_ShowBrush;
                 if (temp is not null)
                 {
-                    temp.Click -= obj;
+                    temp.Click -= clickHandler;
                 }
 
                 _m_ShowBrush = value;
                 temp = _m_ShowBrush;
                 if (temp is not null)
                 {
-                    temp.Click += obj;
+                    temp.Click += clickHandler;
                 }
             }
         }
