@@ -719,10 +719,10 @@ namespace TitleEditor
                 {
                     var items = frm.gStops.Items;
                     var stops = m_Brush.Stops;
-                    int loopTo = stops.Count - 1;
-                    for (int loopCounter = 0; loopCounter <= loopTo; loopCounter++)
+                    int last = stops.Count - 1;
+                    for (int i = 0; i <= last; i++)
                     {
-                        var stop = (GraphicsEngine.GraphicsGradientStop)stops[loopCounter];
+                        var stop = (GraphicsEngine.GraphicsGradientStop)stops[i];
                         // Stops at exactly 0 and 1 recolour the editor's fixed end items. Every
                         // other stop is added as a new item in between.
                         if (stop.Position == 0)
