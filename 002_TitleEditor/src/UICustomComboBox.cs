@@ -15,8 +15,7 @@ namespace TitleEditor
         /// </summary>
         public override bool PreProcessMessage(ref Message msg)
         {
-            int num = 260;
-            if ((msg.Msg == num) && (((int)msg.WParam & 0xFFFF) == 40))
+            if ((msg.Msg == 260) && (((int)msg.WParam & 0xFFFF) == (int)Keys.Down))
             {
                 return true;
             }
