@@ -662,9 +662,9 @@ namespace TitleEditor
                 {
                     // Walking backwards keeps the indices of entries not yet visited valid while
                     // entries are removed.
-                    for (int num = o.Effects.Count - 1; num >= 0; num--)
+                    for (int i = o.Effects.Count - 1; i >= 0; i--)
                     {
-                        GraphicsEffect graphicsEffect = (GraphicsEffect)o.Effects[num];
+                        GraphicsEffect graphicsEffect = (GraphicsEffect)o.Effects[i];
                         if (graphicsEffect.Type == t && graphicsEffect.Mode == m)
                         {
                             if (result == null)
@@ -697,9 +697,9 @@ namespace TitleEditor
                 // SetShadow and the flip handler, can call in here without deadlocking.
                 lock (o.Effects.SyncRoot)
                 {
-                    for (int num = o.Effects.Count - 1; num >= 0; num--)
+                    for (int i = o.Effects.Count - 1; i >= 0; i--)
                     {
-                        GraphicsEffect graphicsEffect = (GraphicsEffect)o.Effects[num];
+                        GraphicsEffect graphicsEffect = (GraphicsEffect)o.Effects[i];
                         if (graphicsEffect.Type == t && graphicsEffect.Mode == m)
                         {
                             o.Effects.Remove(graphicsEffect);
