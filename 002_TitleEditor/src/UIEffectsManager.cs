@@ -1204,37 +1204,37 @@ namespace TitleEditor
                 if (firstObject != null)
                 {
                     UITrackTextBar uITrackTextBar = (UITrackTextBar)sender;
-                    float num = (float)uITrackTextBar.Value / 100f;
+                    float amount = (float)uITrackTextBar.Value / 100f;
                     GraphicsCrop crop = firstObject.Crop;
                     object staticValue = crop.GetProperty("Range").StaticValue;
                     GraphicsRange graphicsRange = staticValue == null ? default(GraphicsRange) : ((GraphicsRange)staticValue);
                     if (uITrackTextBar == m_CropX0)
                     {
-                        graphicsRange.X0 = num;
+                        graphicsRange.X0 = amount;
                     }
                     else if (uITrackTextBar == m_CropX1)
                     {
-                        graphicsRange.X1 = num;
+                        graphicsRange.X1 = amount;
                     }
                     else if (uITrackTextBar == m_CropY0)
                     {
-                        graphicsRange.Y0 = num;
+                        graphicsRange.Y0 = amount;
                     }
                     else if (uITrackTextBar == m_CropY1)
                     {
-                        graphicsRange.Y1 = num;
+                        graphicsRange.Y1 = amount;
                     }
                     else
                     {
                         // Feather is not scaled. Example: slider 50 writes 50 to X0, X1, Y0 and
                         // Y1, and returns before the range is written.
-                        num = uITrackTextBar.Value;
+                        amount = uITrackTextBar.Value;
                         object staticValue2 = crop.GetProperty("Feather").StaticValue;
                         GraphicsRange graphicsRange2 = staticValue2 == null ? default(GraphicsRange) : ((GraphicsRange)staticValue2);
-                        graphicsRange2.X0 = num;
-                        graphicsRange2.X1 = num;
-                        graphicsRange2.Y0 = num;
-                        graphicsRange2.Y1 = num;
+                        graphicsRange2.X0 = amount;
+                        graphicsRange2.X1 = amount;
+                        graphicsRange2.Y0 = amount;
+                        graphicsRange2.Y1 = amount;
                         crop.Feather = graphicsRange2;
                         return;
                     }
