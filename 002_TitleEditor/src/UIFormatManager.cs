@@ -827,7 +827,7 @@ namespace TitleEditor
             // and the handler parses them with float.TryParse in the same culture.
             tickspeed.Items.Clear();
             tickspeed.Items.Add(0.5f.ToString());
-            for (int i = 1, loopTo = 20; i <= loopTo; i++)
+            for (int i = 1; i <= 20; i++)
                 tickspeed.Items.Add(i.ToString());
             m_TickerSpeed = new RibbonComboWrapper(tickspeed);
             m_TickerDirection = tickdir;
