@@ -1040,12 +1040,12 @@ namespace TitleEditor
             // step opened in BeginChange stays pending until a valid value arrives.
             if (!Updating && ((UIDragNumberBox)sender).IsValueValid)
             {
-                GraphicsObject obj = GetFirstObject();
-                if (obj is object)
+                GraphicsObject firstObject = GetFirstObject();
+                if (firstObject is object)
                 {
                     // Sets the full vector through the property, because assigning the value back
                     // is what makes the change reach the object.
-                    obj.Location = GetVector(obj.Location, m_LocationX, m_LocationY, m_LocationZ);
+                    firstObject.Location = GetVector(firstObject.Location, m_LocationX, m_LocationY, m_LocationZ);
                     CommitUndo();
                 }
             }
@@ -1080,12 +1080,12 @@ namespace TitleEditor
         {
             if (!Updating)
             {
-                GraphicsObject obj = GetFirstObject();
-                if (obj is object)
+                GraphicsObject firstObject = GetFirstObject();
+                if (firstObject is object)
                 {
                     // Rotation opens its undo against the object's Transform.Rotate path rather
                     // than a plain property name.
-                    BeginUndo("Rotate", obj, "Transform.Rotate");
+                    BeginUndo("Rotate", firstObject, "Transform.Rotate");
                 }
             }
         }
@@ -1094,10 +1094,10 @@ namespace TitleEditor
         {
             if (!Updating && ((UIDragNumberBox)sender).IsValueValid)
             {
-                GraphicsObject obj = GetFirstObject();
-                if (obj is object)
+                GraphicsObject firstObject = GetFirstObject();
+                if (firstObject is object)
                 {
-                    obj.Transform.Rotate = GetVectorDegrees(obj.Transform.Rotate, m_RotateX, m_RotateY, m_RotateZ);
+                    firstObject.Transform.Rotate = GetVectorDegrees(firstObject.Transform.Rotate, m_RotateX, m_RotateY, m_RotateZ);
                     CommitUndo();
                 }
             }
@@ -1107,10 +1107,10 @@ namespace TitleEditor
         {
             if (!Updating && ((UIDragNumberBox)sender).IsValueValid)
             {
-                GraphicsObject obj = GetFirstObject();
-                if (obj is object)
+                GraphicsObject firstObject = GetFirstObject();
+                if (firstObject is object)
                 {
-                    obj.Dimensions = GetVector(obj.Dimensions, m_DimensionsX, m_DimensionsY, m_DimensionsZ);
+                    firstObject.Dimensions = GetVector(firstObject.Dimensions, m_DimensionsX, m_DimensionsY, m_DimensionsZ);
                     CommitUndo();
                 }
             }
