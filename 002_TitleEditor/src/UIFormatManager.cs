@@ -1145,7 +1145,7 @@ namespace TitleEditor
             if (!Updating)
             {
                 GraphicsObject go = GetFirstObject();
-                if (go is object && go is RadiusObjectBase)
+                if (go is RadiusObjectBase)
                 {
                     var ro = (RadiusObjectBase)go;
                     // Resetting radii that are already zero records nothing.
@@ -1167,7 +1167,7 @@ namespace TitleEditor
             if (!Updating)
             {
                 GraphicsObject go = GetFirstObject();
-                if (go is object && go is RadiusObjectBase)
+                if (go is RadiusObjectBase)
                 {
                     var ro = (RadiusObjectBase)go;
                     var t = (UIDragNumberBox)sender;
@@ -1193,7 +1193,7 @@ namespace TitleEditor
             if (!Updating)
             {
                 GraphicsObject go = GetFirstObject();
-                if (go is object && go is TickerObject)
+                if (go is TickerObject)
                 {
                     var t = (TickerObject)go;
                     if (sender == (object)m_TickerDirection)
@@ -1238,7 +1238,7 @@ namespace TitleEditor
             if (!Updating)
             {
                 GraphicsObject go = GetFirstObject();
-                if (go is object && go is ImageObject)
+                if (go is ImageObject)
                 {
                     var io = (ImageObject)go;
                     var sm = (GraphicsBitmapSizeMode)UIHelper.GetEnumFromCombo2(m_ImageSize, io.SizeMode);
@@ -1273,7 +1273,7 @@ namespace TitleEditor
             if (!Updating)
             {
                 GraphicsObject go = GetFirstObject();
-                if (go is object && go is ImageObject)
+                if (go is ImageObject)
                 {
                     var io = (ImageObject)go;
                     var om = io.OwnerComposition;
