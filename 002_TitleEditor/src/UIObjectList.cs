@@ -239,19 +239,19 @@ namespace TitleEditor
             {
                 EventHandler lostFocusHandler = m_Text_LostFocus;
                 KeyEventHandler keyDownHandler = m_Text_KeyDown;
-                TextBox obj = _m_Text;
-                if (obj != null)
+                TextBox textBox = _m_Text;
+                if (textBox != null)
                 {
-                    obj.LostFocus -= lostFocusHandler;
-                    obj.KeyDown -= keyDownHandler;
+                    textBox.LostFocus -= lostFocusHandler;
+                    textBox.KeyDown -= keyDownHandler;
                 }
 
                 _m_Text = value;
-                obj = _m_Text;
-                if (obj != null)
+                textBox = _m_Text;
+                if (textBox != null)
                 {
-                    obj.LostFocus += lostFocusHandler;
-                    obj.KeyDown += keyDownHandler;
+                    textBox.LostFocus += lostFocusHandler;
+                    textBox.KeyDown += keyDownHandler;
                 }
             }
         }
