@@ -722,8 +722,8 @@ namespace TitleEditor
         {
             checked
             {
-                int num = m_Items.Count - 1;
-                for (int i = 0; i <= num; i++)
+                int last = m_Items.Count - 1;
+                for (int i = 0; i <= last; i++)
                 {
                     if (m_Items[i] == o)
                     {
@@ -746,17 +746,17 @@ namespace TitleEditor
             List<ObjectItem> list = new List<ObjectItem>();
             checked
             {
-                int num = m_Items.Count - 1;
-                bool flag = false;
-                for (int i = 0; i <= num && m_Items[i] != finalObject; i++)
+                int last = m_Items.Count - 1;
+                bool anchorFound = false;
+                for (int i = 0; i <= last && m_Items[i] != finalObject; i++)
                 {
                     if (m_Items[i].Owner == finalObject.Owner)
                     {
-                        if (!flag)
+                        if (!anchorFound)
                         {
                             if (m_Items[i].Selected)
                             {
-                                flag = true;
+                                anchorFound = true;
                             }
                         }
                         else
@@ -765,17 +765,17 @@ namespace TitleEditor
                         }
                     }
                 }
-                if (!flag)
+                if (!anchorFound)
                 {
                     for (int j = m_Items.Count - 1; j >= 0 && m_Items[j] != finalObject; j--)
                     {
                         if (m_Items[j].Owner == finalObject.Owner)
                         {
-                            if (!flag)
+                            if (!anchorFound)
                             {
                                 if (m_Items[j].Selected)
                                 {
-                                    flag = true;
+                                    anchorFound = true;
                                 }
                             }
                             else
