@@ -488,32 +488,29 @@ namespace TitleEditor
                 GraphicsObject[] objects = m_Composition.Objects;
                 if (objects != null)
                 {
-                    checked
+                    for (int i = objects.Length - 1; i >= 0; i--)
                     {
-                        for (int i = objects.Length - 1; i >= 0; i--)
+                        GraphicsObject graphicsObject = objects[i];
+                        if (graphicsObject is LayerObject)
                         {
-                            GraphicsObject graphicsObject = objects[i];
-                            if (graphicsObject is LayerObject)
+                            LayerObject la = (LayerObject)graphicsObject;
+                            ObjectItem objectItem = new ObjectItem
                             {
-                                LayerObject la = (LayerObject)graphicsObject;
-                                ObjectItem objectItem = new ObjectItem
+                                Level = 0,
+                                Element = la
+                            };
+                            list.Add(objectItem);
+                            GraphicsObject[] objects2 = la.Composition.Objects;
+                            if (objects2 != null)
+                            {
+                                for (int j = objects2.Length - 1; j >= 0; j--)
                                 {
-                                    Level = 0,
-                                    Element = la
-                                };
-                                list.Add(objectItem);
-                                GraphicsObject[] objects2 = la.Composition.Objects;
-                                if (objects2 != null)
-                                {
-                                    for (int j = objects2.Length - 1; j >= 0; j--)
+                                    list.Add(new ObjectItem
                                     {
-                                        list.Add(new ObjectItem
-                                        {
-                                            Level = 1,
-                                            Element = objects2[j],
-                                            Owner = objectItem
-                                        });
-                                    }
+                                        Level = 1,
+                                        Element = objects2[j],
+                                        Owner = objectItem
+                                    });
                                 }
                             }
                         }
@@ -544,17 +541,14 @@ namespace TitleEditor
         private GraphicsObject[] GetSelectedObjects(int level)
         {
             List<GraphicsObject> list = new List<GraphicsObject>();
-            checked
+            foreach (ObjectItem current in m_Items)
             {
-                foreach (ObjectItem current in m_Items)
+                if (current.Selected && current.Level == level)
                 {
-                    if (current.Selected && current.Level == level)
-                    {
-                        list.Add(current.Element);
-                    }
+                    list.Add(current.Element);
                 }
-                return list.ToArray();
             }
+            return list.ToArray();
         }
 
         [Browsable(false)]
@@ -581,48 +575,45 @@ namespace TitleEditor
             e.Graphics.FillRectangle(Brushes.Black, clientRectangle);
             if (m_Composition != null)
             {
-                checked
+                foreach (ObjectItem current in m_Items)
                 {
-                    foreach (ObjectItem current in m_Items)
+                    Rectangle rect = current.Rectangle;
+                    if (current.Level == 0 && current.Selected)
                     {
-                        Rectangle rect = current.Rectangle;
-                        if (current.Level == 0 && current.Selected)
-                        {
-                            e.Graphics.FillRectangle(Brushes.DarkGreen, rect);
-                        }
-                        else if (current.Level == 1 && current.Selected)
-                        {
-                            e.Graphics.FillRectangle(Brushes.DarkBlue, rect);
-                        }
-                        Rectangle eyeRectangle = current.EyeRectangle;
-                        // StaticValue is an object, so the VB helper compares it with true without
-                        // unboxing. Any value other than true draws the "off" eye.
-                        if (Operators.ConditionalCompareObjectEqual(current.Element.GetProperty("Visible").StaticValue, true, false))
-                        {
-                            e.Graphics.DrawImage(My.Resources.Resources.eye16, eyeRectangle);
-                        }
-                        else
-                        {
-                            e.Graphics.DrawImage(My.Resources.Resources.eye16off, eyeRectangle);
-                        }
-                        Rectangle lockRectangle = current.LockRectangle;
-                        if (current.Element.Locked)
-                        {
-                            e.Graphics.DrawImage(My.Resources.Resources.securitylock, lockRectangle);
-                        }
-                        else
-                        {
-                            e.Graphics.DrawImage(My.Resources.Resources.securityunlock, lockRectangle);
-                        }
-                        // The text shares the row's height and is vertically centred. It starts 5
-                        // pixels right of the lock, the same offset as LabelRectangle.
-                        rect.X = lockRectangle.Right + 5;
-                        using (StringFormat stringFormat = new StringFormat())
-                        {
-                            stringFormat.Alignment = StringAlignment.Near;
-                            stringFormat.LineAlignment = StringAlignment.Center;
-                            e.Graphics.DrawString(current.Element.Name, Font, Brushes.White, rect, stringFormat);
-                        }
+                        e.Graphics.FillRectangle(Brushes.DarkGreen, rect);
+                    }
+                    else if (current.Level == 1 && current.Selected)
+                    {
+                        e.Graphics.FillRectangle(Brushes.DarkBlue, rect);
+                    }
+                    Rectangle eyeRectangle = current.EyeRectangle;
+                    // StaticValue is an object, so the VB helper compares it with true without
+                    // unboxing. Any value other than true draws the "off" eye.
+                    if (Operators.ConditionalCompareObjectEqual(current.Element.GetProperty("Visible").StaticValue, true, false))
+                    {
+                        e.Graphics.DrawImage(My.Resources.Resources.eye16, eyeRectangle);
+                    }
+                    else
+                    {
+                        e.Graphics.DrawImage(My.Resources.Resources.eye16off, eyeRectangle);
+                    }
+                    Rectangle lockRectangle = current.LockRectangle;
+                    if (current.Element.Locked)
+                    {
+                        e.Graphics.DrawImage(My.Resources.Resources.securitylock, lockRectangle);
+                    }
+                    else
+                    {
+                        e.Graphics.DrawImage(My.Resources.Resources.securityunlock, lockRectangle);
+                    }
+                    // The text shares the row's height and is vertically centred. It starts 5
+                    // pixels right of the lock, the same offset as LabelRectangle.
+                    rect.X = lockRectangle.Right + 5;
+                    using (StringFormat stringFormat = new StringFormat())
+                    {
+                        stringFormat.Alignment = StringAlignment.Near;
+                        stringFormat.LineAlignment = StringAlignment.Center;
+                        e.Graphics.DrawString(current.Element.Name, Font, Brushes.White, rect, stringFormat);
                     }
                 }
             }
@@ -644,56 +635,53 @@ namespace TitleEditor
             ObjectItem objectItem = HitTest(e.Location);
             if (objectItem != null)
             {
-                checked
+                Rectangle eyeRectangle = objectItem.EyeRectangle;
+                if (eyeRectangle.Contains(e.Location))
                 {
-                    Rectangle eyeRectangle = objectItem.EyeRectangle;
-                    if (eyeRectangle.Contains(e.Location))
+                    // The eye and lock toggles change only that element. They do not raise
+                    // ObjectClick and do not change the selection.
+                    objectItem.Element.Visible = !objectItem.Element.Visible;
+                    OnVisibilityChanged(objectItem.Element);
+                    Invalidate();
+                }
+                else
+                {
+                    Rectangle lockRectangle = objectItem.LockRectangle;
+                    if (lockRectangle.Contains(e.Location))
                     {
-                        // The eye and lock toggles change only that element. They do not raise
-                        // ObjectClick and do not change the selection.
-                        objectItem.Element.Visible = !objectItem.Element.Visible;
-                        OnVisibilityChanged(objectItem.Element);
+                        objectItem.Element.Locked = !objectItem.Element.Locked;
                         Invalidate();
+                    }
+                    else if (objectItem.Level == 0)
+                    {
+                        OnObjectClick(new GraphicsObject[]
+                        {
+                            objectItem.Element
+                        });
+                        SetClickedItem(objectItem);
                     }
                     else
                     {
-                        Rectangle lockRectangle = objectItem.LockRectangle;
-                        if (lockRectangle.Contains(e.Location))
+                        // Clicking an object inside an unselected layer also sends that layer,
+                        // so the handler can select the owning layer with the object. With
+                        // Shift held, the range rows are listed before the clicked element.
+                        List<GraphicsObject> list = new List<GraphicsObject>();
+                        if (!objectItem.Owner.Selected)
                         {
-                            objectItem.Element.Locked = !objectItem.Element.Locked;
-                            Invalidate();
+                            list.Add(objectItem.Owner.Element);
                         }
-                        else if (objectItem.Level == 0)
+                        if (UIHelper.IsShiftKey())
                         {
-                            OnObjectClick(new GraphicsObject[]
+                            ObjectItem[] shiftSelectedItems = GetShiftSelectedItems(objectItem);
+                            for (int i = 0; i < shiftSelectedItems.Length; i++)
                             {
-                                objectItem.Element
-                            });
-                            SetClickedItem(objectItem);
-                        }
-                        else
-                        {
-                            // Clicking an object inside an unselected layer also sends that layer,
-                            // so the handler can select the owning layer with the object. With
-                            // Shift held, the range rows are listed before the clicked element.
-                            List<GraphicsObject> list = new List<GraphicsObject>();
-                            if (!objectItem.Owner.Selected)
-                            {
-                                list.Add(objectItem.Owner.Element);
+                                ObjectItem objectItem2 = shiftSelectedItems[i];
+                                list.Add(objectItem2.Element);
                             }
-                            if (UIHelper.IsShiftKey())
-                            {
-                                ObjectItem[] shiftSelectedItems = GetShiftSelectedItems(objectItem);
-                                for (int i = 0; i < shiftSelectedItems.Length; i++)
-                                {
-                                    ObjectItem objectItem2 = shiftSelectedItems[i];
-                                    list.Add(objectItem2.Element);
-                                }
-                            }
-                            list.Add(objectItem.Element);
-                            OnObjectClick(list.ToArray());
-                            SetClickedItem(objectItem);
                         }
+                        list.Add(objectItem.Element);
+                        OnObjectClick(list.ToArray());
+                        SetClickedItem(objectItem);
                     }
                 }
             }
@@ -701,18 +689,15 @@ namespace TitleEditor
 
         private void SetClickedItem(ObjectItem o)
         {
-            checked
+            if (o != null)
             {
-                if (o != null)
-                {
-                    m_ClickedItem = o;
-                }
-                else
-                {
-                    m_ClickedItem = null;
-                }
-                m_ClickedItemDragged = false;
+                m_ClickedItem = o;
             }
+            else
+            {
+                m_ClickedItem = null;
+            }
+            m_ClickedItemDragged = false;
         }
 
         /// <summary>
@@ -720,18 +705,15 @@ namespace TitleEditor
         /// </summary>
         private object GetItemIndex(ObjectItem o)
         {
-            checked
+            int last = m_Items.Count - 1;
+            for (int i = 0; i <= last; i++)
             {
-                int last = m_Items.Count - 1;
-                for (int i = 0; i <= last; i++)
+                if (m_Items[i] == o)
                 {
-                    if (m_Items[i] == o)
-                    {
-                        return i;
-                    }
+                    return i;
                 }
-                return -1;
             }
+            return -1;
         }
 
         /// <summary>
@@ -744,49 +726,46 @@ namespace TitleEditor
         private ObjectItem[] GetShiftSelectedItems(ObjectItem finalObject)
         {
             List<ObjectItem> list = new List<ObjectItem>();
-            checked
+            int last = m_Items.Count - 1;
+            bool anchorFound = false;
+            for (int i = 0; i <= last && m_Items[i] != finalObject; i++)
             {
-                int last = m_Items.Count - 1;
-                bool anchorFound = false;
-                for (int i = 0; i <= last && m_Items[i] != finalObject; i++)
+                if (m_Items[i].Owner == finalObject.Owner)
                 {
-                    if (m_Items[i].Owner == finalObject.Owner)
+                    if (!anchorFound)
+                    {
+                        if (m_Items[i].Selected)
+                        {
+                            anchorFound = true;
+                        }
+                    }
+                    else
+                    {
+                        list.Add(m_Items[i]);
+                    }
+                }
+            }
+            if (!anchorFound)
+            {
+                for (int j = m_Items.Count - 1; j >= 0 && m_Items[j] != finalObject; j--)
+                {
+                    if (m_Items[j].Owner == finalObject.Owner)
                     {
                         if (!anchorFound)
                         {
-                            if (m_Items[i].Selected)
+                            if (m_Items[j].Selected)
                             {
                                 anchorFound = true;
                             }
                         }
                         else
                         {
-                            list.Add(m_Items[i]);
+                            list.Add(m_Items[j]);
                         }
                     }
                 }
-                if (!anchorFound)
-                {
-                    for (int j = m_Items.Count - 1; j >= 0 && m_Items[j] != finalObject; j--)
-                    {
-                        if (m_Items[j].Owner == finalObject.Owner)
-                        {
-                            if (!anchorFound)
-                            {
-                                if (m_Items[j].Selected)
-                                {
-                                    anchorFound = true;
-                                }
-                            }
-                            else
-                            {
-                                list.Add(m_Items[j]);
-                            }
-                        }
-                    }
-                }
-                return list.ToArray();
             }
+            return list.ToArray();
         }
 
         protected override void OnMouseUp(MouseEventArgs e)
@@ -895,45 +874,42 @@ namespace TitleEditor
         {
             if (IsObjectDrag(drgevent))
             {
-                checked
+                if (m_DraggedItems.Count > 0)
                 {
-                    if (m_DraggedItems.Count > 0)
+                    try
                     {
-                        try
+                        Point p = new Point(drgevent.X, drgevent.Y);
+                        // DragEventArgs gives screen coordinates, while the row rectangles are
+                        // in client coordinates.
+                        p = PointToClient(p);
+                        ObjectItem objectItem = HitTest(p);
+                        if (objectItem != null)
                         {
-                            Point p = new Point(drgevent.X, drgevent.Y);
-                            // DragEventArgs gives screen coordinates, while the row rectangles are
-                            // in client coordinates.
-                            p = PointToClient(p);
-                            ObjectItem objectItem = HitTest(p);
-                            if (objectItem != null)
+                            foreach (ObjectItem current in m_DraggedItems)
                             {
-                                foreach (ObjectItem current in m_DraggedItems)
+                                // Dropping onto one of the dragged rows does nothing. The
+                                // finally block still clears the dragged set.
+                                if (current == objectItem)
                                 {
-                                    // Dropping onto one of the dragged rows does nothing. The
-                                    // finally block still clears the dragged set.
-                                    if (current == objectItem)
-                                    {
-                                        return;
-                                    }
+                                    return;
                                 }
-                                List<GraphicsObject> list = new List<GraphicsObject>();
-                                foreach (ObjectItem current2 in m_DraggedItems)
-                                {
-                                    list.Add(current2.Element);
-                                }
-                                // Sources are sent in ascending ZIndex order regardless of their
-                                // list order, so the handler can move them without reversing their
-                                // stacking.
-                                list.Sort(new DraggedItemSorter());
-                                GraphicsObject dst = objectItem.Element;
-                                OnObjectDragged(list.ToArray(), dst);
                             }
+                            List<GraphicsObject> list = new List<GraphicsObject>();
+                            foreach (ObjectItem current2 in m_DraggedItems)
+                            {
+                                list.Add(current2.Element);
+                            }
+                            // Sources are sent in ascending ZIndex order regardless of their
+                            // list order, so the handler can move them without reversing their
+                            // stacking.
+                            list.Sort(new DraggedItemSorter());
+                            GraphicsObject dst = objectItem.Element;
+                            OnObjectDragged(list.ToArray(), dst);
                         }
-                        finally
-                        {
-                            m_DraggedItems.Clear();
-                        }
+                    }
+                    finally
+                    {
+                        m_DraggedItems.Clear();
                     }
                 }
             }
@@ -947,25 +923,22 @@ namespace TitleEditor
 
             public int Compare(GraphicsObject x, GraphicsObject y)
             {
-                checked
+                int zIndex = x.ZIndex;
+                int zIndex2 = y.ZIndex;
+                int result;
+                if (zIndex < zIndex2)
                 {
-                    int zIndex = x.ZIndex;
-                    int zIndex2 = y.ZIndex;
-                    int result;
-                    if (zIndex < zIndex2)
-                    {
-                        result = -1;
-                    }
-                    else if (zIndex > zIndex2)
-                    {
-                        result = 1;
-                    }
-                    else
-                    {
-                        result = 0;
-                    }
-                    return result;
+                    result = -1;
                 }
+                else if (zIndex > zIndex2)
+                {
+                    result = 1;
+                }
+                else
+                {
+                    result = 0;
+                }
+                return result;
             }
         }
 
@@ -978,33 +951,30 @@ namespace TitleEditor
         /// </summary>
         protected override void OnMouseDoubleClick(MouseEventArgs e)
         {
-            checked
+            if (m_Composition != null)
             {
-                if (m_Composition != null)
+                foreach (ObjectItem current in m_Items)
                 {
-                    foreach (ObjectItem current in m_Items)
+                    Rectangle labelRectangle = current.LabelRectangle;
+                    if (labelRectangle.Contains(e.Location))
                     {
-                        Rectangle labelRectangle = current.LabelRectangle;
-                        if (labelRectangle.Contains(e.Location))
+                        if (m_Text == null)
                         {
-                            if (m_Text == null)
-                            {
-                                m_Text = new TextBox();
-                                m_Text.ForeColor = Color.White;
-                                m_Text.BackColor = Color.Black;
-                                // Names typed here are capped at 15 characters.
-                                m_Text.MaxLength = 15;
-                                Controls.Add(m_Text);
-                            }
-                            // Tag ties the box to the row being renamed. EndEdit reads the row
-                            // back from here.
-                            m_Text.Tag = current;
-                            m_Text.Text = current.Element.Name;
-                            m_Text.Location = labelRectangle.Location;
-                            m_Text.Size = labelRectangle.Size;
-                            m_Text.Visible = true;
-                            m_Text.Focus();
+                            m_Text = new TextBox();
+                            m_Text.ForeColor = Color.White;
+                            m_Text.BackColor = Color.Black;
+                            // Names typed here are capped at 15 characters.
+                            m_Text.MaxLength = 15;
+                            Controls.Add(m_Text);
                         }
+                        // Tag ties the box to the row being renamed. EndEdit reads the row
+                        // back from here.
+                        m_Text.Tag = current;
+                        m_Text.Text = current.Element.Name;
+                        m_Text.Location = labelRectangle.Location;
+                        m_Text.Size = labelRectangle.Size;
+                        m_Text.Visible = true;
+                        m_Text.Focus();
                     }
                 }
             }
