@@ -425,55 +425,52 @@ namespace TitleEditor
             ObjectItem[] items = BuildObjects();
             m_Items.Clear();
             int y = 0;
-            checked
+            for (int i = 0; i < items.Length; i++)
             {
-                for (int i = 0; i < items.Length; i++)
+                ObjectItem objectItem = items[i];
+                Rectangle rectangle = new Rectangle
                 {
-                    ObjectItem objectItem = items[i];
-                    Rectangle rectangle = new Rectangle
-                    {
-                        X = 0,
-                        Y = y,
-                        Height = 30,
-                        Width = Width,
-                    };
-                    objectItem.Rectangle = rectangle;
-                    Rectangle rectangle2 = new Rectangle
-                    {
-                        X = rectangle.X + objectItem.Level * 10 + 7,
-                        Y = rectangle.Y + 7,
-                        Width = 16,
-                        Height = 16
-                    };
-                    objectItem.EyeRectangle = rectangle2;
-                    Rectangle rectangle3 = new Rectangle
-                    {
-                        X = rectangle2.Right + 4,
-                        Y = rectangle2.Y,
-                        Width = 16,
-                        Height = 16
-                    };
-                    objectItem.LockRectangle = rectangle3;
-                    // The label spans the full row height, unlike the 16-pixel icons, so a double
-                    // click anywhere right of the lock hits it.
-                    objectItem.LabelRectangle = new Rectangle
-                    {
-                        X = rectangle3.Right + 5,
-                        Y = y,
-                        Width = rectangle.Width - rectangle3.Right - 5,
-                        Height = rectangle.Height
-                    };
-                    y += 30;
-                }
-                m_Items.AddRange(items);
-                // With no rows the height is left unchanged instead of collapsing to zero. For 5
-                // rows it becomes 150.
-                if (y > 0 && Height != y)
+                    X = 0,
+                    Y = y,
+                    Height = 30,
+                    Width = Width,
+                };
+                objectItem.Rectangle = rectangle;
+                Rectangle rectangle2 = new Rectangle
                 {
-                    Height = y;
-                }
-                Invalidate();
+                    X = rectangle.X + objectItem.Level * 10 + 7,
+                    Y = rectangle.Y + 7,
+                    Width = 16,
+                    Height = 16
+                };
+                objectItem.EyeRectangle = rectangle2;
+                Rectangle rectangle3 = new Rectangle
+                {
+                    X = rectangle2.Right + 4,
+                    Y = rectangle2.Y,
+                    Width = 16,
+                    Height = 16
+                };
+                objectItem.LockRectangle = rectangle3;
+                // The label spans the full row height, unlike the 16-pixel icons, so a double
+                // click anywhere right of the lock hits it.
+                objectItem.LabelRectangle = new Rectangle
+                {
+                    X = rectangle3.Right + 5,
+                    Y = y,
+                    Width = rectangle.Width - rectangle3.Right - 5,
+                    Height = rectangle.Height
+                };
+                y += 30;
             }
+            m_Items.AddRange(items);
+            // With no rows the height is left unchanged instead of collapsing to zero. For 5
+            // rows it becomes 150.
+            if (y > 0 && Height != y)
+            {
+                Height = y;
+            }
+            Invalidate();
         }
 
         /// <summary>
