@@ -172,21 +172,21 @@ namespace TitleEditor
                         {
                             editorUndo.Begin("Apply Style");
 
-                            foreach (GraphicsObject obj in GetAllObjects())
+                            foreach (GraphicsObject graphicsObject in GetAllObjects())
                             {
                                 // Each object is recorded before FromXML changes it, so the whole
                                 // apply undoes as one step.
-                                editorUndo.Add(obj, GraphicsEditorChangeType.ChangeObject);
+                                editorUndo.Add(graphicsObject, GraphicsEditorChangeType.ChangeObject);
 
                                 // Location, dimensions, transform and name are passed to FromXML
                                 // along with the style, so the object stays in place and keeps its
                                 // name.
                                 List<GraphicsProperty> proper = new List<GraphicsProperty>();
-                                proper.Add(obj.GetProperty("Location"));
-                                proper.Add(obj.GetProperty("Dimensions"));
-                                proper.Add(obj.GetProperty("Transform"));
-                                proper.Add(obj.GetProperty("Name"));
-                                obj.FromXML(tag.Style, proper.ToArray(), tag.TypeName);
+                                proper.Add(graphicsObject.GetProperty("Location"));
+                                proper.Add(graphicsObject.GetProperty("Dimensions"));
+                                proper.Add(graphicsObject.GetProperty("Transform"));
+                                proper.Add(graphicsObject.GetProperty("Name"));
+                                graphicsObject.FromXML(tag.Style, proper.ToArray(), tag.TypeName);
                             }
                             editorUndo.Commit(false);
 
