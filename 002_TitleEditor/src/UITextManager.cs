@@ -482,10 +482,10 @@ public class UITextManager : UIManagerBase
     /// </summary>
     private TextObjectBase GetTextObject()
     {
-        var obj = GetFirstObject();
-        if (obj is object && obj is TextObjectBase)
+        var firstObject = GetFirstObject();
+        if (firstObject is object && firstObject is TextObjectBase)
         {
-            return (TextObjectBase)obj;
+            return (TextObjectBase)firstObject;
         }
         else
         {
