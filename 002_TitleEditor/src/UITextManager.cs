@@ -483,7 +483,7 @@ public class UITextManager : UIManagerBase
     private TextObjectBase GetTextObject()
     {
         var firstObject = GetFirstObject();
-        if (firstObject is object && firstObject is TextObjectBase)
+        if (firstObject is TextObjectBase)
         {
             return (TextObjectBase)firstObject;
         }
