@@ -606,8 +606,8 @@ public class UITextManager : UIManagerBase
             m_Underline.Pressed = false;
             var tds = txt.TextDecorations;
             int i;
-            var loopTo = tds.Count - 1;
-            for (i = 0; i <= loopTo; i++)
+            var last = tds.Count - 1;
+            for (i = 0; i <= last; i++)
             {
                 var td = (GraphicsTextDecoration)tds[i];
                 switch (td.Location)
@@ -878,8 +878,8 @@ public class UITextManager : UIManagerBase
                 var cmd = (C1.Win.C1Ribbon.RibbonToggleButton)sender;
                 GraphicsPropertiesList tds = txt.TextDecorations;
                 int i;
-                var loopTo = tds.Count - 1;
-                for (i = 0; i <= loopTo; i++)
+                var last = tds.Count - 1;
+                for (i = 0; i <= last; i++)
                 {
                     var td = (GraphicsTextDecoration)tds[i];
                     if (td.Location == loc)
