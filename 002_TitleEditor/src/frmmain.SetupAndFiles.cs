@@ -674,9 +674,9 @@ namespace TitleEditor
             // The old items are disposed, not only removed, because the list is rebuilt on every
             // call.
             rAppMenu.RightPaneItems.ClearAndDisposeItems();
-            for (int I = 0, loopTo = recent.Length - 1; I <= loopTo; I++)
+            for (int i = 0, last = recent.Length - 1; i <= last; i++)
             {
-                string s = recent[I];
+                string s = recent[i];
                 var item = new RibbonListItem();
                 var lbl = new RibbonLabel();
                 lbl.Text = System.IO.Path.GetFileName(s);
@@ -689,7 +689,7 @@ namespace TitleEditor
                 rAppMenu.RightPaneItems.Add(item);
                 // The check comes after the add, so at most ten entries (indexes 0 to 9) are
                 // listed.
-                if (I > 8)
+                if (i > 8)
                     break;
             }
         }
@@ -849,18 +849,18 @@ namespace TitleEditor
                 return;
             settings = new Settings();
             lang = settings.GetString("Language", "");
-            for (int I = 0, loopTo = Lang.LanguageLocalNames.Length - 1; I <= loopTo; I++)
+            for (int i = 0, last = Lang.LanguageLocalNames.Length - 1; i <= last; i++)
             {
-                string localName = Lang.LanguageLocalNames[I];
+                string localName = Lang.LanguageLocalNames[i];
                 var button = new RibbonButton();
                 button.Name = localName;
                 button.Text = localName;
-                button.Tag = Lang.LanguageId[I];
+                button.Tag = Lang.LanguageId[i];
                 button.Click += LanguageClick;
                 mnuLanguage.Items.Add(button);
                 // A null stored language matches a null id, since both are compared as empty
                 // strings.
-                if ((lang ?? "") == (Lang.LanguageId[I] ?? ""))
+                if ((lang ?? "") == (Lang.LanguageId[i] ?? ""))
                 {
                     button.LargeImage = (System.Drawing.Image)resources.GetObject("_mnuSelected");
                 }
