@@ -203,20 +203,20 @@ namespace TitleEditor
 			{
 				// A new delegate still unsubscribes correctly because delegate equality compares
 				// target and method.
-				EventHandler value_ = new EventHandler(timTick_Tick);
+				EventHandler tickHandler = new EventHandler(timTick_Tick);
 				Timer obj = _timTick;
 				// Null is allowed: the old control is only unhooked and the new one only hooked
 				// when they exist.
 				if (obj is object)
 				{
-					obj.Tick -= value_;
+					obj.Tick -= tickHandler;
 				}
 
 				_timTick = value;
 				obj = _timTick;
 				if (obj is object)
 				{
-					obj.Tick += value_;
+					obj.Tick += tickHandler;
 				}
 			}
 		}
@@ -233,18 +233,18 @@ namespace TitleEditor
 			{
 				// Client size changes of the content panel are routed to
 				// pContent_ClientSizeChanged, keeping the handler attached across reassignment.
-				EventHandler value_ = new EventHandler(pContent_ClientSizeChanged);
+				EventHandler clientSizeChangedHandler = new EventHandler(pContent_ClientSizeChanged);
 				Panel obj = _pContent;
 				if (obj is object)
 				{
-					obj.ClientSizeChanged -= value_;
+					obj.ClientSizeChanged -= clientSizeChangedHandler;
 				}
 
 				_pContent = value;
 				obj = _pContent;
 				if (obj is object)
 				{
-					obj.ClientSizeChanged += value_;
+					obj.ClientSizeChanged += clientSizeChangedHandler;
 				}
 			}
 		}
@@ -326,21 +326,21 @@ namespace TitleEditor
 			{
 				// Both Paint and Resize are moved together, so the new panel always receives both
 				// handlers.
-				PaintEventHandler value_ = new PaintEventHandler(pObjectsHolder_Paint);
-				EventHandler value__1 = new EventHandler(pObjectsHolder_Resize);
+				PaintEventHandler paintHandler = new PaintEventHandler(pObjectsHolder_Paint);
+				EventHandler resizeHandler = new EventHandler(pObjectsHolder_Resize);
 				UIObjectPanel obj = _pObjectsHolder;
 				if (obj is object)
 				{
-					obj.Paint -= value_;
-					obj.Resize -= value__1;
+					obj.Paint -= paintHandler;
+					obj.Resize -= resizeHandler;
 				}
 
 				_pObjectsHolder = value;
 				obj = _pObjectsHolder;
 				if (obj is object)
 				{
-					obj.Paint += value_;
-					obj.Resize += value__1;
+					obj.Paint += paintHandler;
+					obj.Resize += resizeHandler;
 				}
 			}
 		}
@@ -383,18 +383,18 @@ namespace TitleEditor
 			{
 				// All five drawing tool buttons share toolRectangle_Click, so one handler must
 				// tell the tools apart by sender.
-				EventHandler value_ = new EventHandler(toolRectangle_Click);
+				EventHandler clickHandler = new EventHandler(toolRectangle_Click);
 				ToolStripButton obj = _toolCursor;
 				if (obj is object)
 				{
-					obj.Click -= value_;
+					obj.Click -= clickHandler;
 				}
 
 				_toolCursor = value;
 				obj = _toolCursor;
 				if (obj is object)
 				{
-					obj.Click += value_;
+					obj.Click += clickHandler;
 				}
 			}
 		}
@@ -409,18 +409,18 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler value_ = new EventHandler(toolRectangle_Click);
+				EventHandler clickHandler = new EventHandler(toolRectangle_Click);
 				ToolStripButton obj = _toolText;
 				if (obj is object)
 				{
-					obj.Click -= value_;
+					obj.Click -= clickHandler;
 				}
 
 				_toolText = value;
 				obj = _toolText;
 				if (obj is object)
 				{
-					obj.Click += value_;
+					obj.Click += clickHandler;
 				}
 			}
 		}
@@ -435,18 +435,18 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler value_ = new EventHandler(toolRectangle_Click);
+				EventHandler clickHandler = new EventHandler(toolRectangle_Click);
 				ToolStripButton obj = _toolRectangle;
 				if (obj is object)
 				{
-					obj.Click -= value_;
+					obj.Click -= clickHandler;
 				}
 
 				_toolRectangle = value;
 				obj = _toolRectangle;
 				if (obj is object)
 				{
-					obj.Click += value_;
+					obj.Click += clickHandler;
 				}
 			}
 		}
@@ -461,18 +461,18 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler value_ = new EventHandler(toolRectangle_Click);
+				EventHandler clickHandler = new EventHandler(toolRectangle_Click);
 				ToolStripButton obj = _toolEllipse;
 				if (obj is object)
 				{
-					obj.Click -= value_;
+					obj.Click -= clickHandler;
 				}
 
 				_toolEllipse = value;
 				obj = _toolEllipse;
 				if (obj is object)
 				{
-					obj.Click += value_;
+					obj.Click += clickHandler;
 				}
 			}
 		}
@@ -487,18 +487,18 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler value_ = new EventHandler(toolRectangle_Click);
+				EventHandler clickHandler = new EventHandler(toolRectangle_Click);
 				ToolStripButton obj = _toolImage;
 				if (obj is object)
 				{
-					obj.Click -= value_;
+					obj.Click -= clickHandler;
 				}
 
 				_toolImage = value;
 				obj = _toolImage;
 				if (obj is object)
 				{
-					obj.Click += value_;
+					obj.Click += clickHandler;
 				}
 			}
 		}
@@ -515,26 +515,26 @@ namespace TitleEditor
 			{
 				// The Rendered event args are cast to PaintEventArgs, so the control must raise
 				// Rendered with PaintEventArgs or the cast throws InvalidCastException.
-				UIRenderTarget.RenderedEventHandler value_ = new UIRenderTarget.RenderedEventHandler((object a0, EventArgs a1) => pctPreview_Paint(a0, (PaintEventArgs)a1));
-				MouseEventHandler value__1 = new MouseEventHandler(pctPreview_MouseUp);
+				UIRenderTarget.RenderedEventHandler renderedHandler = new UIRenderTarget.RenderedEventHandler((object a0, EventArgs a1) => pctPreview_Paint(a0, (PaintEventArgs)a1));
+				MouseEventHandler mouseUpHandler = new MouseEventHandler(pctPreview_MouseUp);
 				// MouseWheel is hooked here; the wheel handler above does both zoom and scroll for
 				// the preview.
-				MouseEventHandler value__2 = new MouseEventHandler(pctPreview_MouseWheel);
+				MouseEventHandler mouseWheelHandler = new MouseEventHandler(pctPreview_MouseWheel);
 				UIRenderTarget obj = _pctPreview;
 				if (obj is object)
 				{
-					obj.Rendered -= value_;
-					obj.MouseUp -= value__1;
-					obj.MouseWheel -= value__2;
+					obj.Rendered -= renderedHandler;
+					obj.MouseUp -= mouseUpHandler;
+					obj.MouseWheel -= mouseWheelHandler;
 				}
 
 				_pctPreview = value;
 				obj = _pctPreview;
 				if (obj is object)
 				{
-					obj.Rendered += value_;
-					obj.MouseUp += value__1;
-					obj.MouseWheel += value__2;
+					obj.Rendered += renderedHandler;
+					obj.MouseUp += mouseUpHandler;
+					obj.MouseWheel += mouseWheelHandler;
 				}
 			}
 		}
@@ -835,18 +835,18 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler value_ = new EventHandler(cmdNew_Click);
+				EventHandler clickHandler = new EventHandler(cmdNew_Click);
 				RibbonButton obj = _cmdNew;
 				if (obj is object)
 				{
-					obj.Click -= value_;
+					obj.Click -= clickHandler;
 				}
 
 				_cmdNew = value;
 				obj = _cmdNew;
 				if (obj is object)
 				{
-					obj.Click += value_;
+					obj.Click += clickHandler;
 				}
 			}
 		}
@@ -861,18 +861,18 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler value_ = new EventHandler(cmdOpen_Click);
+				EventHandler clickHandler = new EventHandler(cmdOpen_Click);
 				RibbonButton obj = _cmdOpen;
 				if (obj is object)
 				{
-					obj.Click -= value_;
+					obj.Click -= clickHandler;
 				}
 
 				_cmdOpen = value;
 				obj = _cmdOpen;
 				if (obj is object)
 				{
-					obj.Click += value_;
+					obj.Click += clickHandler;
 				}
 			}
 		}
@@ -887,18 +887,18 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler value_ = new EventHandler(cmdSave_Click);
+				EventHandler clickHandler = new EventHandler(cmdSave_Click);
 				RibbonButton obj = _cmdSave;
 				if (obj is object)
 				{
-					obj.Click -= value_;
+					obj.Click -= clickHandler;
 				}
 
 				_cmdSave = value;
 				obj = _cmdSave;
 				if (obj is object)
 				{
-					obj.Click += value_;
+					obj.Click += clickHandler;
 				}
 			}
 		}
@@ -913,18 +913,18 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler value_ = new EventHandler(cmdSaveAs_Click);
+				EventHandler clickHandler = new EventHandler(cmdSaveAs_Click);
 				RibbonButton obj = _cmdSaveAs;
 				if (obj is object)
 				{
-					obj.Click -= value_;
+					obj.Click -= clickHandler;
 				}
 
 				_cmdSaveAs = value;
 				obj = _cmdSaveAs;
 				if (obj is object)
 				{
-					obj.Click += value_;
+					obj.Click += clickHandler;
 				}
 			}
 		}
@@ -939,18 +939,18 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler value_ = new EventHandler(cmdSavedCast_Click);
+				EventHandler clickHandler = new EventHandler(cmdSavedCast_Click);
 				RibbonButton obj = _cmdSavedCast;
 				if (obj is object)
 				{
-					obj.Click -= value_;
+					obj.Click -= clickHandler;
 				}
 
 				_cmdSavedCast = value;
 				obj = _cmdSavedCast;
 				if (obj is object)
 				{
-					obj.Click += value_;
+					obj.Click += clickHandler;
 				}
 			}
 		}
@@ -1162,18 +1162,18 @@ namespace TitleEditor
 			{
 				// Every zoom change, including those from the wheel and FitToWindow, goes through
 				// tbZoom_ValueChanged.
-				EventHandler value_ = new EventHandler(tbZoom_ValueChanged);
+				EventHandler valueChangedHandler = new EventHandler(tbZoom_ValueChanged);
 				RibbonTrackBar obj = _tbZoom;
 				if (obj is object)
 				{
-					obj.ValueChanged -= value_;
+					obj.ValueChanged -= valueChangedHandler;
 				}
 
 				_tbZoom = value;
 				obj = _tbZoom;
 				if (obj is object)
 				{
-					obj.ValueChanged += value_;
+					obj.ValueChanged += valueChangedHandler;
 				}
 			}
 		}
