@@ -204,19 +204,19 @@ namespace TitleEditor
 				// A new delegate still unsubscribes correctly because delegate equality compares
 				// target and method.
 				EventHandler tickHandler = new EventHandler(timTick_Tick);
-				Timer obj = _timTick;
+				Timer timer = _timTick;
 				// Null is allowed: the old control is only unhooked and the new one only hooked
 				// when they exist.
-				if (obj is object)
+				if (timer is object)
 				{
-					obj.Tick -= tickHandler;
+					timer.Tick -= tickHandler;
 				}
 
 				_timTick = value;
-				obj = _timTick;
-				if (obj is object)
+				timer = _timTick;
+				if (timer is object)
 				{
-					obj.Tick += tickHandler;
+					timer.Tick += tickHandler;
 				}
 			}
 		}
@@ -234,17 +234,17 @@ namespace TitleEditor
 				// Client size changes of the content panel are routed to
 				// pContent_ClientSizeChanged, keeping the handler attached across reassignment.
 				EventHandler clientSizeChangedHandler = new EventHandler(pContent_ClientSizeChanged);
-				Panel obj = _pContent;
-				if (obj is object)
+				Panel panel = _pContent;
+				if (panel is object)
 				{
-					obj.ClientSizeChanged -= clientSizeChangedHandler;
+					panel.ClientSizeChanged -= clientSizeChangedHandler;
 				}
 
 				_pContent = value;
-				obj = _pContent;
-				if (obj is object)
+				panel = _pContent;
+				if (panel is object)
 				{
-					obj.ClientSizeChanged += clientSizeChangedHandler;
+					panel.ClientSizeChanged += clientSizeChangedHandler;
 				}
 			}
 		}
@@ -328,19 +328,19 @@ namespace TitleEditor
 				// handlers.
 				PaintEventHandler paintHandler = new PaintEventHandler(pObjectsHolder_Paint);
 				EventHandler resizeHandler = new EventHandler(pObjectsHolder_Resize);
-				UIObjectPanel obj = _pObjectsHolder;
-				if (obj is object)
+				UIObjectPanel objectPanel = _pObjectsHolder;
+				if (objectPanel is object)
 				{
-					obj.Paint -= paintHandler;
-					obj.Resize -= resizeHandler;
+					objectPanel.Paint -= paintHandler;
+					objectPanel.Resize -= resizeHandler;
 				}
 
 				_pObjectsHolder = value;
-				obj = _pObjectsHolder;
-				if (obj is object)
+				objectPanel = _pObjectsHolder;
+				if (objectPanel is object)
 				{
-					obj.Paint += paintHandler;
-					obj.Resize += resizeHandler;
+					objectPanel.Paint += paintHandler;
+					objectPanel.Resize += resizeHandler;
 				}
 			}
 		}
@@ -384,17 +384,17 @@ namespace TitleEditor
 				// All five drawing tool buttons share toolRectangle_Click, so one handler must
 				// tell the tools apart by sender.
 				EventHandler clickHandler = new EventHandler(toolRectangle_Click);
-				ToolStripButton obj = _toolCursor;
-				if (obj is object)
+				ToolStripButton toolStripButton = _toolCursor;
+				if (toolStripButton is object)
 				{
-					obj.Click -= clickHandler;
+					toolStripButton.Click -= clickHandler;
 				}
 
 				_toolCursor = value;
-				obj = _toolCursor;
-				if (obj is object)
+				toolStripButton = _toolCursor;
+				if (toolStripButton is object)
 				{
-					obj.Click += clickHandler;
+					toolStripButton.Click += clickHandler;
 				}
 			}
 		}
@@ -410,17 +410,17 @@ namespace TitleEditor
 			set
 			{
 				EventHandler clickHandler = new EventHandler(toolRectangle_Click);
-				ToolStripButton obj = _toolText;
-				if (obj is object)
+				ToolStripButton toolStripButton = _toolText;
+				if (toolStripButton is object)
 				{
-					obj.Click -= clickHandler;
+					toolStripButton.Click -= clickHandler;
 				}
 
 				_toolText = value;
-				obj = _toolText;
-				if (obj is object)
+				toolStripButton = _toolText;
+				if (toolStripButton is object)
 				{
-					obj.Click += clickHandler;
+					toolStripButton.Click += clickHandler;
 				}
 			}
 		}
@@ -436,17 +436,17 @@ namespace TitleEditor
 			set
 			{
 				EventHandler clickHandler = new EventHandler(toolRectangle_Click);
-				ToolStripButton obj = _toolRectangle;
-				if (obj is object)
+				ToolStripButton toolStripButton = _toolRectangle;
+				if (toolStripButton is object)
 				{
-					obj.Click -= clickHandler;
+					toolStripButton.Click -= clickHandler;
 				}
 
 				_toolRectangle = value;
-				obj = _toolRectangle;
-				if (obj is object)
+				toolStripButton = _toolRectangle;
+				if (toolStripButton is object)
 				{
-					obj.Click += clickHandler;
+					toolStripButton.Click += clickHandler;
 				}
 			}
 		}
@@ -462,17 +462,17 @@ namespace TitleEditor
 			set
 			{
 				EventHandler clickHandler = new EventHandler(toolRectangle_Click);
-				ToolStripButton obj = _toolEllipse;
-				if (obj is object)
+				ToolStripButton toolStripButton = _toolEllipse;
+				if (toolStripButton is object)
 				{
-					obj.Click -= clickHandler;
+					toolStripButton.Click -= clickHandler;
 				}
 
 				_toolEllipse = value;
-				obj = _toolEllipse;
-				if (obj is object)
+				toolStripButton = _toolEllipse;
+				if (toolStripButton is object)
 				{
-					obj.Click += clickHandler;
+					toolStripButton.Click += clickHandler;
 				}
 			}
 		}
@@ -488,17 +488,17 @@ namespace TitleEditor
 			set
 			{
 				EventHandler clickHandler = new EventHandler(toolRectangle_Click);
-				ToolStripButton obj = _toolImage;
-				if (obj is object)
+				ToolStripButton toolStripButton = _toolImage;
+				if (toolStripButton is object)
 				{
-					obj.Click -= clickHandler;
+					toolStripButton.Click -= clickHandler;
 				}
 
 				_toolImage = value;
-				obj = _toolImage;
-				if (obj is object)
+				toolStripButton = _toolImage;
+				if (toolStripButton is object)
 				{
-					obj.Click += clickHandler;
+					toolStripButton.Click += clickHandler;
 				}
 			}
 		}
@@ -520,21 +520,21 @@ namespace TitleEditor
 				// MouseWheel is hooked here; the wheel handler above does both zoom and scroll for
 				// the preview.
 				MouseEventHandler mouseWheelHandler = new MouseEventHandler(pctPreview_MouseWheel);
-				UIRenderTarget obj = _pctPreview;
-				if (obj is object)
+				UIRenderTarget renderTarget = _pctPreview;
+				if (renderTarget is object)
 				{
-					obj.Rendered -= renderedHandler;
-					obj.MouseUp -= mouseUpHandler;
-					obj.MouseWheel -= mouseWheelHandler;
+					renderTarget.Rendered -= renderedHandler;
+					renderTarget.MouseUp -= mouseUpHandler;
+					renderTarget.MouseWheel -= mouseWheelHandler;
 				}
 
 				_pctPreview = value;
-				obj = _pctPreview;
-				if (obj is object)
+				renderTarget = _pctPreview;
+				if (renderTarget is object)
 				{
-					obj.Rendered += renderedHandler;
-					obj.MouseUp += mouseUpHandler;
-					obj.MouseWheel += mouseWheelHandler;
+					renderTarget.Rendered += renderedHandler;
+					renderTarget.MouseUp += mouseUpHandler;
+					renderTarget.MouseWheel += mouseWheelHandler;
 				}
 			}
 		}
@@ -836,17 +836,17 @@ namespace TitleEditor
 			set
 			{
 				EventHandler clickHandler = new EventHandler(cmdNew_Click);
-				RibbonButton obj = _cmdNew;
-				if (obj is object)
+				RibbonButton ribbonButton = _cmdNew;
+				if (ribbonButton is object)
 				{
-					obj.Click -= clickHandler;
+					ribbonButton.Click -= clickHandler;
 				}
 
 				_cmdNew = value;
-				obj = _cmdNew;
-				if (obj is object)
+				ribbonButton = _cmdNew;
+				if (ribbonButton is object)
 				{
-					obj.Click += clickHandler;
+					ribbonButton.Click += clickHandler;
 				}
 			}
 		}
@@ -862,17 +862,17 @@ namespace TitleEditor
 			set
 			{
 				EventHandler clickHandler = new EventHandler(cmdOpen_Click);
-				RibbonButton obj = _cmdOpen;
-				if (obj is object)
+				RibbonButton ribbonButton = _cmdOpen;
+				if (ribbonButton is object)
 				{
-					obj.Click -= clickHandler;
+					ribbonButton.Click -= clickHandler;
 				}
 
 				_cmdOpen = value;
-				obj = _cmdOpen;
-				if (obj is object)
+				ribbonButton = _cmdOpen;
+				if (ribbonButton is object)
 				{
-					obj.Click += clickHandler;
+					ribbonButton.Click += clickHandler;
 				}
 			}
 		}
@@ -888,17 +888,17 @@ namespace TitleEditor
 			set
 			{
 				EventHandler clickHandler = new EventHandler(cmdSave_Click);
-				RibbonButton obj = _cmdSave;
-				if (obj is object)
+				RibbonButton ribbonButton = _cmdSave;
+				if (ribbonButton is object)
 				{
-					obj.Click -= clickHandler;
+					ribbonButton.Click -= clickHandler;
 				}
 
 				_cmdSave = value;
-				obj = _cmdSave;
-				if (obj is object)
+				ribbonButton = _cmdSave;
+				if (ribbonButton is object)
 				{
-					obj.Click += clickHandler;
+					ribbonButton.Click += clickHandler;
 				}
 			}
 		}
@@ -914,17 +914,17 @@ namespace TitleEditor
 			set
 			{
 				EventHandler clickHandler = new EventHandler(cmdSaveAs_Click);
-				RibbonButton obj = _cmdSaveAs;
-				if (obj is object)
+				RibbonButton ribbonButton = _cmdSaveAs;
+				if (ribbonButton is object)
 				{
-					obj.Click -= clickHandler;
+					ribbonButton.Click -= clickHandler;
 				}
 
 				_cmdSaveAs = value;
-				obj = _cmdSaveAs;
-				if (obj is object)
+				ribbonButton = _cmdSaveAs;
+				if (ribbonButton is object)
 				{
-					obj.Click += clickHandler;
+					ribbonButton.Click += clickHandler;
 				}
 			}
 		}
@@ -940,17 +940,17 @@ namespace TitleEditor
 			set
 			{
 				EventHandler clickHandler = new EventHandler(cmdSavedCast_Click);
-				RibbonButton obj = _cmdSavedCast;
-				if (obj is object)
+				RibbonButton ribbonButton = _cmdSavedCast;
+				if (ribbonButton is object)
 				{
-					obj.Click -= clickHandler;
+					ribbonButton.Click -= clickHandler;
 				}
 
 				_cmdSavedCast = value;
-				obj = _cmdSavedCast;
-				if (obj is object)
+				ribbonButton = _cmdSavedCast;
+				if (ribbonButton is object)
 				{
-					obj.Click += clickHandler;
+					ribbonButton.Click += clickHandler;
 				}
 			}
 		}
@@ -1163,17 +1163,17 @@ namespace TitleEditor
 				// Every zoom change, including those from the wheel and FitToWindow, goes through
 				// tbZoom_ValueChanged.
 				EventHandler valueChangedHandler = new EventHandler(tbZoom_ValueChanged);
-				RibbonTrackBar obj = _tbZoom;
-				if (obj is object)
+				RibbonTrackBar ribbonTrackBar = _tbZoom;
+				if (ribbonTrackBar is object)
 				{
-					obj.ValueChanged -= valueChangedHandler;
+					ribbonTrackBar.ValueChanged -= valueChangedHandler;
 				}
 
 				_tbZoom = value;
-				obj = _tbZoom;
-				if (obj is object)
+				ribbonTrackBar = _tbZoom;
+				if (ribbonTrackBar is object)
 				{
-					obj.ValueChanged += valueChangedHandler;
+					ribbonTrackBar.ValueChanged += valueChangedHandler;
 				}
 			}
 		}
