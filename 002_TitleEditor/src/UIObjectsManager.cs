@@ -213,26 +213,26 @@ namespace TitleEditor
 			add
 			{
 				SelectedObjectsChangedEventHandler current = SelectedObjectsChangedEvent;
-				SelectedObjectsChangedEventHandler previous;
+				SelectedObjectsChangedEventHandler expected;
 				do
 				{
-					previous = current;
-					SelectedObjectsChangedEventHandler updated = (SelectedObjectsChangedEventHandler)Delegate.Combine(previous, value);
-					current = Interlocked.CompareExchange(ref SelectedObjectsChangedEvent, updated, previous);
+					expected = current;
+					SelectedObjectsChangedEventHandler updated = (SelectedObjectsChangedEventHandler)Delegate.Combine(expected, value);
+					current = Interlocked.CompareExchange(ref SelectedObjectsChangedEvent, updated, expected);
 				}
-				while (current != previous);
+				while (current != expected);
 			}
 			remove
 			{
 				SelectedObjectsChangedEventHandler current = SelectedObjectsChangedEvent;
-				SelectedObjectsChangedEventHandler previous;
+				SelectedObjectsChangedEventHandler expected;
 				do
 				{
-					previous = current;
-					SelectedObjectsChangedEventHandler updated = (SelectedObjectsChangedEventHandler)Delegate.Remove(previous, value);
-					current = Interlocked.CompareExchange(ref SelectedObjectsChangedEvent, updated, previous);
+					expected = current;
+					SelectedObjectsChangedEventHandler updated = (SelectedObjectsChangedEventHandler)Delegate.Remove(expected, value);
+					current = Interlocked.CompareExchange(ref SelectedObjectsChangedEvent, updated, expected);
 				}
-				while (current != previous);
+				while (current != expected);
 			}
 		}
 
@@ -241,26 +241,26 @@ namespace TitleEditor
 			add
 			{
 				SelectedObjectsEditedEventHandler current = SelectedObjectsEditedEvent;
-				SelectedObjectsEditedEventHandler previous;
+				SelectedObjectsEditedEventHandler expected;
 				do
 				{
-					previous = current;
-					SelectedObjectsEditedEventHandler updated = (SelectedObjectsEditedEventHandler)Delegate.Combine(previous, value);
-					current = Interlocked.CompareExchange(ref SelectedObjectsEditedEvent, updated, previous);
+					expected = current;
+					SelectedObjectsEditedEventHandler updated = (SelectedObjectsEditedEventHandler)Delegate.Combine(expected, value);
+					current = Interlocked.CompareExchange(ref SelectedObjectsEditedEvent, updated, expected);
 				}
-				while (current != previous);
+				while (current != expected);
 			}
 			remove
 			{
 				SelectedObjectsEditedEventHandler current = SelectedObjectsEditedEvent;
-				SelectedObjectsEditedEventHandler previous;
+				SelectedObjectsEditedEventHandler expected;
 				do
 				{
-					previous = current;
-					SelectedObjectsEditedEventHandler updated = (SelectedObjectsEditedEventHandler)Delegate.Remove(previous, value);
-					current = Interlocked.CompareExchange(ref SelectedObjectsEditedEvent, updated, previous);
+					expected = current;
+					SelectedObjectsEditedEventHandler updated = (SelectedObjectsEditedEventHandler)Delegate.Remove(expected, value);
+					current = Interlocked.CompareExchange(ref SelectedObjectsEditedEvent, updated, expected);
 				}
-				while (current != previous);
+				while (current != expected);
 			}
 		}
 
@@ -269,26 +269,26 @@ namespace TitleEditor
 			add
 			{
 				FunctionKeyPressEventHandler current = FunctionKeyPressEvent;
-				FunctionKeyPressEventHandler previous;
+				FunctionKeyPressEventHandler expected;
 				do
 				{
-					previous = current;
-					FunctionKeyPressEventHandler updated = (FunctionKeyPressEventHandler)Delegate.Combine(previous, value);
-					current = Interlocked.CompareExchange(ref FunctionKeyPressEvent, updated, previous);
+					expected = current;
+					FunctionKeyPressEventHandler updated = (FunctionKeyPressEventHandler)Delegate.Combine(expected, value);
+					current = Interlocked.CompareExchange(ref FunctionKeyPressEvent, updated, expected);
 				}
-				while (current != previous);
+				while (current != expected);
 			}
 			remove
 			{
 				FunctionKeyPressEventHandler current = FunctionKeyPressEvent;
-				FunctionKeyPressEventHandler previous;
+				FunctionKeyPressEventHandler expected;
 				do
 				{
-					previous = current;
-					FunctionKeyPressEventHandler updated = (FunctionKeyPressEventHandler)Delegate.Remove(previous, value);
-					current = Interlocked.CompareExchange(ref FunctionKeyPressEvent, updated, previous);
+					expected = current;
+					FunctionKeyPressEventHandler updated = (FunctionKeyPressEventHandler)Delegate.Remove(expected, value);
+					current = Interlocked.CompareExchange(ref FunctionKeyPressEvent, updated, expected);
 				}
-				while (current != previous);
+				while (current != expected);
 			}
 		}
 
