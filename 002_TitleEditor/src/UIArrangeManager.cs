@@ -1009,7 +1009,6 @@ namespace TitleEditor
 						for (int i = allObjects.Length - 1; i >= 0; i--)
 						{
 							GraphicsObject graphicsObject = allObjects[i];
-							GraphicsCompositionRenderBase graphicsCompositionRenderBase = (GraphicsCompositionRenderBase)graphicsObject.OwnerComposition;
 							editorUndo.Add(graphicsObject, GraphicsEditorChangeType.RemoveObject);
 						}
 						foreach (GraphicsObject graphicsObject in allObjects)
