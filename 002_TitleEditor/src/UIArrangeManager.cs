@@ -997,7 +997,7 @@ namespace TitleEditor
 					{
 						// The owner of the first object's composition is cast to LayerObject.
 						// Its X and Y are later used to offset the new layer.
-						LayerObject ownwer = (LayerObject)allObjects[0].OwnerComposition.GetOwner();
+						LayerObject owner = (LayerObject)allObjects[0].OwnerComposition.GetOwner();
 						GraphicsComposition rootComposition = (GraphicsComposition)allObjects[0].OwnerComposition.GetRootComposition();
 						GraphicsEditorUndo editorUndo = this.GetEditorUndo();
 						editorUndo.Begin("CreateGroup");
@@ -1026,8 +1026,8 @@ namespace TitleEditor
 						// position then places the layer in the coordinate space of the owning
 						// layer.
 						layerObject.CropLayer();
-						layerObject.X = layerObject.X + ownwer.X;
-						layerObject.Y = layerObject.Y + ownwer.Y;
+						layerObject.X = layerObject.X + owner.X;
+						layerObject.Y = layerObject.Y + owner.Y;
 						editorUndo.Commit(false);
 						// Locked is set to false after Commit. The new group then ends up
 						// editable and becomes the only selected object.
