@@ -194,6 +194,9 @@ namespace TitleEditor.Tests
 
                 var text = Draw(form, form.toolText, 0.5, 0.5);
                 Editor.Raise(form.pctPreview, "OnMouseDoubleClick", At(Center(form, 0.5, 0.5), 2));
+                // As a person sees the caret before typing, the render after the double-click,
+                // which rebuilds the text's layout, is awaited.
+                Assert.True(((GraphicsComposition)text.OwnerComposition.GetRootComposition()).Editor.WaitForRender(1000));
                 TypeCharacters(form.pctPreview, "On air");
                 Assert.Contains("On air", Convert.ToString(text.GetProperty("Text").Value));
             });
