@@ -137,18 +137,18 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = m_ReflectionGallery_SelectedIndexChanged;
+                EventHandler selectedIndexChangedHandler = m_ReflectionGallery_SelectedIndexChanged;
                 RibbonGallery ribbonGallery = _m_ReflectionGallery;
                 if (ribbonGallery != null)
                 {
-                    ribbonGallery.SelectedIndexChanged -= value2;
+                    ribbonGallery.SelectedIndexChanged -= selectedIndexChangedHandler;
                 }
 
                 _m_ReflectionGallery = value;
                 ribbonGallery = _m_ReflectionGallery;
                 if (ribbonGallery != null)
                 {
-                    ribbonGallery.SelectedIndexChanged += value2;
+                    ribbonGallery.SelectedIndexChanged += selectedIndexChangedHandler;
                 }
             }
         }
@@ -190,18 +190,18 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = m_FlipVertical_CheckedChanged;
+                EventHandler checkedChangedHandler = m_FlipVertical_CheckedChanged;
                 RibbonCheckBox ribbonCheckBox = _m_FlipVertical;
                 if (ribbonCheckBox != null)
                 {
-                    ribbonCheckBox.CheckedChanged -= value2;
+                    ribbonCheckBox.CheckedChanged -= checkedChangedHandler;
                 }
 
                 _m_FlipVertical = value;
                 ribbonCheckBox = _m_FlipVertical;
                 if (ribbonCheckBox != null)
                 {
-                    ribbonCheckBox.CheckedChanged += value2;
+                    ribbonCheckBox.CheckedChanged += checkedChangedHandler;
                 }
             }
         }
@@ -217,18 +217,18 @@ namespace TitleEditor
             {
                 // The horizontal flip shares the vertical handler. m_FlipVertical_CheckedChanged
                 // picks the effect type by comparing the sender with m_FlipHorizontal.
-                EventHandler value2 = m_FlipVertical_CheckedChanged;
+                EventHandler checkedChangedHandler = m_FlipVertical_CheckedChanged;
                 RibbonCheckBox ribbonCheckBox = _m_FlipHorizontal;
                 if (ribbonCheckBox != null)
                 {
-                    ribbonCheckBox.CheckedChanged -= value2;
+                    ribbonCheckBox.CheckedChanged -= checkedChangedHandler;
                 }
 
                 _m_FlipHorizontal = value;
                 ribbonCheckBox = _m_FlipHorizontal;
                 if (ribbonCheckBox != null)
                 {
-                    ribbonCheckBox.CheckedChanged += value2;
+                    ribbonCheckBox.CheckedChanged += checkedChangedHandler;
                 }
             }
         }
@@ -242,18 +242,18 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = m_Mask_DropDown;
+                EventHandler dropDownHandler = m_Mask_DropDown;
                 RibbonMenu ribbonMenu = _m_Mask;
                 if (ribbonMenu != null)
                 {
-                    ribbonMenu.DropDown -= value2;
+                    ribbonMenu.DropDown -= dropDownHandler;
                 }
 
                 _m_Mask = value;
                 ribbonMenu = _m_Mask;
                 if (ribbonMenu != null)
                 {
-                    ribbonMenu.DropDown += value2;
+                    ribbonMenu.DropDown += dropDownHandler;
                 }
             }
         }
@@ -440,18 +440,18 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = m_CropReset_Click;
+                EventHandler clickHandler = m_CropReset_Click;
                 RibbonButton ribbonButton = _m_CropReset;
                 if (ribbonButton != null)
                 {
-                    ribbonButton.Click -= value2;
+                    ribbonButton.Click -= clickHandler;
                 }
 
                 _m_CropReset = value;
                 ribbonButton = _m_CropReset;
                 if (ribbonButton != null)
                 {
-                    ribbonButton.Click += value2;
+                    ribbonButton.Click += clickHandler;
                 }
             }
         }
@@ -465,18 +465,18 @@ namespace TitleEditor
             [MethodImpl(MethodImplOptions.Synchronized)]
             set
             {
-                EventHandler value2 = m_SkewReset_Click;
+                EventHandler clickHandler = m_SkewReset_Click;
                 RibbonButton ribbonButton = _m_SkewReset;
                 if (ribbonButton != null)
                 {
-                    ribbonButton.Click -= value2;
+                    ribbonButton.Click -= clickHandler;
                 }
 
                 _m_SkewReset = value;
                 ribbonButton = _m_SkewReset;
                 if (ribbonButton != null)
                 {
-                    ribbonButton.Click += value2;
+                    ribbonButton.Click += clickHandler;
                 }
             }
         }
@@ -662,9 +662,9 @@ namespace TitleEditor
                 {
                     // Walking backwards keeps the indices of entries not yet visited valid while
                     // entries are removed.
-                    for (int num = o.Effects.Count - 1; num >= 0; num--)
+                    for (int i = o.Effects.Count - 1; i >= 0; i--)
                     {
-                        GraphicsEffect graphicsEffect = (GraphicsEffect)o.Effects[num];
+                        GraphicsEffect graphicsEffect = (GraphicsEffect)o.Effects[i];
                         if (graphicsEffect.Type == t && graphicsEffect.Mode == m)
                         {
                             if (result == null)
@@ -697,9 +697,9 @@ namespace TitleEditor
                 // SetShadow and the flip handler, can call in here without deadlocking.
                 lock (o.Effects.SyncRoot)
                 {
-                    for (int num = o.Effects.Count - 1; num >= 0; num--)
+                    for (int i = o.Effects.Count - 1; i >= 0; i--)
                     {
-                        GraphicsEffect graphicsEffect = (GraphicsEffect)o.Effects[num];
+                        GraphicsEffect graphicsEffect = (GraphicsEffect)o.Effects[i];
                         if (graphicsEffect.Type == t && graphicsEffect.Mode == m)
                         {
                             o.Effects.Remove(graphicsEffect);
@@ -1204,37 +1204,37 @@ namespace TitleEditor
                 if (firstObject != null)
                 {
                     UITrackTextBar uITrackTextBar = (UITrackTextBar)sender;
-                    float num = (float)uITrackTextBar.Value / 100f;
+                    float amount = (float)uITrackTextBar.Value / 100f;
                     GraphicsCrop crop = firstObject.Crop;
                     object staticValue = crop.GetProperty("Range").StaticValue;
                     GraphicsRange graphicsRange = staticValue == null ? default(GraphicsRange) : ((GraphicsRange)staticValue);
                     if (uITrackTextBar == m_CropX0)
                     {
-                        graphicsRange.X0 = num;
+                        graphicsRange.X0 = amount;
                     }
                     else if (uITrackTextBar == m_CropX1)
                     {
-                        graphicsRange.X1 = num;
+                        graphicsRange.X1 = amount;
                     }
                     else if (uITrackTextBar == m_CropY0)
                     {
-                        graphicsRange.Y0 = num;
+                        graphicsRange.Y0 = amount;
                     }
                     else if (uITrackTextBar == m_CropY1)
                     {
-                        graphicsRange.Y1 = num;
+                        graphicsRange.Y1 = amount;
                     }
                     else
                     {
                         // Feather is not scaled. Example: slider 50 writes 50 to X0, X1, Y0 and
                         // Y1, and returns before the range is written.
-                        num = uITrackTextBar.Value;
+                        amount = uITrackTextBar.Value;
                         object staticValue2 = crop.GetProperty("Feather").StaticValue;
                         GraphicsRange graphicsRange2 = staticValue2 == null ? default(GraphicsRange) : ((GraphicsRange)staticValue2);
-                        graphicsRange2.X0 = num;
-                        graphicsRange2.X1 = num;
-                        graphicsRange2.Y0 = num;
-                        graphicsRange2.Y1 = num;
+                        graphicsRange2.X0 = amount;
+                        graphicsRange2.X1 = amount;
+                        graphicsRange2.Y0 = amount;
+                        graphicsRange2.Y1 = amount;
                         crop.Feather = graphicsRange2;
                         return;
                     }

@@ -827,7 +827,7 @@ namespace TitleEditor
             // and the handler parses them with float.TryParse in the same culture.
             tickspeed.Items.Clear();
             tickspeed.Items.Add(0.5f.ToString());
-            for (int i = 1, loopTo = 20; i <= loopTo; i++)
+            for (int i = 1; i <= 20; i++)
                 tickspeed.Items.Add(i.ToString());
             m_TickerSpeed = new RibbonComboWrapper(tickspeed);
             m_TickerDirection = tickdir;
@@ -1040,12 +1040,12 @@ namespace TitleEditor
             // step opened in BeginChange stays pending until a valid value arrives.
             if (!Updating && ((UIDragNumberBox)sender).IsValueValid)
             {
-                GraphicsObject obj = GetFirstObject();
-                if (obj is object)
+                GraphicsObject firstObject = GetFirstObject();
+                if (firstObject is object)
                 {
                     // Sets the full vector through the property, because assigning the value back
                     // is what makes the change reach the object.
-                    obj.Location = GetVector(obj.Location, m_LocationX, m_LocationY, m_LocationZ);
+                    firstObject.Location = GetVector(firstObject.Location, m_LocationX, m_LocationY, m_LocationZ);
                     CommitUndo();
                 }
             }
@@ -1080,12 +1080,12 @@ namespace TitleEditor
         {
             if (!Updating)
             {
-                GraphicsObject obj = GetFirstObject();
-                if (obj is object)
+                GraphicsObject firstObject = GetFirstObject();
+                if (firstObject is object)
                 {
                     // Rotation opens its undo against the object's Transform.Rotate path rather
                     // than a plain property name.
-                    BeginUndo("Rotate", obj, "Transform.Rotate");
+                    BeginUndo("Rotate", firstObject, "Transform.Rotate");
                 }
             }
         }
@@ -1094,10 +1094,10 @@ namespace TitleEditor
         {
             if (!Updating && ((UIDragNumberBox)sender).IsValueValid)
             {
-                GraphicsObject obj = GetFirstObject();
-                if (obj is object)
+                GraphicsObject firstObject = GetFirstObject();
+                if (firstObject is object)
                 {
-                    obj.Transform.Rotate = GetVectorDegrees(obj.Transform.Rotate, m_RotateX, m_RotateY, m_RotateZ);
+                    firstObject.Transform.Rotate = GetVectorDegrees(firstObject.Transform.Rotate, m_RotateX, m_RotateY, m_RotateZ);
                     CommitUndo();
                 }
             }
@@ -1107,10 +1107,10 @@ namespace TitleEditor
         {
             if (!Updating && ((UIDragNumberBox)sender).IsValueValid)
             {
-                GraphicsObject obj = GetFirstObject();
-                if (obj is object)
+                GraphicsObject firstObject = GetFirstObject();
+                if (firstObject is object)
                 {
-                    obj.Dimensions = GetVector(obj.Dimensions, m_DimensionsX, m_DimensionsY, m_DimensionsZ);
+                    firstObject.Dimensions = GetVector(firstObject.Dimensions, m_DimensionsX, m_DimensionsY, m_DimensionsZ);
                     CommitUndo();
                 }
             }
@@ -1145,7 +1145,7 @@ namespace TitleEditor
             if (!Updating)
             {
                 GraphicsObject go = GetFirstObject();
-                if (go is object && go is RadiusObjectBase)
+                if (go is RadiusObjectBase)
                 {
                     var ro = (RadiusObjectBase)go;
                     // Resetting radii that are already zero records nothing.
@@ -1167,7 +1167,7 @@ namespace TitleEditor
             if (!Updating)
             {
                 GraphicsObject go = GetFirstObject();
-                if (go is object && go is RadiusObjectBase)
+                if (go is RadiusObjectBase)
                 {
                     var ro = (RadiusObjectBase)go;
                     var t = (UIDragNumberBox)sender;
@@ -1193,7 +1193,7 @@ namespace TitleEditor
             if (!Updating)
             {
                 GraphicsObject go = GetFirstObject();
-                if (go is object && go is TickerObject)
+                if (go is TickerObject)
                 {
                     var t = (TickerObject)go;
                     if (sender == (object)m_TickerDirection)
@@ -1238,7 +1238,7 @@ namespace TitleEditor
             if (!Updating)
             {
                 GraphicsObject go = GetFirstObject();
-                if (go is object && go is ImageObject)
+                if (go is ImageObject)
                 {
                     var io = (ImageObject)go;
                     var sm = (GraphicsBitmapSizeMode)UIHelper.GetEnumFromCombo2(m_ImageSize, io.SizeMode);
@@ -1273,7 +1273,7 @@ namespace TitleEditor
             if (!Updating)
             {
                 GraphicsObject go = GetFirstObject();
-                if (go is object && go is ImageObject)
+                if (go is ImageObject)
                 {
                     var io = (ImageObject)go;
                     var om = io.OwnerComposition;

@@ -212,27 +212,27 @@ namespace TitleEditor
 		{
 			add
 			{
-				SelectedObjectsChangedEventHandler selectedObjectsChangedEventHandler = SelectedObjectsChangedEvent;
-				SelectedObjectsChangedEventHandler selectedObjectsChangedEventHandler2;
+				SelectedObjectsChangedEventHandler current = SelectedObjectsChangedEvent;
+				SelectedObjectsChangedEventHandler expected;
 				do
 				{
-					selectedObjectsChangedEventHandler2 = selectedObjectsChangedEventHandler;
-					SelectedObjectsChangedEventHandler value2 = (SelectedObjectsChangedEventHandler)Delegate.Combine(selectedObjectsChangedEventHandler2, value);
-					selectedObjectsChangedEventHandler = Interlocked.CompareExchange(ref SelectedObjectsChangedEvent, value2, selectedObjectsChangedEventHandler2);
+					expected = current;
+					SelectedObjectsChangedEventHandler updated = (SelectedObjectsChangedEventHandler)Delegate.Combine(expected, value);
+					current = Interlocked.CompareExchange(ref SelectedObjectsChangedEvent, updated, expected);
 				}
-				while (selectedObjectsChangedEventHandler != selectedObjectsChangedEventHandler2);
+				while (current != expected);
 			}
 			remove
 			{
-				SelectedObjectsChangedEventHandler selectedObjectsChangedEventHandler = SelectedObjectsChangedEvent;
-				SelectedObjectsChangedEventHandler selectedObjectsChangedEventHandler2;
+				SelectedObjectsChangedEventHandler current = SelectedObjectsChangedEvent;
+				SelectedObjectsChangedEventHandler expected;
 				do
 				{
-					selectedObjectsChangedEventHandler2 = selectedObjectsChangedEventHandler;
-					SelectedObjectsChangedEventHandler value2 = (SelectedObjectsChangedEventHandler)Delegate.Remove(selectedObjectsChangedEventHandler2, value);
-					selectedObjectsChangedEventHandler = Interlocked.CompareExchange(ref SelectedObjectsChangedEvent, value2, selectedObjectsChangedEventHandler2);
+					expected = current;
+					SelectedObjectsChangedEventHandler updated = (SelectedObjectsChangedEventHandler)Delegate.Remove(expected, value);
+					current = Interlocked.CompareExchange(ref SelectedObjectsChangedEvent, updated, expected);
 				}
-				while (selectedObjectsChangedEventHandler != selectedObjectsChangedEventHandler2);
+				while (current != expected);
 			}
 		}
 
@@ -240,27 +240,27 @@ namespace TitleEditor
 		{
 			add
 			{
-				SelectedObjectsEditedEventHandler selectedObjectsEditedEventHandler = SelectedObjectsEditedEvent;
-				SelectedObjectsEditedEventHandler selectedObjectsEditedEventHandler2;
+				SelectedObjectsEditedEventHandler current = SelectedObjectsEditedEvent;
+				SelectedObjectsEditedEventHandler expected;
 				do
 				{
-					selectedObjectsEditedEventHandler2 = selectedObjectsEditedEventHandler;
-					SelectedObjectsEditedEventHandler value2 = (SelectedObjectsEditedEventHandler)Delegate.Combine(selectedObjectsEditedEventHandler2, value);
-					selectedObjectsEditedEventHandler = Interlocked.CompareExchange(ref SelectedObjectsEditedEvent, value2, selectedObjectsEditedEventHandler2);
+					expected = current;
+					SelectedObjectsEditedEventHandler updated = (SelectedObjectsEditedEventHandler)Delegate.Combine(expected, value);
+					current = Interlocked.CompareExchange(ref SelectedObjectsEditedEvent, updated, expected);
 				}
-				while (selectedObjectsEditedEventHandler != selectedObjectsEditedEventHandler2);
+				while (current != expected);
 			}
 			remove
 			{
-				SelectedObjectsEditedEventHandler selectedObjectsEditedEventHandler = SelectedObjectsEditedEvent;
-				SelectedObjectsEditedEventHandler selectedObjectsEditedEventHandler2;
+				SelectedObjectsEditedEventHandler current = SelectedObjectsEditedEvent;
+				SelectedObjectsEditedEventHandler expected;
 				do
 				{
-					selectedObjectsEditedEventHandler2 = selectedObjectsEditedEventHandler;
-					SelectedObjectsEditedEventHandler value2 = (SelectedObjectsEditedEventHandler)Delegate.Remove(selectedObjectsEditedEventHandler2, value);
-					selectedObjectsEditedEventHandler = Interlocked.CompareExchange(ref SelectedObjectsEditedEvent, value2, selectedObjectsEditedEventHandler2);
+					expected = current;
+					SelectedObjectsEditedEventHandler updated = (SelectedObjectsEditedEventHandler)Delegate.Remove(expected, value);
+					current = Interlocked.CompareExchange(ref SelectedObjectsEditedEvent, updated, expected);
 				}
-				while (selectedObjectsEditedEventHandler != selectedObjectsEditedEventHandler2);
+				while (current != expected);
 			}
 		}
 
@@ -268,27 +268,27 @@ namespace TitleEditor
 		{
 			add
 			{
-				FunctionKeyPressEventHandler functionKeyPressEventHandler = FunctionKeyPressEvent;
-				FunctionKeyPressEventHandler functionKeyPressEventHandler2;
+				FunctionKeyPressEventHandler current = FunctionKeyPressEvent;
+				FunctionKeyPressEventHandler expected;
 				do
 				{
-					functionKeyPressEventHandler2 = functionKeyPressEventHandler;
-					FunctionKeyPressEventHandler value2 = (FunctionKeyPressEventHandler)Delegate.Combine(functionKeyPressEventHandler2, value);
-					functionKeyPressEventHandler = Interlocked.CompareExchange(ref FunctionKeyPressEvent, value2, functionKeyPressEventHandler2);
+					expected = current;
+					FunctionKeyPressEventHandler updated = (FunctionKeyPressEventHandler)Delegate.Combine(expected, value);
+					current = Interlocked.CompareExchange(ref FunctionKeyPressEvent, updated, expected);
 				}
-				while (functionKeyPressEventHandler != functionKeyPressEventHandler2);
+				while (current != expected);
 			}
 			remove
 			{
-				FunctionKeyPressEventHandler functionKeyPressEventHandler = FunctionKeyPressEvent;
-				FunctionKeyPressEventHandler functionKeyPressEventHandler2;
+				FunctionKeyPressEventHandler current = FunctionKeyPressEvent;
+				FunctionKeyPressEventHandler expected;
 				do
 				{
-					functionKeyPressEventHandler2 = functionKeyPressEventHandler;
-					FunctionKeyPressEventHandler value2 = (FunctionKeyPressEventHandler)Delegate.Remove(functionKeyPressEventHandler2, value);
-					functionKeyPressEventHandler = Interlocked.CompareExchange(ref FunctionKeyPressEvent, value2, functionKeyPressEventHandler2);
+					expected = current;
+					FunctionKeyPressEventHandler updated = (FunctionKeyPressEventHandler)Delegate.Remove(expected, value);
+					current = Interlocked.CompareExchange(ref FunctionKeyPressEvent, updated, expected);
 				}
-				while (functionKeyPressEventHandler != functionKeyPressEventHandler2);
+				while (current != expected);
 			}
 		}
 
@@ -620,17 +620,17 @@ namespace TitleEditor
 			[MethodImpl(MethodImplOptions.Synchronized)]
 			set
 			{
-				EventHandler value2 = new EventHandler(m_Cut_Click);
+				EventHandler clickHandler = new EventHandler(m_Cut_Click);
 				ToolStripItem toolStripItem = _m_CopyMenu;
 				if (toolStripItem != null)
 				{
-					toolStripItem.Click -= value2;
+					toolStripItem.Click -= clickHandler;
 				}
 				_m_CopyMenu = value;
 				toolStripItem = _m_CopyMenu;
 				if (toolStripItem != null)
 				{
-					toolStripItem.Click += value2;
+					toolStripItem.Click += clickHandler;
 				}
 			}
 		}
