@@ -1249,15 +1249,14 @@ namespace TitleEditor
 
         /// <summary>
         /// Applies the control values to every selected object's builder at the current slot. The
-        /// undo is opened before any change is made and committed only if some builder really
-        /// changed.
+        /// undo is opened before the first builder that really changes and committed after the
+        /// last, so an edit that changes nothing opens none.
         /// </summary>
         private void SetOptions()
         {
             GraphicsObject[] objs = GetAllObjects();
             if (objs != null)
             {
-                BeginAnimationUndo("AnimationOptions", objs, GraphicsEditorChangeStoryboardType.Update);
                 bool bChanged = false;
                 foreach (GraphicsObject o in objs)
                 {
@@ -1276,6 +1275,8 @@ namespace TitleEditor
                         // adds nothing to undo.
                         if (d != b.Duration || dl != b.Delay || sp != b.Speed || r != b.Reverse || si != b.Interpolation)
                         {
+                            if (!bChanged)
+                                BeginAnimationUndo("AnimationOptions", objs, GraphicsEditorChangeStoryboardType.Update);
                             bChanged = true;
                             b.Duration = d;
                             b.Delay = dl;

@@ -32,6 +32,11 @@ namespace TitleEditor.Tests
                 Undoable(c, () => slot(1) == null ? "None" : slot(1).XMLAttribute.TypeName, "None", "Fly");
                 Pick(Control<RibbonComboBox>(form, "cboTransitionDelay"), "2");
                 Undoable(c, () => slot(1).Delay, 0f, 2f);
+                // A typed delay equal to the one set changes nothing and leaves no undo open.
+                var delay = Field<ComboBox>(Control<RibbonComboBox>(form, "cboTransitionDelay"), "combo");
+                delay.Text = "2.0";
+                Raise(delay, "OnSelectionChangeCommitted", EventArgs.Empty);
+                Assert.Null(c.Undo.Pending);
                 Pick(Control<RibbonComboBox>(form, "cboTransitionDuration"), "3");
                 Undoable(c, () => slot(1).Duration, 1f, 3f);
                 Control<RibbonCheckBox>(form, "chkReverse").Checked = true;
