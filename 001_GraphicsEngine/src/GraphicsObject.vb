@@ -912,7 +912,8 @@ Public MustInherit Class GraphicsObject
         End Sub
         ''' <summary>
         ''' Surface is not disposed here because it is m_Surface, which the object owns. Effect
-        ''' resources from the list belong to their effects.
+        ''' resources from the list belong to their effects, and so do their outputs: the
+        ''' destination is disposed only when a composite made it.
         ''' </summary>
         Public Sub Clear()
             Me.Surface = Nothing
@@ -922,7 +923,7 @@ Public MustInherit Class GraphicsObject
                 Me.PrimarySurface = Nothing
             End If
             If Not Me.DestinationSurface Is Nothing Then
-                Me.DestinationSurface.Dispose()
+                If Me.CompositeEffect1 IsNot Nothing OrElse Me.CompositeEffect2 IsNot Nothing Then Me.DestinationSurface.Dispose()
                 Me.DestinationSurface = Nothing
             End If
             If Not Me.CompositeEffect1 Is Nothing Then
